@@ -1,0 +1,128 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Public Class Form31
+    Inherits System.Windows.Forms.Form
+
+    'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        ' Finally makes the base form dispose even if disposing the components throws.
+        Try
+            ' When disposing is False the call comes from the finalizer, so other managed objects
+            ' are left alone.
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Windows フォーム デザイナーで必要です。
+    Private components As System.ComponentModel.IContainer
+
+    Friend WithEvents Button9 As Button
+    Friend WithEvents Button8 As Button
+    Friend WithEvents Button7 As Button
+    Friend WithEvents Button6 As Button
+    Friend WithEvents Button5 As Button
+    Friend WithEvents Button4 As Button
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents Button12 As Button
+    Friend WithEvents RadioButton6 As RadioButton
+    Friend WithEvents RadioButton5 As RadioButton
+    Friend WithEvents Button3 As Button
+    Friend WithEvents Button2 As Button
+    Friend WithEvents Button10 As Button
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents RadioButton4 As RadioButton
+    Friend WithEvents RadioButton3 As RadioButton
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents TextBox2 As TextBox
+    Friend WithEvents RadioButton39 As RadioButton
+    Friend WithEvents RadioButton40 As RadioButton
+    Friend WithEvents Label1 As Label
+    Friend WithEvents TextBox1 As TextBox
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents RadioButton2 As RadioButton
+    Friend WithEvents RadioButton1 As RadioButton
+    Friend WithEvents PictureBox1 As PictureBox
+    Friend WithEvents Button1 As Button
+    Friend WithEvents Label4 As Label
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents Label7 As Label
+    Friend WithEvents Label6 As Label
+    Friend WithEvents Label5 As Label
+
+    Public canvas As New Bitmap(1300, 1935)
+    ''' <summary>
+    ''' Field initializers run in declaration order, so each bitmap must be declared before the
+    ''' Graphics made from it; moving gc above canvas would make construction fail.
+    ''' </summary>
+    Public gc As Graphics = Graphics.FromImage(canvas)   'キャンバスのグラフィクス
+    Public pic As New Bitmap(600, 610)
+    Dim pg As Graphics = Graphics.FromImage(pic)
+    Dim img As New Bitmap(1300, 610)
+    Dim g As Graphics = Graphics.FromImage(img)
+    Dim img2 As New Bitmap(600, 610)
+    Dim g2 As Graphics = Graphics.FromImage(img2)
+    Dim img22 As New Bitmap(600, 610)
+    Dim g22 As Graphics = Graphics.FromImage(img22)
+    Dim img3 As New Bitmap(1090, 140)
+    Dim g3 As Graphics = Graphics.FromImage(img3)
+
+    Public img4 As New Bitmap(600, 610)
+    Dim g4 As Graphics = Graphics.FromImage(img4)
+
+    ''' <summary>
+    ''' If a named family is not installed, the Font falls back to another family, which changes
+    ''' text widths in the drawn layout.
+    ''' </summary>
+    Dim fntcm As New Font("Times New Roman", 23) '行番号
+    Dim fnts As New Font("ＭＳ Ｐ明朝", 16)   ' 説明
+    Dim fnt As New Font("ＭＳ 明朝", 20) 'コード文
+    Dim fntn As New Font("ＭＳ 明朝", 20, FontStyle.Bold) '太字
+    Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic) 'イタリック
+    Dim fntc As New Font("Times New Roman", 26) '大文字
+    Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic) '中文字
+    Dim fntg As New Font("ＭＳ 明朝", 16) ' 説明
+    Dim fntgi As New Font("ＭＳ 明朝", 16, FontStyle.Italic) '説明
+    Dim fntge As New Font("Times New Roman", 16, FontStyle.Italic) '説明
+    Dim fnt1 As New Font("ＭＳ Ｐゴシック", 20) '出力
+    Dim fntt As New Font("ＭＳ Ｐゴシック", 12)
+    Dim fnte As New Font("Times New Roman", 32, FontStyle.Italic) '説明
+
+    Dim pen1b As New Pen(Color.Black, 1)
+    Dim pen2b As New Pen(Color.Black, 2)
+    Dim pen3b As New Pen(Color.Black, 3)
+    Dim pen4b As New Pen(Color.Black, 4)
+    Dim hpen As New Pen(Color.Black, 1)
+    Dim npen As New Pen(Color.Black, 1)
+    Dim pen1r As New Pen(Color.Red, 1)
+
+    ''' <summary>
+    ''' One Random is shared by the form; new instances made in quick succession on .NET Framework
+    ''' can get the same time-based seed and repeat the same sequence.
+    ''' </summary>
+    Dim rnd As New Random
+
+    ''' <summary>
+    ''' An upper bound of 100 gives 101 slots, indices 0 to 100; the arrays declared with 20 below
+    ''' hold 21, indices 0 to 20.
+    ''' </summary>
+    Public moniti(100) As Integer
+    Public monkotas(100) As String
+    Public mondai(100) As String
+    Public monstkota(100) As String
+    Public monnum As Integer
+    Public mkota(20) As String
+    Public monst(20) As String
+    Public stkota(100) As String
+    Public itist(20) As Integer
+    Public miti(20) As Integer
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+End Class
