@@ -47,24 +47,24 @@ Partial Public Class Form11
         ' so st never runs out before the last pass. Those trailing spaces are then drawn as
         ' ordinary characters.
         For ii As Integer = 1 To st.Length
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 karei = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Strings.Left(st, 1) = "Ý" Then
                 karei = False
 
-            ElseIf Left(st, 1) >= "a" And Left(st, ii) < "{" Then
-                g3.DrawString(Left(st, 1), fntcc, Brushes.Black, xx + a, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            ElseIf Strings.Left(st, 1) >= "a" And Strings.Left(st, ii) < "{" Then
+                g3.DrawString(Strings.Left(st, 1), fntcc, Brushes.Black, xx + a, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     a += 22
                 Else
                     a += 15      'アルファベットの幅
                 End If
                 j = j + 1
 
-            ElseIf Left(st, 1) = "$" Then
+            ElseIf Strings.Left(st, 1) = "$" Then
                 st = st.Remove(0, 1) + "   "
                 addr = st.IndexOf("$")
-                s1 = Left(st, addr)
+                s1 = Strings.Left(st, addr)
                 s2 = ""
                 For n = 1 To s1.Length + 2
                     s2 += " "
@@ -76,27 +76,27 @@ Partial Public Class Form11
                 a += s1.Length * 32
                 j += s1.Length
 
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fntt, Brushes.Black, xx + a + 3, yy - 12)
                 a += 12
                 j = j + 1
 
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fntt, Brushes.Black, xx + a + 3, yy - 12)
                 a += 12
                 j = j + 1
 
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g3.DrawString("3", fntt, Brushes.Black, xx + a + 3, yy)
                 a += 12
                 j = j + 1
 
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g3.DrawString("4", fntt, Brushes.Black, xx + a + 3, yy)
                 a += 12
                 j = j + 1
 
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Strings.Left(st, 1) = "Í" Then
                 ' bmp is reused for every bracket, so its top band is cleared first. The cleared
                 ' band is opaque white and covers whatever lies under it on g3. Drawing at x = -7
                 ' trims the glyph's left side.
@@ -107,29 +107,29 @@ Partial Public Class Form11
                 g3.DrawImage(bmp, xx + a + 5, yy - 12, 50, 200)
                 a += 11
                 j = j + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Strings.Left(st, 1) = "Ì" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 g2.DrawString(")", fnt, Brushes.Black, -4, 0)
                 g3.DrawImage(bmp, xx + a + 3, yy - 12, 50, 200)
                 a += 14 - 5 + 3
                 j = j + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Strings.Left(st, 1) = "Ú" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 g2.DrawString("{", fnt, Brushes.Black, -7, 0)
                 g3.DrawImage(bmp, xx + a + 5, yy - 12, 50, 200)
                 a += 11
                 j = j + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Strings.Left(st, 1) = "Ù" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 g2.DrawString("}", fnt, Brushes.Black, -4, 0)
                 g3.DrawImage(bmp, xx + a + 3, yy - 12, 50, 200)
                 a += 14 - 5 + 3
                 j = j + 1
 
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Strings.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1) + "   "
                 addr = st.IndexOf("&")
-                s1 = Left(st, addr)
+                s1 = Strings.Left(st, addr)
                 s2 = ""
                 For n = 1 To s1.Length + 2
                     s2 += " "
@@ -142,21 +142,21 @@ Partial Public Class Form11
                 o = a
                 For n = 1 To s1.Length
                     '----------------------------------------------------
-                    If Left(s1, 1) >= "a" And Left(s1, ii) < "{" Then
-                        g3.DrawString(Left(s1, 1), fntcc, Brushes.Black, xx + a, yy - 6 + 2)
-                        If Left(s1, 1) = "m" Or Left(s1, 1) = "w" Then
+                    If Strings.Left(s1, 1) >= "a" And Strings.Left(s1, ii) < "{" Then
+                        g3.DrawString(Strings.Left(s1, 1), fntcc, Brushes.Black, xx + a, yy - 6 + 2)
+                        If Strings.Left(s1, 1) = "m" Or Strings.Left(s1, 1) = "w" Then
                             a += 22
                         Else
                             a += 15      'アルファベットの幅
                         End If
                         j = j + 1
-                    ElseIf Left(s1, 1) = "^" Then
+                    ElseIf Strings.Left(s1, 1) = "^" Then
                         g3.DrawString("2", fntt, Brushes.Black, xx + a + 3, yy)
                         a += 12
                         j = j + 1
                     Else
-                        g3.DrawString(Left(s1, 1), fnt, Brushes.Black, xx + a, yy)
-                        If Left(s1, 1) >= "(" And Left(s1, ii) < ":" Then
+                        g3.DrawString(Strings.Left(s1, 1), fnt, Brushes.Black, xx + a, yy)
+                        If Strings.Left(s1, 1) >= "(" And Strings.Left(s1, ii) < ":" Then
                             a += 14       '文字の幅
                             j = j + 1
                         Else
@@ -169,10 +169,10 @@ Partial Public Class Form11
                 '----------------------------------------------------
                 g3.DrawLine(pen1b, xx + o, yy + 1, xx + a, yy + 1)
 
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Strings.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) + "   "
                 addr = st.IndexOf("@")
-                s1 = Left(st, addr)
+                s1 = Strings.Left(st, addr)
                 s2 = ""
                 For n = 1 To s1.Length + 2
                     s2 += " "
@@ -182,10 +182,10 @@ Partial Public Class Form11
                 a += s1.Length * 16
                 j += s1.Length
 
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Strings.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) + "   "
                 addr = st.IndexOf("¢")
-                s1 = Left(st, addr)
+                s1 = Strings.Left(st, addr)
                 s2 = ""
                 For n = 1 To s1.Length + 2
                     s2 += " "
@@ -207,36 +207,36 @@ Partial Public Class Form11
                 j += s1.Length
 
 
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Strings.Left(st, 1) = "Æ" Then
                 ' Plus-minus is built by stacking "+" at yy - 2 over "-" at yy + 8.
                 g3.DrawString("+", fnt, Brushes.Black, xx + a + 3, yy - 2)
                 g3.DrawString("-", fnt, Brushes.Black, xx + a + 3, yy + 8)
                 a += 17
                 j = j + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Strings.Left(st, 1) = "^" Then
                 g3.DrawString("2", fntt, Brushes.Black, xx + a + 3, yy)
                 a += 12
                 j = j + 1
 
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g3.DrawString("2", fntt, Brushes.Black, xx + a + 3, yy - 12)
                 a += 12
                 j = j + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g3.DrawString("3", fntt, Brushes.Black, xx + a + 3, yy - 12)
                 a += 12
                 j = j + 1
 
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Strings.Left(st, 1) = "#" Then
 
 
                 '分数
                 st = st.Remove(0, 1) + "  "
                 addr = st.IndexOf("/")
-                bun1 = Left(st, addr)
+                bun1 = Strings.Left(st, addr)
                 st = st.Remove(0, addr + 1) + "                                       　  "
                 addr = st.IndexOf("#")
-                bun2 = Left(st, addr)
+                bun2 = Strings.Left(st, addr)
                 ' "#12/5#" leaves bun1 = "12" and bun2 = "5", with st starting at the closing "#",
                 ' which the removal at the bottom of the loop drops. The long padding makes up for
                 ' the token's characters being consumed in this one pass.
@@ -403,14 +403,14 @@ Partial Public Class Form11
                 End If
 
             Else
-                g3.DrawString(Left(st, 1), fnt, Brushes.Black, xx + a, yy)
+                g3.DrawString(Strings.Left(st, 1), fnt, Brushes.Black, xx + a, yy)
                 ' Characters whose length equals LenB advance 14 px and count 1. Others count 2
                 ' toward the line budget, with "°" narrowed to 12 px.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     a += 14   '通常文字の幅
                     j = j + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         a += 12    'アキ1
                     Else
                         a += 28    'アキ2

@@ -182,28 +182,28 @@ Public Class Form22
         For i As Integer = 1 To st.Length
             ' "Þ" and "Ý" draw nothing. They only switch jval, which lowers plain denominator
             ' characters by 4 px.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 jval = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Strings.Left(st, 1) = "Ý" Then
                 jval = False
 
-            ElseIf Left(st, 1) >= "a" And Left(st, i) < "{" Then
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + xs, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            ElseIf Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
+                g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + xs, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     xs = xs + 22
                 Else
                     xs = xs + 15
                 End If
                 gg = gg + 1
             Else
-                If Left(st, 1) = "$" Then
+                If Strings.Left(st, 1) = "$" Then
                     ' "$text$" token, drawn as one italic run. Example: "$ab$" becomes "ab$   ",
                     ' lx = 2, and st ends as "$" plus seven spaces, which still leaves one
                     ' character for every remaining pass. A missing closing "$" makes IndexOf
                     ' return -1, and Left then throws.
                     st = st.Remove(0, 1) + "   "
                     lx = st.IndexOf("$")
-                    su75 = Left(st, lx)
+                    su75 = Strings.Left(st, lx)
                     null = ""
                     For n As Integer = 1 To su75.Length + 2
                         null = null + " "
@@ -212,23 +212,23 @@ Public Class Form22
                     g.DrawString(su75, fnti, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + su75.Length * 32
                     gg = gg + su75.Length
-                ElseIf Left(st, 1) = "Ò" Then
+                ElseIf Strings.Left(st, 1) = "Ò" Then
                     g.DrawString("2", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ó" Then
+                ElseIf Strings.Left(st, 1) = "Ó" Then
                     g.DrawString("3", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "~" Then
+                ElseIf Strings.Left(st, 1) = "~" Then
                     g.DrawString("3", fonttype2, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "¡" Then
+                ElseIf Strings.Left(st, 1) = "¡" Then
                     g.DrawString("4", fonttype2, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Í" Then
+                ElseIf Strings.Left(st, 1) = "Í" Then
                     ' Brackets are drawn into the 50 x 100 tile and then stretched to 50 x 200, so
                     ' they come out twice as tall as normal text.
                     g3.FillRectangle(Brushes.White, 0, 0, 50, 35)
@@ -237,31 +237,31 @@ Public Class Form22
                     g.DrawImage(img3, xx + xs + 5, yy - 12, 50, 200)
                     xs = xs + 11
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ì" Then
+                ElseIf Strings.Left(st, 1) = "Ì" Then
                     g3.FillRectangle(Brushes.White, 0, 0, 50, 35)
 
                     g3.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                     g.DrawImage(img3, xx + xs + 3, yy - 12, 50, 200)
                     xs = xs + 14 - 5 + 3
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ú" Then
+                ElseIf Strings.Left(st, 1) = "Ú" Then
                     g3.FillRectangle(Brushes.White, 0, 0, 50, 35)
 
                     g3.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                     g.DrawImage(img3, xx + xs + 5, yy - 12, 50, 200)
                     xs = xs + 11
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ù" Then
+                ElseIf Strings.Left(st, 1) = "Ù" Then
                     g3.FillRectangle(Brushes.White, 0, 0, 50, 35)
 
                     g3.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                     g.DrawImage(img3, xx + xs + 3, yy - 12, 50, 200)
                     xs = xs + 14 - 5 + 3
                     gg = gg + 1
-                ElseIf Left(st, 1) = "&" Then
+                ElseIf Strings.Left(st, 1) = "&" Then
                     st = st.Remove(0, 1) + "   "
                     lx = st.IndexOf("&")
-                    su75 = Left(st, lx)
+                    su75 = Strings.Left(st, lx)
                     null = ""
                     For n As Integer = 1 To su75.Length + 2
                         null = null + " "
@@ -273,29 +273,29 @@ Public Class Form22
 
                     s12 = su75
                     For i2 = 1 To su75.Length
-                        If Left(s12, 1) >= "a" And Left(s12, i) < "{" Then
-                            g.DrawString(Left(s12, 1), fonttype3, Brushes.Black, xx + xs, yy - 6 + 3)
+                        If Strings.Left(s12, 1) >= "a" And Strings.Left(s12, i) < "{" Then
+                            g.DrawString(Strings.Left(s12, 1), fonttype3, Brushes.Black, xx + xs, yy - 6 + 3)
 
-                            If Left(s12, 1) = "m" Or Left(st, 1) = "w" Then
+                            If Strings.Left(s12, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                                 xs = xs + 18
                             Else
                                 xs = xs + 18
                             End If
                             gg = gg + 1
-                        ElseIf Left(s12, 1) = "^" Then
+                        ElseIf Strings.Left(s12, 1) = "^" Then
 
                             g.DrawString("2", fntt, Brushes.Black, xx + xs, yy)
                             xs = xs + 10
                             gg = gg + 1
 
-                        ElseIf Left(s12, 1) >= "'" And Left(s12, 1) < ":" Then
-                            g.DrawString(Left(s12, 1), fonttype1, Brushes.Black, xx + xs, yy - 6 + 7)
+                        ElseIf Strings.Left(s12, 1) >= "'" And Strings.Left(s12, 1) < ":" Then
+                            g.DrawString(Strings.Left(s12, 1), fonttype1, Brushes.Black, xx + xs, yy - 6 + 7)
 
                             xs = xs + 15
                             gg = gg + 1
                         Else
 
-                            g.DrawString(Left(s12, 1), fonttype1, Brushes.Black, xx + xs, yy - 6 + 7)
+                            g.DrawString(Strings.Left(s12, 1), fonttype1, Brushes.Black, xx + xs, yy - 6 + 7)
                             xs = xs + 23
                             gg = gg + 1
                         End If
@@ -303,10 +303,10 @@ Public Class Form22
                         s12 = s12.Remove(0, 1)
                     Next
                     g.DrawLine(pen1b, xx + xs - su75.Length * 16 + 10, yy + 1, xx + xs + 5, yy + 1)
-                ElseIf Left(st, 1) = "@" Then
+                ElseIf Strings.Left(st, 1) = "@" Then
                     st = st.Remove(0, 1) + "   "
                     lx = st.IndexOf("@")
-                    su75 = Left(st, lx)
+                    su75 = Strings.Left(st, lx)
                     null = ""
                     For n As Integer = 1 To su75.Length + 2
                         null = null + " "
@@ -315,10 +315,10 @@ Public Class Form22
                     g.DrawString(su75, fonttype1, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + su75.Length * 16
                     gg = gg + su75.Length
-                ElseIf Left(st, 1) = "¢" Then
+                ElseIf Strings.Left(st, 1) = "¢" Then
                     st = st.Remove(0, 1) + "   "
                     lx = st.IndexOf("¢")
-                    su75 = Left(st, lx)
+                    su75 = Strings.Left(st, lx)
                     null = ""
                     For n As Integer = 1 To su75.Length + 2
                         null = null + " "
@@ -333,36 +333,36 @@ Public Class Form22
                     xs = xs + su75.Length * 16
                     gg = gg + su75.Length
 
-                ElseIf Left(st, 1) = "Æ" Then
+                ElseIf Strings.Left(st, 1) = "Æ" Then
 
                     g.DrawString("+", fonttype1, Brushes.Black, xx + xs + 3, yy - 2)
 
                     g.DrawString("-", fonttype1, Brushes.Black, xx + xs + 3, yy + 8)
                     xs = xs + 17
                     gg = gg + 1
-                ElseIf Left(st, 1) = "^" Then
+                ElseIf Strings.Left(st, 1) = "^" Then
 
                     g.DrawString("2", fonttype2, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ò" Then
+                ElseIf Strings.Left(st, 1) = "Ò" Then
                     g.DrawString("2", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ó" Then
+                ElseIf Strings.Left(st, 1) = "Ó" Then
                     g.DrawString("3", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "#" Then
+                ElseIf Strings.Left(st, 1) = "#" Then
                     ' "#numerator/denominator#" token. It needs a "/" and then a closing "#",
                     ' otherwise Left throws on the -1 index. The long space padding covers both
                     ' removals under the fixed loop count.
                     st = st.Remove(0, 1) + "  "
                     lx = st.IndexOf("/")
-                    s11 = Left(st, lx)
+                    s11 = Strings.Left(st, lx)
                     st = st.Remove(0, lx + 1) + "                   　  "
                     lx = st.IndexOf("#")
-                    s12 = Left(st, lx)
+                    s12 = Strings.Left(st, lx)
                     st = st.Remove(0, lx) + "                    　 "
                     xs = xs + 2
                     ' A zero numerator is drawn as a plain "0" with no bar, and a denominator of
@@ -542,17 +542,17 @@ Public Class Form22
 ' Both early cases land here, so the wrap check below still runs after a fraction.
 jump:
                 Else
-                    g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + xs, yy)
+                    g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + xs, yy)
                     ' A character is treated as half-width when its Shift_JIS byte count equals
                     ' its length. Half-width characters advance 14 px and 1 unit; wider characters
                     ' advance 28 px and 2 units.
-                    If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                    If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                         xs = xs + 14
                         gg = gg + 1
                     Else
                         ' "°" takes two Shift_JIS bytes but only gets a 12 px advance. It still
                         ' counts 2 units towards wrapping.
-                        If Left(st, 1) = "°" Then
+                        If Strings.Left(st, 1) = "°" Then
                             xs = xs + 12
                         Else
                             xs = xs + 28
@@ -619,19 +619,19 @@ jump:
         gg = 0
         For i As Integer = 1 To st.Length
 
-            If Left(st, 1) >= "a" And Left(st, i) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + xs, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + xs, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     xs = xs + 22
                 Else
                     xs = xs + 15
                 End If
                 gg = gg + 1
             Else
-                If Left(st, 1) = "$" Then
+                If Strings.Left(st, 1) = "$" Then
                     st = st.Remove(0, 1) + "   "
                     lx = st.IndexOf("$")
-                    su75 = Left(st, lx)
+                    su75 = Strings.Left(st, lx)
                     null = ""
                     For n As Integer = 1 To su75.Length + 2
                         null = null + " "
@@ -640,23 +640,23 @@ jump:
                     g.DrawString(su75, fnti, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + su75.Length * 32
                     gg = gg + su75.Length
-                ElseIf Left(st, 1) = "Ò" Then
+                ElseIf Strings.Left(st, 1) = "Ò" Then
                     g.DrawString("2", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ó" Then
+                ElseIf Strings.Left(st, 1) = "Ó" Then
                     g.DrawString("3", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "~" Then
+                ElseIf Strings.Left(st, 1) = "~" Then
                     g3.DrawString("3", fonttype2, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "¡" Then
+                ElseIf Strings.Left(st, 1) = "¡" Then
                     g3.DrawString("4", fonttype2, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Í" Then
+                ElseIf Strings.Left(st, 1) = "Í" Then
 
                     g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
 
@@ -664,7 +664,7 @@ jump:
                     g3.DrawImage(img4, xx + xs + 5, yy - 12, 50, 200)
                     xs = xs + 11
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ì" Then
+                ElseIf Strings.Left(st, 1) = "Ì" Then
 
                     g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
 
@@ -672,7 +672,7 @@ jump:
                     g3.DrawImage(img4, xx + xs + 3, yy - 12, 50, 200)
                     xs = xs + 14 - 5 + 3
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ú" Then
+                ElseIf Strings.Left(st, 1) = "Ú" Then
 
                     g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
 
@@ -680,7 +680,7 @@ jump:
                     g3.DrawImage(img4, xx + xs + 5, yy - 12, 50, 200)
                     xs = xs + 11
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ù" Then
+                ElseIf Strings.Left(st, 1) = "Ù" Then
 
                     g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
 
@@ -688,10 +688,10 @@ jump:
                     g3.DrawImage(img4, xx + xs + 3, yy - 12, 50, 200)
                     xs = xs + 14 - 5 + 3
                     gg = gg + 1
-                ElseIf Left(st, 1) = "&" Then
+                ElseIf Strings.Left(st, 1) = "&" Then
                     st = st.Remove(0, 1) + "   "
                     lx = st.IndexOf("&")
-                    su75 = Left(st, lx)
+                    su75 = Strings.Left(st, lx)
                     null = ""
                     For n As Integer = 1 To su75.Length + 2
                         null = null + " "
@@ -703,28 +703,28 @@ jump:
 
                     s12 = su75
                     For i2 = 1 To su75.Length
-                        If Left(s12, 1) >= "a" And Left(s12, i) < "{" Then
-                            g3.DrawString(Left(s12, 1), fntcc, Brushes.Black, xx + xs, yy - 6 + 3)
+                        If Strings.Left(s12, 1) >= "a" And Strings.Left(s12, i) < "{" Then
+                            g3.DrawString(Strings.Left(s12, 1), fntcc, Brushes.Black, xx + xs, yy - 6 + 3)
 
-                            If Left(s12, 1) = "m" Or Left(st, 1) = "w" Then
+                            If Strings.Left(s12, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                                 xs = xs + 18
                             Else
                                 xs = xs + 18
                             End If
                             gg = gg + 1
-                        ElseIf Left(s12, 1) = "^" Then
+                        ElseIf Strings.Left(s12, 1) = "^" Then
 
                             g3.DrawString("2", fntt, Brushes.Black, xx + xs, yy)
                             xs = xs + 10
                             gg = gg + 1
 
-                        ElseIf Left(s12, 1) >= "'" And Left(s12, 1) < ":" Then
-                            g3.DrawString(Left(s12, 1), fnt, Brushes.Black, xx + xs, yy - 6 + 7)
+                        ElseIf Strings.Left(s12, 1) >= "'" And Strings.Left(s12, 1) < ":" Then
+                            g3.DrawString(Strings.Left(s12, 1), fnt, Brushes.Black, xx + xs, yy - 6 + 7)
                             xs = xs + 15
                             gg = gg + 1
                         Else
 
-                            g3.DrawString(Left(s12, 1), fnt, Brushes.Black, xx + xs, yy - 6 + 7)
+                            g3.DrawString(Strings.Left(s12, 1), fnt, Brushes.Black, xx + xs, yy - 6 + 7)
                             xs = xs + 23
                             gg = gg + 1
                         End If
@@ -732,10 +732,10 @@ jump:
                         s12 = s12.Remove(0, 1)
                     Next
                     g3.DrawLine(pen1b, xx + xs - su75.Length * 16 + 10, yy + 1, xx + xs + 5, yy + 1)
-                ElseIf Left(st, 1) = "@" Then
+                ElseIf Strings.Left(st, 1) = "@" Then
                     st = st.Remove(0, 1) + "   "
                     lx = st.IndexOf("@")
-                    su75 = Left(st, lx)
+                    su75 = Strings.Left(st, lx)
                     null = ""
                     For n As Integer = 1 To su75.Length + 2
                         null = null + " "
@@ -744,10 +744,10 @@ jump:
                     g3.DrawString(su75, fonttype1, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + su75.Length * 16
                     gg = gg + su75.Length
-                ElseIf Left(st, 1) = "¢" Then
+                ElseIf Strings.Left(st, 1) = "¢" Then
                     st = st.Remove(0, 1) + "   "
                     lx = st.IndexOf("¢")
-                    su75 = Left(st, lx)
+                    su75 = Strings.Left(st, lx)
                     null = ""
                     For n As Integer = 1 To su75.Length + 2
                         null = null + " "
@@ -762,34 +762,34 @@ jump:
                     xs = xs + su75.Length * 16
                     gg = gg + su75.Length
 
-                ElseIf Left(st, 1) = "Æ" Then
+                ElseIf Strings.Left(st, 1) = "Æ" Then
 
                     g3.DrawString("+", fonttype1, Brushes.Black, xx + xs + 3, yy - 2)
 
                     g3.DrawString("-", fonttype1, Brushes.Black, xx + xs + 3, yy + 8)
                     xs = xs + 17
                     gg = gg + 1
-                ElseIf Left(st, 1) = "^" Then
+                ElseIf Strings.Left(st, 1) = "^" Then
 
                     g3.DrawString("2", fonttype2, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ò" Then
+                ElseIf Strings.Left(st, 1) = "Ò" Then
                     g3.DrawString("2", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
                     xs = xs + 12
                     gg = gg + 1
-                ElseIf Left(st, 1) = "Ó" Then
+                ElseIf Strings.Left(st, 1) = "Ó" Then
                     g3.DrawString("3", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
                     xs = xs + 12
                     gg = gg + 1
 
-                ElseIf Left(st, 1) = "#" Then
+                ElseIf Strings.Left(st, 1) = "#" Then
                     st = st.Remove(0, 1) + "  "
                     lx = st.IndexOf("/")
-                    s11 = Left(st, lx)
+                    s11 = Strings.Left(st, lx)
                     st = st.Remove(0, lx + 1) + "                   　  "
                     lx = st.IndexOf("#")
-                    s12 = Left(st, lx)
+                    s12 = Strings.Left(st, lx)
                     st = st.Remove(0, lx) + "                    　 "
                     xs = xs + 2
                     If s11 = "0" Then
@@ -918,12 +918,12 @@ jump:
 jump:
 
                 Else
-                    g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + xs, yy)
-                    If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                    g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + xs, yy)
+                    If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                         xs = xs + 14
                         gg = gg + 1
                     Else
-                        If Left(st, 1) = "°" Then
+                        If Strings.Left(st, 1) = "°" Then
                             xs = xs + 12
                         Else
                             xs = xs + 28

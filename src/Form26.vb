@@ -192,25 +192,25 @@ Public Class Form26
 
             ' Þ and Ý draw nothing and take no width; they only switch hutokuji, which lowers
             ' plain denominator characters 4 px.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 hutokuji = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Strings.Left(st, 1) = "Ý" Then
                 hutokuji = False
 
-            ElseIf Left(st, 1) >= "a" And Left(st, i) < "{" Then
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + iaa, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            ElseIf Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
+                g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + iaa, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     iaa = iaa + 22
                 Else
                     iaa = iaa + 15
                 End If
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "$" Then
+            ElseIf Strings.Left(st, 1) = "$" Then
                 st = st.Remove(0, 1) + "   "
                 ' The closing $ must be present. Without it IndexOf returns -1 and Left raises an
                 ' ArgumentException; the same holds for & @ ¢ and #.
                 su_find = st.IndexOf("$")
-                s1_mem = Left(st, su_find)
+                s1_mem = Strings.Left(st, su_find)
                 s2_mem = ""
                 For ii = 1 To s1_mem.Length + 2
                     s2_mem = s2_mem + " "
@@ -220,23 +220,23 @@ Public Class Form26
                 ' The italic run advances 32 px and one unit per character.
                 iaa = iaa + s1_mem.Length * 32
                 ibn = ibn + s1_mem.Length
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + iaa + 3, yy)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g.DrawString("4", fonttype2, Brushes.Black, xx + iaa + 3, yy)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Strings.Left(st, 1) = "Í" Then
                 ' The glyph is drawn at the top of the 50x100 img2, which is then drawn into
                 ' 50x200, doubling its height.
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
@@ -244,28 +244,28 @@ Public Class Form26
                 g.DrawImage(img2, xx + iaa + 5, yy - 12, 50, 200)
                 iaa = iaa + 11
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Strings.Left(st, 1) = "Ì" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 g2.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img2, xx + iaa + 3, yy - 12, 50, 200)
                 iaa = iaa + 14 - 5 + 3
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Strings.Left(st, 1) = "Ú" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 g2.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(img2, xx + iaa + 5, yy - 12, 50, 200)
                 iaa = iaa + 11
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Strings.Left(st, 1) = "Ù" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 g2.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img2, xx + iaa + 3, yy - 12, 50, 200)
                 iaa = iaa + 14 - 5 + 3
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Strings.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1) + "   "
                 su_find = st.IndexOf("&")
-                s1_mem = Left(st, su_find)
+                s1_mem = Strings.Left(st, su_find)
                 s2_mem = ""
                 For ii = 1 To s1_mem.Length + 2
                     s2_mem = s2_mem + " "
@@ -278,24 +278,24 @@ Public Class Form26
                 ibn = ibn + 1
                 s2 = s1_mem
                 For i2 = 1 To s1_mem.Length
-                    If Left(s2, 1) >= "a" And Left(s2, i) < "{" Then
-                        g.DrawString(Left(s2, 1), fonttype3, Brushes.Black, xx + iaa, yy - 6 + 3)
-                        If Left(s2, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(s2, 1) >= "a" And Strings.Left(s2, i) < "{" Then
+                        g.DrawString(Strings.Left(s2, 1), fonttype3, Brushes.Black, xx + iaa, yy - 6 + 3)
+                        If Strings.Left(s2, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             iaa = iaa + 18
                         Else
                             iaa = iaa + 18
                         End If
                         ibn = ibn + 1
-                    ElseIf Left(s2, 1) = "^" Then
+                    ElseIf Strings.Left(s2, 1) = "^" Then
                         g.DrawString("2", fntt, Brushes.Black, xx + iaa, yy)
                         iaa = iaa + 10
                         ibn = ibn + 1
-                    ElseIf Left(s2, 1) >= "'" And Left(s2, 1) < ":" Then
-                        g.DrawString(Left(s2, 1), fonttype1, Brushes.Black, xx + iaa, yy - 6 + 7)
+                    ElseIf Strings.Left(s2, 1) >= "'" And Strings.Left(s2, 1) < ":" Then
+                        g.DrawString(Strings.Left(s2, 1), fonttype1, Brushes.Black, xx + iaa, yy - 6 + 7)
                         iaa = iaa + 15
                         ibn = ibn + 1
                     Else
-                        g.DrawString(Left(s2, 1), fonttype1, Brushes.Black, xx + iaa, yy - 6 + 7)
+                        g.DrawString(Strings.Left(s2, 1), fonttype1, Brushes.Black, xx + iaa, yy - 6 + 7)
                         iaa = iaa + 23
                         ibn = ibn + 1
                     End If
@@ -306,10 +306,10 @@ Public Class Form26
                 ' "12" the content advances 30 px, and the line covers the last 22 px plus 5 px
                 ' beyond.
                 g.DrawLine(pen1b, xx + iaa - s1_mem.Length * 16 + 10, yy + 1, xx + iaa + 5, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Strings.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) + "   "
                 su_find = st.IndexOf("@")
-                s1_mem = Left(st, su_find)
+                s1_mem = Strings.Left(st, su_find)
                 s2_mem = ""
                 For ii = 1 To s1_mem.Length + 2
                     s2_mem = s2_mem + " "
@@ -318,10 +318,10 @@ Public Class Form26
                 g.DrawString(s1_mem, fonttype1, Brushes.Black, xx + iaa + 3, yy)
                 iaa = iaa + s1_mem.Length * 16
                 ibn = ibn + s1_mem.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Strings.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) + "   "
                 su_find = st.IndexOf("¢")
-                s1_mem = Left(st, su_find)
+                s1_mem = Strings.Left(st, su_find)
                 s2_mem = ""
                 For ii = 1 To s1_mem.Length + 2
                     s2_mem = s2_mem + " "
@@ -337,33 +337,33 @@ Public Class Form26
                 End If
                 iaa = iaa + s1_mem.Length * 16
                 ibn = ibn + s1_mem.Length
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Strings.Left(st, 1) = "Æ" Then
                 ' Plus is drawn 10 px above a minus to form ±.
                 g.DrawString("+", fonttype1, Brushes.Black, xx + iaa + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + iaa + 3, yy + 8)
                 iaa = iaa + 17
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Strings.Left(st, 1) = "^" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + iaa + 3, yy)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Strings.Left(st, 1) = "#" Then
                 ' Fraction markup is #numerator/denominator#. s1 is the text before "/", s2 the
                 ' text up to the closing "#", which is left at the front of st.
                 st = st.Remove(0, 1) + "  "
                 su_find = st.IndexOf("/")
-                s1 = Left(st, su_find)
+                s1 = Strings.Left(st, su_find)
                 st = st.Remove(0, su_find + 1) + "                   　  "
                 su_find = st.IndexOf("#")
-                s2 = Left(st, su_find)
+                s2 = Strings.Left(st, su_find)
                 st = st.Remove(0, su_find) + "                    　 "
 
                 iaa = iaa + 2
@@ -546,15 +546,15 @@ Public Class Form26
                 End If
 
             Else
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + iaa, yy)
+                g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + iaa, yy)
                 ' LenB separates half-width characters (1 Shift_JIS byte, 14 px, 1 unit) from
                 ' full-width ones (2 bytes, 28 px, 2 units). "°" is 2 bytes but advances only 12
                 ' px.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     iaa = iaa + 14
                     ibn = ibn + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         iaa = iaa + 12
                     Else
                         iaa = iaa + 28
@@ -607,18 +607,18 @@ Public Class Form26
         Dim fracXX1 As Integer
 
         For i = 1 To st.Length
-            If Left(st, 1) >= "a" And Left(st, i) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + iaa, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + iaa, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     iaa = iaa + 22
                 Else
                     iaa = iaa + 15
                 End If
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "$" Then
+            ElseIf Strings.Left(st, 1) = "$" Then
                 st = st.Remove(0, 1) + "   "
                 su_find = st.IndexOf("$")
-                s1_mem = Left(st, su_find)
+                s1_mem = Strings.Left(st, su_find)
                 s2_mem = ""
                 For ii = 1 To s1_mem.Length + 2
                     s2_mem = s2_mem + " "
@@ -627,50 +627,50 @@ Public Class Form26
                 g.DrawString(s1_mem, fnti, Brushes.Black, xx + iaa + 3, yy)
                 iaa = iaa + s1_mem.Length * 32
                 ibn = ibn + s1_mem.Length
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + iaa + 3, yy)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g3.DrawString("4", fonttype2, Brushes.Black, xx + iaa + 3, yy)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Strings.Left(st, 1) = "Í" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img2, xx + iaa + 5, yy - 12, 50, 200)
                 iaa = iaa + 11
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Strings.Left(st, 1) = "Ì" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img2, xx + iaa + 3, yy - 12, 50, 200)
                 iaa = iaa + 14 - 5 + 3
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Strings.Left(st, 1) = "Ú" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img2, xx + iaa + 5, yy - 12, 50, 200)
                 iaa = iaa + 11
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Strings.Left(st, 1) = "Ù" Then
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g2.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img2, xx + iaa + 3, yy - 12, 50, 200)
                 iaa = iaa + 14 - 5 + 3
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Strings.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1) + "   "
                 su_find = st.IndexOf("&")
-                s1_mem = Left(st, su_find)
+                s1_mem = Strings.Left(st, su_find)
                 s2_mem = ""
                 For ii = 1 To s1_mem.Length + 2
                     s2_mem = s2_mem + " "
@@ -681,24 +681,24 @@ Public Class Form26
                 ibn = ibn + 1
                 s2 = s1_mem
                 For i2 = 1 To s1_mem.Length
-                    If Left(s2, 1) >= "a" And Left(s2, i) < "{" Then
-                        g3.DrawString(Left(s2, 1), fntcc, Brushes.Black, xx + iaa, yy - 6 + 3)
-                        If Left(s2, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(s2, 1) >= "a" And Strings.Left(s2, i) < "{" Then
+                        g3.DrawString(Strings.Left(s2, 1), fntcc, Brushes.Black, xx + iaa, yy - 6 + 3)
+                        If Strings.Left(s2, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             iaa = iaa + 18
                         Else
                             iaa = iaa + 18
                         End If
                         ibn = ibn + 1
-                    ElseIf Left(s2, 1) = "^" Then
+                    ElseIf Strings.Left(s2, 1) = "^" Then
                         g3.DrawString("2", fntt, Brushes.Black, xx + iaa, yy)
                         iaa = iaa + 10
                         ibn = ibn + 1
-                    ElseIf Left(s2, 1) >= "'" And Left(s2, 1) < ":" Then
-                        g3.DrawString(Left(s2, 1), fnt, Brushes.Black, xx + iaa, yy - 6 + 7)
+                    ElseIf Strings.Left(s2, 1) >= "'" And Strings.Left(s2, 1) < ":" Then
+                        g3.DrawString(Strings.Left(s2, 1), fnt, Brushes.Black, xx + iaa, yy - 6 + 7)
                         iaa = iaa + 15
                         ibn = ibn + 1
                     Else
-                        g3.DrawString(Left(s2, 1), fnt, Brushes.Black, xx + iaa, yy - 6 + 7)
+                        g3.DrawString(Strings.Left(s2, 1), fnt, Brushes.Black, xx + iaa, yy - 6 + 7)
                         iaa = iaa + 23
                         ibn = ibn + 1
                     End If
@@ -706,10 +706,10 @@ Public Class Form26
 
                 Next
                 g3.DrawLine(pen1b, xx + iaa - s1_mem.Length * 16 + 10, yy + 1, xx + iaa + 5, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Strings.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) + "   "
                 su_find = st.IndexOf("@")
-                s1_mem = Left(st, su_find)
+                s1_mem = Strings.Left(st, su_find)
                 s2_mem = ""
                 For ii = 1 To s1_mem.Length + 2
                     s2_mem = s2_mem + " "
@@ -718,10 +718,10 @@ Public Class Form26
                 g3.DrawString(s1_mem, fonttype1, Brushes.Black, xx + iaa + 3, yy)
                 iaa = iaa + s1_mem.Length * 16
                 ibn = ibn + s1_mem.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Strings.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) + "   "
                 su_find = st.IndexOf("¢")
-                s1_mem = Left(st, su_find)
+                s1_mem = Strings.Left(st, su_find)
                 s2_mem = ""
                 For ii = 1 To s1_mem.Length + 2
                     s2_mem = s2_mem + " "
@@ -735,30 +735,30 @@ Public Class Form26
                 End If
                 iaa = iaa + s1_mem.Length * 16
                 ibn = ibn + s1_mem.Length
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Strings.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + iaa + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + iaa + 3, yy + 8)
                 iaa = iaa + 17
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Strings.Left(st, 1) = "^" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + iaa + 3, yy)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
                 iaa = iaa + 12
                 ibn = ibn + 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Strings.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1) + "  "
                 su_find = st.IndexOf("/")
-                s1 = Left(st, su_find)
+                s1 = Strings.Left(st, su_find)
                 st = st.Remove(0, su_find + 1) + "                   　  "
                 su_find = st.IndexOf("#")
-                s2 = Left(st, su_find)
+                s2 = Strings.Left(st, su_find)
                 st = st.Remove(0, su_find) + "                    　 "
 
                 iaa = iaa + 2
@@ -885,12 +885,12 @@ Public Class Form26
                     End If
                 End If
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + iaa, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + iaa, yy)
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     iaa = iaa + 14
                     ibn = ibn + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         iaa = iaa + 12
                     Else
                         iaa = iaa + 28

@@ -200,25 +200,25 @@ Public Class Form27
             ' This marker sets mb and the next one clears it. mb lowers denominator characters by
             ' 4 px. Nothing else in this routine resets it, so once set it applies to every later
             ' fraction in the same call.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 mb = True
             Else
 
-                If Left(st, 1) = "Ý" Then
+                If Strings.Left(st, 1) = "Ý" Then
                     mb = False
                 Else
                     ' Lowercase letters use the italic Latin font fonttype3. m and w get 22 px and
                     ' other letters 15 px. Each counts one unit of b.
-                    If Left(st, 1) >= "a" And Left(st, i) < "{" Then
-                        g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + a, yy - 6 + 2)
-                        If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
+                        g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + a, yy - 6 + 2)
+                        If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             a = a + 22
                         Else
                             a = a + 15
                         End If
                         b = b + 1
                     Else
-                        If Left(st, 1) = "$" Then
+                        If Strings.Left(st, 1) = "$" Then
                             ' "$text$" segment. The leading marker is dropped and three spaces are
                             ' appended. The text up to the closing "$" is then cut out and
                             ' Length+2 spaces are appended in its place. The closing "$" stays
@@ -227,7 +227,7 @@ Public Class Form27
                             ' closing "$", IndexOf returns -1 and Left throws.
                             st = st.Remove(0, 1) & "   "
                             e = st.IndexOf("$")
-                            s1 = Left(st, e)
+                            s1 = Strings.Left(st, e)
                             s2 = ""
                             For j = 1 To (s1.Length + 2)
                                 s2 = s2 & " "
@@ -240,27 +240,27 @@ Public Class Form27
                             a = a + s1.Length * 32
                             b = b + s1.Length
                         Else
-                            If Left(st, 1) = "Ò" Then
+                            If Strings.Left(st, 1) = "Ò" Then
                                 g.DrawString("2", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
                                 a = a + 12
                                 b = b + 1
                             Else
-                                If Left(st, 1) = "Ó" Then
+                                If Strings.Left(st, 1) = "Ó" Then
                                     g.DrawString("3", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
                                     a = a + 12
                                     b = b + 1
                                 Else
-                                    If Left(st, 1) = "~" Then
+                                    If Strings.Left(st, 1) = "~" Then
                                         g.DrawString("3", fonttype2, Brushes.Black, xx + a + 3, yy)
                                         a = a + 12
                                         b = b + 1
                                     Else
-                                        If Left(st, 1) = "¡" Then
+                                        If Strings.Left(st, 1) = "¡" Then
                                             g.DrawString("4", fonttype2, Brushes.Black, xx + a + 3, yy)
                                             a = a + 12
                                             b = b + 1
                                         Else
-                                            If Left(st, 1) = "Í" Then
+                                            If Strings.Left(st, 1) = "Í" Then
                                                 ' Bracket glyphs are drawn into the small scratch
                                                 ' bitmap and stretched from 100 to 200 px high. That
                                                 ' makes them tall enough to enclose a stacked
@@ -275,7 +275,7 @@ Public Class Form27
                                                 a = a + 11
                                                 b = b + 1
                                             Else
-                                                If Left(st, 1) = "Ì" Then
+                                                If Strings.Left(st, 1) = "Ì" Then
                                                     kg.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                     kg.DrawString(")", fonttype1, Brushes.Black, 19 - 23, 0)
                                                     g.DrawImage(kakuimg, xx + a + 3, yy - 12, 50, 200)
@@ -284,24 +284,24 @@ Public Class Form27
                                                     a = a + 14 - 5 + 3
                                                     b = b + 1
                                                 Else
-                                                    If Left(st, 1) = "Ú" Then
+                                                    If Strings.Left(st, 1) = "Ú" Then
                                                         kg.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                         kg.DrawString("{", fonttype1, Brushes.Black, 16 - 23, 0)
                                                         g.DrawImage(kakuimg, xx + a + 5, yy - 12, 50, 200)
                                                         a = a + 11
                                                         b = b + 1
                                                     Else
-                                                        If Left(st, 1) = "Ù" Then
+                                                        If Strings.Left(st, 1) = "Ù" Then
                                                             kg.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                             kg.DrawString("}", fonttype1, Brushes.Black, 19 - 23, 0)
                                                             g.DrawImage(kakuimg, xx + a + 3, yy - 12, 50, 200)
                                                             a = a + 14 - 5 + 3
                                                             b = b + 1
                                                         Else
-                                                            If Left(st, 1) = "&" Then
+                                                            If Strings.Left(st, 1) = "&" Then
                                                                 st = st.Remove(0, 1) & "   "
                                                                 e = st.IndexOf("&")
-                                                                s1 = Left(st, e)
+                                                                s1 = Strings.Left(st, e)
                                                                 s2 = ""
                                                                 For j = 1 To (s1.Length + 2)
                                                                     s2 = s2 & " "
@@ -319,18 +319,18 @@ Public Class Form27
                                                                 b = b + 1
                                                                 stp = s1
                                                                 For j = 1 To s1.Length
-                                                                    If Left(stp, 1) >= "a" And Left(stp, i) < "{" Then
-                                                                        g.DrawString(Left(stp, 1), fonttype3, Brushes.Black, xx + a, yy - 6 + 3)
+                                                                    If Strings.Left(stp, 1) >= "a" And Strings.Left(stp, i) < "{" Then
+                                                                        g.DrawString(Strings.Left(stp, 1), fonttype3, Brushes.Black, xx + a, yy - 6 + 3)
                                                                         ' Both branches add 18, so every radicand letter
                                                                         ' takes the same step.
-                                                                        If Left(stp, 1) = "m" Or Left(st, 1) = "w" Then
+                                                                        If Strings.Left(stp, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                                                                             a = a + 18
                                                                         Else
                                                                             a = a + 18
                                                                         End If
                                                                         b = b + 1
                                                                     Else
-                                                                        If Left(stp, 1) = "^" Then
+                                                                        If Strings.Left(stp, 1) = "^" Then
                                                                             g.DrawString("2", fntt, Brushes.Black, xx + a, yy)
                                                                             a = a + 10
                                                                             b = b + 1
@@ -339,12 +339,12 @@ Public Class Form27
                                                                             ' This range, apostrophe through 9 in character
                                                                             ' order, covers the digits and ( ) * + , - . / and
                                                                             ' gives them the narrower 15 px step.
-                                                                            If Left(stp, 1) >= "'" And Left(stp, 1) < ":" Then
-                                                                                g.DrawString(Left(stp, 1), fonttype1, Brushes.Black, xx + a, yy - 6 + 7)
+                                                                            If Strings.Left(stp, 1) >= "'" And Strings.Left(stp, 1) < ":" Then
+                                                                                g.DrawString(Strings.Left(stp, 1), fonttype1, Brushes.Black, xx + a, yy - 6 + 7)
                                                                                 a = a + 15
                                                                                 b = b + 1
                                                                             Else
-                                                                                g.DrawString(Left(stp, 1), fonttype1, Brushes.Black, xx + a, yy - 6 + 7)
+                                                                                g.DrawString(Strings.Left(stp, 1), fonttype1, Brushes.Black, xx + a, yy - 6 + 7)
                                                                                 a = a + 23
                                                                                 b = b + 1
                                                                             End If
@@ -362,10 +362,10 @@ Public Class Form27
                                                             Else
                                                                 ' "@text@" writes the text as one string and
                                                                 ' advances a flat 16 px per character.
-                                                                If Left(st, 1) = "@" Then
+                                                                If Strings.Left(st, 1) = "@" Then
                                                                     st = st.Remove(0, 1) + "   "
                                                                     e = st.IndexOf("@")
-                                                                    s1 = Left(st, e)
+                                                                    s1 = Strings.Left(st, e)
                                                                     s2 = ""
                                                                     For j = 1 To (s1.Length + 2)
                                                                         s2 = s2 & " "
@@ -379,10 +379,10 @@ Public Class Form27
                                                                     ' arc is 24 px wide for two characters and 36 px
                                                                     ' otherwise. It sweeps 170 degrees from 185, passing
                                                                     ' over the top, so it opens downward.
-                                                                    If Left(st, 1) = "¢" Then
+                                                                    If Strings.Left(st, 1) = "¢" Then
                                                                         st = st.Remove(0, 1) + "   "
                                                                         e = st.IndexOf("¢")
-                                                                        s1 = Left(st, e)
+                                                                        s1 = Strings.Left(st, e)
                                                                         s2 = ""
                                                                         For j = 1 To (s1.Length + 2)
                                                                             s2 = s2 & " "
@@ -399,7 +399,7 @@ Public Class Form27
                                                                     Else
                                                                         ' A plus drawn 10 px above a minus forms a
                                                                         ' plus-minus sign.
-                                                                        If Left(st, 1) = "Æ" Then
+                                                                        If Strings.Left(st, 1) = "Æ" Then
                                                                             g.DrawString("+", fonttype1, Brushes.Black, xx + a + 3, yy - 2)
                                                                             g.DrawString("-", fonttype1, Brushes.Black, xx + a + 3, yy + 8)
                                                                             a = a + 17
@@ -410,17 +410,17 @@ Public Class Form27
                                                                             ' raised-2 and raised-3 markers draw theirs 12 px
                                                                             ' higher as exponents. The "~" and "¡" markers draw
                                                                             ' a small 3 and 4 level with the text.
-                                                                            If Left(st, 1) = "^" Then
+                                                                            If Strings.Left(st, 1) = "^" Then
                                                                                 g.DrawString("2", fonttype2, Brushes.Black, xx + a + 3, yy)
                                                                                 a = a + 12
                                                                                 b = b + 1
                                                                             Else
-                                                                                If Left(st, 1) = "Ò" Then
+                                                                                If Strings.Left(st, 1) = "Ò" Then
                                                                                     g.DrawString("2", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
                                                                                     a = a + 12
                                                                                     b = b + 1
                                                                                 Else
-                                                                                    If Left(st, 1) = "Ó" Then
+                                                                                    If Strings.Left(st, 1) = "Ó" Then
                                                                                         g.DrawString("3", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
                                                                                         a = a + 12
                                                                                         b = b + 1
@@ -434,13 +434,13 @@ Public Class Form27
                                                                                         ' segments. Both "/" and the closing "#" must be
                                                                                         ' present, or Left receives -1 and throws. Example:
                                                                                         ' "#1/2#" gives s1 = "1" and s2 = "2".
-                                                                                        If Left(st, 1) = "#" Then
+                                                                                        If Strings.Left(st, 1) = "#" Then
                                                                                             st = st.Remove(0, 1) & "  "
                                                                                             e = st.IndexOf("/")
-                                                                                            s1 = Left(st, e)
+                                                                                            s1 = Strings.Left(st, e)
                                                                                             st = st.Remove(0, e + 1) & "                   　  "
                                                                                             e = st.IndexOf("#")
-                                                                                            s2 = Left(st, e)
+                                                                                            s2 = Strings.Left(st, e)
                                                                                             st = st.Remove(0, e) & "                    　 "
                                                                                             a = a + 2
                                                                                             ' A numerator of "0" is drawn as a plain 0. A
@@ -648,13 +648,13 @@ Public Class Form27
                                                                                                 End If
                                                                                             End If
                                                                                         Else
-                                                                                            g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + a, yy)
+                                                                                            g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + a, yy)
                                                                                             ' The Shift_JIS byte count separates half-width from
                                                                                             ' full-width characters. One byte gives a 14 px step
                                                                                             ' and one unit of b. Two bytes give a 28 px step and
                                                                                             ' two units. Wrapping by b therefore treats a
                                                                                             ' full-width character as two half-width ones.
-                                                                                            If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                                            If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                                                                                                 a = a + 14
                                                                                                 b = b + 1
                                                                                             Else
@@ -662,7 +662,7 @@ Public Class Form27
                                                                                                 ' The degree sign takes two bytes in Shift_JIS but
                                                                                                 ' is narrow on the page. It advances only 12 px
                                                                                                 ' while still counting as two units.
-                                                                                                If Left(st, 1) = "°" Then
+                                                                                                If Strings.Left(st, 1) = "°" Then
                                                                                                     a = a + 12
                                                                                                 Else
                                                                                                     a = a + 28
@@ -727,19 +727,19 @@ Public Class Form27
         yy = 12 + yy
         a = 0 : b = 0
         For i = 1 To st.Length
-            If Left(st, 1) >= "a" And Left(st, i) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + a, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + a, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     a = a + 22
                 Else
                     a = a + 15
                 End If
                 b = b + 1
             Else
-                If Left(st, 1) = "$" Then
+                If Strings.Left(st, 1) = "$" Then
                     st = st.Remove(0, 1) & "   "
                     e = st.IndexOf("$")
-                    s1 = Left(st, e)
+                    s1 = Strings.Left(st, e)
                     s2 = ""
                     For j = 1 To (s1.Length + 2)
                         s2 = s2 & " "
@@ -749,58 +749,58 @@ Public Class Form27
                     a = a + s1.Length * 32
                     b = b + s1.Length
                 Else
-                    If Left(st, 1) = "Ò" Then
+                    If Strings.Left(st, 1) = "Ò" Then
                         g.DrawString("2", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
                         a = a + 12
                         b = b + 1
                     Else
-                        If Left(st, 1) = "Ó" Then
+                        If Strings.Left(st, 1) = "Ó" Then
                             g.DrawString("3", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
                             a = a + 12
                             b = b + 1
                         Else
-                            If Left(st, 1) = "~" Then
+                            If Strings.Left(st, 1) = "~" Then
                                 g3.DrawString("3", fonttype2, Brushes.Black, xx + a + 3, yy)
                                 a = a + 12
                                 b = b + 1
                             Else
-                                If Left(st, 1) = "¡" Then
+                                If Strings.Left(st, 1) = "¡" Then
                                     g3.DrawString("4", fonttype2, Brushes.Black, xx + a + 3, yy)
                                     a = a + 12
                                     b = b + 1
                                 Else
-                                    If Left(st, 1) = "Í" Then
+                                    If Strings.Left(st, 1) = "Í" Then
                                         kg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                         kg.DrawString("(", fonttype1, Brushes.Black, 16 - 23, 0)
                                         g3.DrawImage(kakuimg, xx + a + 5, yy - 12, 50, 200)
                                         a = a + 11
                                         b = b + 1
                                     Else
-                                        If Left(st, 1) = "Ì" Then
+                                        If Strings.Left(st, 1) = "Ì" Then
                                             kg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                             kg.DrawString(")", fonttype1, Brushes.Black, 19 - 23, 0)
                                             g3.DrawImage(kakuimg, xx + a + 3, yy - 12, 50, 200)
                                             a = a + 14 - 5 + 3
                                             b = b + 1
                                         Else
-                                            If Left(st, 1) = "Ú" Then
+                                            If Strings.Left(st, 1) = "Ú" Then
                                                 kg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                                 kg.DrawString("{", fonttype1, Brushes.Black, 16 - 23, 0)
                                                 g3.DrawImage(kakuimg, xx + a + 5, yy - 12, 50, 200)
                                                 a = a + 11
                                                 b = b + 1
                                             Else
-                                                If Left(st, 1) = "Ù" Then
+                                                If Strings.Left(st, 1) = "Ù" Then
                                                     kg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                                     kg.DrawString("}", fonttype1, Brushes.Black, 19 - 23, 0)
                                                     g3.DrawImage(kakuimg, xx + a + 3, yy - 12, 50, 200)
                                                     a = a + 14 - 5 + 3
                                                     b = b + 1
                                                 Else
-                                                    If Left(st, 1) = "&" Then
+                                                    If Strings.Left(st, 1) = "&" Then
                                                         st = st.Remove(0, 1) & "   "
                                                         e = st.IndexOf("&")
-                                                        s1 = Left(st, e)
+                                                        s1 = Strings.Left(st, e)
                                                         s2 = ""
                                                         For j = 1 To (s1.Length + 2)
                                                             s2 = s2 & " "
@@ -811,26 +811,26 @@ Public Class Form27
                                                         b = b + 1
                                                         s = s1
                                                         For j = 1 To s1.Length
-                                                            If Left(s, 1) >= "a" And Left(s, i) < "{" Then
-                                                                g3.DrawString(Left(s, 1), fntcc, Brushes.Black, xx + a, yy - 6 + 3)
-                                                                If Left(s, 1) = "m" Or Left(st, 1) = "w" Then
+                                                            If Strings.Left(s, 1) >= "a" And Strings.Left(s, i) < "{" Then
+                                                                g3.DrawString(Strings.Left(s, 1), fntcc, Brushes.Black, xx + a, yy - 6 + 3)
+                                                                If Strings.Left(s, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                                                                     a = a + 18
                                                                 Else
                                                                     a = a + 18
                                                                 End If
                                                                 b = b + 1
                                                             Else
-                                                                If Left(s, 1) = "^" Then
+                                                                If Strings.Left(s, 1) = "^" Then
                                                                     g3.DrawString("2", fntt, Brushes.Black, xx + a, yy)
                                                                     a = a + 10
                                                                     b = b + 1
                                                                 Else
-                                                                    If Left(s, 1) >= "'" And Left(s, 1) < ":" Then
-                                                                        g3.DrawString(Left(s, 1), fnt, Brushes.Black, xx + a, yy - 6 + 7)
+                                                                    If Strings.Left(s, 1) >= "'" And Strings.Left(s, 1) < ":" Then
+                                                                        g3.DrawString(Strings.Left(s, 1), fnt, Brushes.Black, xx + a, yy - 6 + 7)
                                                                         a = a + 15
                                                                         b = b + 1
                                                                     Else
-                                                                        g3.DrawString(Left(s, 1), fnt, Brushes.Black, xx + a, yy - 6 + 7)
+                                                                        g3.DrawString(Strings.Left(s, 1), fnt, Brushes.Black, xx + a, yy - 6 + 7)
                                                                         a = a + 23
                                                                         b = b + 1
                                                                     End If
@@ -840,10 +840,10 @@ Public Class Form27
                                                         Next
                                                         g3.DrawLine(pen1b, xx + a - s1.Length * 16 + 10, yy + 1, xx + a + 5, yy + 1)
                                                     Else
-                                                        If Left(st, 1) = "@" Then
+                                                        If Strings.Left(st, 1) = "@" Then
                                                             st = st.Remove(0, 1) + "   "
                                                             e = st.IndexOf("@")
-                                                            s1 = Left(st, e)
+                                                            s1 = Strings.Left(st, e)
                                                             s2 = ""
                                                             For j = 1 To (s1.Length + 2)
                                                                 s2 = s2 & " "
@@ -853,10 +853,10 @@ Public Class Form27
                                                             a = a + s1.Length * 16
                                                             b = b + s1.Length
                                                         Else
-                                                            If Left(st, 1) = "¢" Then
+                                                            If Strings.Left(st, 1) = "¢" Then
                                                                 st = st.Remove(0, 1) + "   "
                                                                 e = st.IndexOf("¢")
-                                                                s1 = Left(st, e)
+                                                                s1 = Strings.Left(st, e)
                                                                 s2 = ""
                                                                 For j = 1 To (s1.Length + 2)
                                                                     s2 = s2 & " "
@@ -871,37 +871,37 @@ Public Class Form27
                                                                 a = a + s1.Length * 16
                                                                 b = b + s1.Length
                                                             Else
-                                                                If Left(st, 1) = "Æ" Then
+                                                                If Strings.Left(st, 1) = "Æ" Then
                                                                     g3.DrawString("+", fonttype1, Brushes.Black, xx + a + 3, yy - 2)
                                                                     g3.DrawString("-", fonttype1, Brushes.Black, xx + a + 3, yy + 8)
                                                                     a = a + 17
                                                                     b = b + 1
                                                                 Else
 
-                                                                    If Left(st, 1) = "^" Then
+                                                                    If Strings.Left(st, 1) = "^" Then
                                                                         g3.DrawString("2", fonttype2, Brushes.Black, xx + a + 3, yy)
                                                                         a = a + 12
                                                                         b = b + 1
                                                                     Else
-                                                                        If Left(st, 1) = "Ò" Then
+                                                                        If Strings.Left(st, 1) = "Ò" Then
                                                                             g3.DrawString("2", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
                                                                             a = a + 12
                                                                             b = b + 1
                                                                         Else
-                                                                            If Left(st, 1) = "Ó" Then
+                                                                            If Strings.Left(st, 1) = "Ó" Then
                                                                                 g3.DrawString("3", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
                                                                                 a = a + 12
                                                                                 b = b + 1
                                                                             Else
 
 
-                                                                                If Left(st, 1) = "#" Then
+                                                                                If Strings.Left(st, 1) = "#" Then
                                                                                     st = st.Remove(0, 1) & "  "
                                                                                     e = st.IndexOf("/")
-                                                                                    s1 = Left(st, e)
+                                                                                    s1 = Strings.Left(st, e)
                                                                                     st = st.Remove(0, e + 1) & "                   　  "
                                                                                     e = st.IndexOf("#")
-                                                                                    s2 = Left(st, e)
+                                                                                    s2 = Strings.Left(st, e)
                                                                                     st = st.Remove(0, e) & "                    　 "
                                                                                     a = a + 2
                                                                                     If s1 = "0" Then
@@ -1024,13 +1024,13 @@ Public Class Form27
                                                                                         End If
                                                                                     End If
                                                                                 Else
-                                                                                    g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + a, yy)
-                                                                                    If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                                    g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + a, yy)
+                                                                                    If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                                                                                         a = a + 14
                                                                                         b = b + 1
                                                                                     Else
 
-                                                                                        If Left(st, 1) = "°" Then
+                                                                                        If Strings.Left(st, 1) = "°" Then
                                                                                             a = a + 12
                                                                                         Else
                                                                                             a = a + 28

@@ -178,27 +178,27 @@ Public Class Form33
         For i = 1 To st.Length
             ' Þ and Ý draw nothing. They only switch the under flag, which lowers denominator
             ' characters by 4 px in the fraction branches. The flag stays set until a Ý appears.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 under = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Strings.Left(st, 1) = "Ý" Then
                 under = False
-            ElseIf Left(st, 1) >= "a" And Left(st, i) < "{" Then
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            ElseIf Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
+                g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     x += 22
                 Else
                     x += 15
                 End If
                 xx1 += 1
 
-            ElseIf Left(st, 1) = "$" Then '解
+            ElseIf Strings.Left(st, 1) = "$" Then '解
                 ' Paired marker pattern, shared by $, &, @ and ¢: drop the opening marker, take
                 ' the text up to the closing marker as lnto1, then leave the closing marker at the
                 ' front so the removal at the end of the pass takes it. Without a closing marker,
                 ' IndexOf returns -1 and Left throws.
                 st = st.Remove(0, 1) + "   "
                 eno = st.IndexOf("$")
-                lnto1 = Left(st, eno)
+                lnto1 = Strings.Left(st, eno)
                 lnto2 = ""
                 For j = 1 To lnto1.Length + 2
                     lnto2 = lnto2 + " "
@@ -212,25 +212,25 @@ Public Class Form33
                 ' whatever the glyph widths.
                 x += lnto1.Length * 32
                 xx1 += lnto1.Length
-            ElseIf Left(st, 1) = "Ò" Then ''指数2
+            ElseIf Strings.Left(st, 1) = "Ò" Then ''指数2
                 ' Ò and Ó draw a small 2 or 3 raised by 12 px. The ~ and ¡ markers draw 3 and 4 on
                 ' the text line instead.
                 g.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ó" Then '''指数3
+            ElseIf Strings.Left(st, 1) = "Ó" Then '''指数3
                 g.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g.DrawString("4", fonttype2, Brushes.Black, xx + x + 3, yy)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "Í" Then '弧左開始
+            ElseIf Strings.Left(st, 1) = "Í" Then '弧左開始
                 g4.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 g4.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 ' The glyph is drawn at the top of the 50x100 scratch bitmap and stretched to
@@ -238,29 +238,29 @@ Public Class Form33
                 g.DrawImage(img4, xx + x + 5, yy - 12, 50, 200)
                 x += 11
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ì" Then '弧右
+            ElseIf Strings.Left(st, 1) = "Ì" Then '弧右
                 g4.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 g4.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img4, xx + x + 3, yy - 12, 50, 200)
                 ' A closing bracket advances 12 px (14 - 5 + 3), one more than an opening one.
                 x += 14 - 5 + 3
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ú" Then '縦左開始
+            ElseIf Strings.Left(st, 1) = "Ú" Then '縦左開始
                 g4.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 g4.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(img4, xx + x + 5, yy - 12, 50, 200)
                 x += 11
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ù" Then '縦右
+            ElseIf Strings.Left(st, 1) = "Ù" Then '縦右
                 g4.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 g4.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(img4, xx + x + 3, yy - 12, 50, 200)
                 x += 14 - 5 + 3
                 xx1 += 1
-            ElseIf Left(st, 1) = "&" Then   '囲み根号
+            ElseIf Strings.Left(st, 1) = "&" Then   '囲み根号
                 st = st.Remove(0, 1) + "   "
                 eno = st.IndexOf("&")
-                lnto1 = Left(st, eno)
+                lnto1 = Strings.Left(st, eno)
                 lnto2 = ""
                 For k = 1 To lnto1.Length + 2
                     lnto2 = lnto2 + " "
@@ -276,24 +276,24 @@ Public Class Form33
                 st22 = lnto1
 
                 For m = 1 To lnto1.Length
-                    If Left(st22, 1) >= "a" And Left(st22, i) < "{" Then
-                        g.DrawString(Left(st22, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 3)
-                        If Left(st22, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(st22, 1) >= "a" And Strings.Left(st22, i) < "{" Then
+                        g.DrawString(Strings.Left(st22, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 3)
+                        If Strings.Left(st22, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             x += 18
                         Else
                             x += 18
                         End If
                         xx1 += 1
-                    ElseIf Left(st22, 1) = "^" Then  '指数
+                    ElseIf Strings.Left(st22, 1) = "^" Then  '指数
                         g.DrawString("2", fntt, Brushes.Black, xx + x, yy)
                         x += 10
                         xx1 += 1
-                    ElseIf Left(st22, 1) >= "'" And Left(st22, 1) < ":" Then 'ルート
-                        g.DrawString(Left(st22, 1), fonttype1, Brushes.Black, xx + x, yy - 6 + 7)
+                    ElseIf Strings.Left(st22, 1) >= "'" And Strings.Left(st22, 1) < ":" Then 'ルート
+                        g.DrawString(Strings.Left(st22, 1), fonttype1, Brushes.Black, xx + x, yy - 6 + 7)
                         x += 15
                         xx1 += 1
                     Else
-                        g.DrawString(Left(st22, 1), fonttype1, Brushes.Black, xx + x, yy - 6 + 7)
+                        g.DrawString(Strings.Left(st22, 1), fonttype1, Brushes.Black, xx + x, yy - 6 + 7)
                         x += 23
                         xx1 += 1
                     End If
@@ -303,10 +303,10 @@ Public Class Form33
                 ' The overline starts 16 px per inner character back from the pen, plus 10. For
                 ' two inner digits it runs from 22 px before the pen to 5 px past it.
                 g.DrawLine(pen1b, xx + x - lnto1.Length * 16 + 10, yy + 1, xx + x + 5, yy + 1)
-            ElseIf Left(st, 1) = "@" Then '囲み
+            ElseIf Strings.Left(st, 1) = "@" Then '囲み
                 st = st.Remove(0, 1) + "   "
                 eno = st.IndexOf("@")
-                lnto1 = Left(st, eno)
+                lnto1 = Strings.Left(st, eno)
                 lnto2 = ""
                 For j = 1 To lnto1.Length + 2
                     lnto2 = lnto2 + " "
@@ -315,10 +315,10 @@ Public Class Form33
                 g.DrawString(lnto1, fonttype1, Brushes.Black, xx + x + 3, yy)
                 x += lnto1.Length * 16
                 xx1 += lnto1.Length
-            ElseIf Left(st, 1) = "¢" Then '$複数行
+            ElseIf Strings.Left(st, 1) = "¢" Then '$複数行
                 st = st.Remove(0, 1) + "   "
                 eno = st.IndexOf("¢")
-                lnto1 = Left(st, eno)
+                lnto1 = Strings.Left(st, eno)
                 lnto2 = ""
                 For j = 1 To lnto1.Length + 2
                     lnto2 = lnto2 + " "
@@ -336,36 +336,36 @@ Public Class Form33
                 End If
                 x += lnto1.Length * 16
                 xx1 += lnto1.Length
-            ElseIf Left(st, 1) = "Æ" Then '±
+            ElseIf Strings.Left(st, 1) = "Æ" Then '±
                 ' ± is built from a + with a - drawn 10 px lower.
                 g.DrawString("+", fonttype1, Brushes.Black, xx + x + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + x + 3, yy + 8)
                 x += 17
                 xx1 += 1
-            ElseIf Left(st, 1) = "^" Then '指数2
+            ElseIf Strings.Left(st, 1) = "^" Then '指数2
                 ' ^ puts a small 2 on the text line, unlike the raised 2 of Ò.
                 g.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ò" Then  '指数2
+            ElseIf Strings.Left(st, 1) = "Ò" Then  '指数2
                 g.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ó" Then '指数3
+            ElseIf Strings.Left(st, 1) = "Ó" Then '指数3
                 g.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x += 12
                 xx1 += 1
 
-            ElseIf Left(st, 1) = "#" Then  '分数
+            ElseIf Strings.Left(st, 1) = "#" Then  '分数
                 ' Fraction section "#numerator/denominator#": lnto1 is the text before "/" and
                 ' lnto2 the text up to the closing #. The appended spaces keep st long enough for
                 ' the remaining passes. A missing "/" or closing # makes Left throw.
                 st = st.Remove(0, 1) + "  "
                 eno = st.IndexOf("/")
-                lnto1 = Left(st, eno)
+                lnto1 = Strings.Left(st, eno)
                 st = st.Remove(0, eno + 1) + "                   　  "
                 eno = st.IndexOf("#")
-                lnto2 = Left(st, eno)
+                lnto2 = Strings.Left(st, eno)
                 st = st.Remove(0, eno) + "                    　 "
                 x += 2
                 ' A numerator of exactly "0" draws a plain 0 whatever the denominator. A
@@ -560,17 +560,17 @@ Public Class Form33
                     End If
                 End If
             Else
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + x, yy)
+                g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + x, yy)
                 ' LenB equals the length only for single-byte Shift_JIS characters. Those take 14
                 ' px and one column; wider ones take 28 px and two columns. The wrap check below
                 ' therefore counts half-width columns.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     x += 14
                     xx1 += 1
                 Else
                     ' ° counts two columns like other double-byte characters but advances only 12
                     ' px.
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         x += 12
                     Else
                         x += 28
@@ -596,7 +596,7 @@ Public Class Form33
                 yy = yy + sy
                 x = 0
             End If
-            ' Keeps Left(st, 1) pointing at the next unread character.
+            ' Keeps Strings.Left(st, 1) pointing at the next unread character.
             st = st.Remove(0, 1)
         Next
 
@@ -620,19 +620,19 @@ Public Class Form33
         xx1 = 0
 
         For i = 1 To st.Length
-            If Left(st, 1) >= "a" And Left(st, i) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + x, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     x += 22
                 Else
                     x += 15
                 End If
                 xx1 += 1
 
-            ElseIf Left(st, 1) = "$" Then
+            ElseIf Strings.Left(st, 1) = "$" Then
                 st = st.Remove(0, 1) + "   "
                 eno = st.IndexOf("$")
-                lnto1 = Left(st, eno)
+                lnto1 = Strings.Left(st, eno)
                 lnto2 = ""
                 For j = 1 To lnto1.Length + 2
                     lnto2 = lnto2 + " "
@@ -641,51 +641,51 @@ Public Class Form33
                 g.DrawString(lnto1, fnti, Brushes.Black, xx + x + 3, yy)
                 x += lnto1.Length * 32
                 xx1 += lnto1.Length
-            ElseIf Left(st, 1) = "Ò" Then '指数2
+            ElseIf Strings.Left(st, 1) = "Ò" Then '指数2
                 g.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x += 12
 
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g3.DrawString("4", fonttype2, Brushes.Black, xx + x + 3, yy)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "Í" Then '弧左開始
+            ElseIf Strings.Left(st, 1) = "Í" Then '弧左開始
                 g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g4.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img4, xx + x + 5, yy - 12, 50, 200)
                 x += 11
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ì" Then '弧右
+            ElseIf Strings.Left(st, 1) = "Ì" Then '弧右
                 g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g4.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img4, xx + x + 3, yy - 12, 50, 200)
                 x += 14 - 5 + 3
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ú" Then '縦左開始
+            ElseIf Strings.Left(st, 1) = "Ú" Then '縦左開始
                 g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g4.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(img4, xx + x + 5, yy - 12, 50, 200)
                 x += 11
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ù" Then '縦右
+            ElseIf Strings.Left(st, 1) = "Ù" Then '縦右
                 g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 g4.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(img4, xx + x + 3, yy - 12, 50, 200)
                 x += 14 - 5 + 3
                 xx1 += 1
-            ElseIf Left(st, 1) = "&" Then   '囲み根号
+            ElseIf Strings.Left(st, 1) = "&" Then   '囲み根号
                 st = st.Remove(0, 1) + "   "
                 eno = st.IndexOf("&")
-                lnto1 = Left(st, eno)
+                lnto1 = Strings.Left(st, eno)
                 lnto2 = ""
                 For k = 1 To lnto1.Length + 2
                     lnto2 = lnto2 + " "
@@ -698,24 +698,24 @@ Public Class Form33
                 st22 = lnto1
 
                 For m = 1 To lnto1.Length
-                    If Left(st22, 1) >= "a" And Left(st22, i) < "{" Then
-                        g3.DrawString(Left(st22, 1), fntcc, Brushes.Black, xx + x, yy - 6 + 3)
-                        If Left(st22, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(st22, 1) >= "a" And Strings.Left(st22, i) < "{" Then
+                        g3.DrawString(Strings.Left(st22, 1), fntcc, Brushes.Black, xx + x, yy - 6 + 3)
+                        If Strings.Left(st22, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             x += 18
                         Else
                             x += 18
                         End If
                         xx1 += 1
-                    ElseIf Left(st22, 1) = "^" Then  '指数
+                    ElseIf Strings.Left(st22, 1) = "^" Then  '指数
                         g3.DrawString("2", fntt, Brushes.Black, xx + x, yy)
                         x += 10
                         xx1 += 1
-                    ElseIf Left(st22, 1) >= "'" And Left(st22, 1) < ":" Then 'ルート
-                        g3.DrawString(Left(st22, 1), fnt, Brushes.Black, xx + x, yy - 6 + 7)
+                    ElseIf Strings.Left(st22, 1) >= "'" And Strings.Left(st22, 1) < ":" Then 'ルート
+                        g3.DrawString(Strings.Left(st22, 1), fnt, Brushes.Black, xx + x, yy - 6 + 7)
                         x += 15
                         xx1 += 1
                     Else
-                        g3.DrawString(Left(st22, 1), fnt, Brushes.Black, xx + x, yy - 6 + 7)
+                        g3.DrawString(Strings.Left(st22, 1), fnt, Brushes.Black, xx + x, yy - 6 + 7)
                         x += 23
                         xx1 += 1
                     End If
@@ -723,10 +723,10 @@ Public Class Form33
                 Next
 
                 g3.DrawLine(pen1b, xx + x - lnto1.Length * 16 + 10, yy + 1, xx + x + 5, yy + 1)
-            ElseIf Left(st, 1) = "@" Then '囲み
+            ElseIf Strings.Left(st, 1) = "@" Then '囲み
                 st = st.Remove(0, 1) + "   "
                 eno = st.IndexOf("@")
-                lnto1 = Left(st, eno)
+                lnto1 = Strings.Left(st, eno)
                 lnto2 = ""
                 For j = 1 To lnto1.Length + 2
                     lnto2 = lnto2 + " "
@@ -735,10 +735,10 @@ Public Class Form33
                 g3.DrawString(lnto1, fonttype1, Brushes.Black, xx + x + 3, yy)
                 x += lnto1.Length * 16
                 xx1 += lnto1.Length
-            ElseIf Left(st, 1) = "¢" Then '$複数行
+            ElseIf Strings.Left(st, 1) = "¢" Then '$複数行
                 st = st.Remove(0, 1) + "   "
                 eno = st.IndexOf("¢")
-                lnto1 = Left(st, eno)
+                lnto1 = Strings.Left(st, eno)
                 lnto2 = ""
                 For j = 1 To lnto1.Length + 2
                     lnto2 = lnto2 + " "
@@ -753,31 +753,31 @@ Public Class Form33
                 End If
                 x += lnto1.Length * 16
                 xx1 += lnto1.Length
-            ElseIf Left(st, 1) = "Æ" Then '±
+            ElseIf Strings.Left(st, 1) = "Æ" Then '±
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + x + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + x + 3, yy + 8)
                 x += 17
                 xx1 += 1
-            ElseIf Left(st, 1) = "^" Then '指数2
+            ElseIf Strings.Left(st, 1) = "^" Then '指数2
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x += 12
                 xx1 += 1
-            ElseIf Left(st, 1) = "Ó" Then '指数3
+            ElseIf Strings.Left(st, 1) = "Ó" Then '指数3
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x += 12
                 xx1 += 1
 
-            ElseIf Left(st, 1) = "#" Then  '分数
+            ElseIf Strings.Left(st, 1) = "#" Then  '分数
                 st = st.Remove(0, 1) + "  "
                 eno = st.IndexOf("/")
-                lnto1 = Left(st, eno)
+                lnto1 = Strings.Left(st, eno)
                 st = st.Remove(0, eno + 1) + "                   　  "
                 eno = st.IndexOf("#")
-                lnto2 = Left(st, eno)
+                lnto2 = Strings.Left(st, eno)
                 st = st.Remove(0, eno) + "                    　 "
                 x += 2
                 If lnto1 = "0" Then
@@ -895,12 +895,12 @@ Public Class Form33
                     End If
                 End If
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + x, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + x, yy)
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     x += 14
                     xx1 += 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         x += 12
                     Else
                         x += 28

@@ -230,28 +230,28 @@ Public Class Form43
             ' "Þ" and "Ý" only switch yokomojiFlag. They draw nothing and do not move the pen. The
             ' flag moves later denominators 4 px lower, and it stays set for the rest of the
             ' string.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 yokomojiFlag = True
 
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Strings.Left(st, 1) = "Ý" Then
                 yokomojiFlag = False
 
-            ElseIf Left(st, 1) >= "a" And Left(st, a) < "{" Then
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + nx, yy - 6 + 2)
+            ElseIf Strings.Left(st, 1) >= "a" And Strings.Left(st, a) < "{" Then
+                g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + nx, yy - 6 + 2)
                 ' Wide lowercase letters m and w get 22 px, and other letters get 15 px.
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     nx = nx + 22
                 Else
                     nx = nx + 15
                 End If
                 j = j + 1
-            ElseIf Left(st, 1) = "$" Then
+            ElseIf Strings.Left(st, 1) = "$" Then
                 '多項定数
                 st = st.Remove(0, 1)
                 st = st & "   "
                 ' A closing "$" must follow. Without it IndexOf returns -1 and Left throws.
                 jd = st.IndexOf("$")
-                seisuu = Left(st, jd)
+                seisuu = Strings.Left(st, jd)
                 t = ""
                 ' The For count was fixed at the original length, so every consumed token must be
                 ' replaced by padding. Example: "$12$+x" (6 passes) becomes "+x" plus 7 spaces
@@ -267,25 +267,25 @@ Public Class Form43
                 ' The "$" run is drawn in fnti and advances 32 px per character.
                 nx = nx + seisuu.Length * 32
                 j = j + seisuu.Length
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
                 nx = nx + 12
                 j = j + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
                 nx = nx + 12
                 j = j + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + nx + 3, yy)
                 nx = nx + 12
                 j = j + 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g.DrawString("4", fonttype2, Brushes.Black, xx + nx + 3, yy)
                 nx = nx + 12
                 j = j + 1
 
 
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Strings.Left(st, 1) = "Í" Then
                 pg.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 pg.DrawString("(", fonttype1, Brushes.Black, -7, 0)
 
@@ -294,7 +294,7 @@ Public Class Form43
                 g.DrawImage(pic, xx + nx + 5, yy - 12, 50, 200)
                 nx = nx + 11
                 j = j + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Strings.Left(st, 1) = "Ì" Then
                 pg.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 pg.DrawString(")", fonttype1, Brushes.Black, -4, 0)
 
@@ -302,14 +302,14 @@ Public Class Form43
 
                 nx = nx + 14 - 5 + 3
                 j = j + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Strings.Left(st, 1) = "Ú" Then
                 pg.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 pg.DrawString("{", fonttype1, Brushes.Black, -7, 0)
 
                 g.DrawImage(pic, xx + nx + 5, yy - 12, 50, 200)
                 nx = nx + 11
                 j = j + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Strings.Left(st, 1) = "Ù" Then
                 pg.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 pg.DrawString("}", fonttype1, Brushes.Black, -4, 0)
 
@@ -317,11 +317,11 @@ Public Class Form43
                 nx = nx + 14 - 5 + 3
                 j = j + 1
 
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Strings.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1)
                 st = st & "   "
                 jd = st.IndexOf("&")
-                seisuu = Left(st, jd)
+                seisuu = Strings.Left(st, jd)
                 t = ""
                 For b As Integer = 1 To seisuu.Length + 2
                     t = t & " "
@@ -338,24 +338,24 @@ Public Class Form43
                 bb = seisuu
                 For c As Integer = 1 To seisuu.Length
 
-                    If Left(bb, 1) >= "a" And Left(bb, a) < "{" Then
-                        g.DrawString(Left(bb, 1), fonttype3, Brushes.Black, xx + nx, yy - 6 + 3)
-                        If Left(bb, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(bb, 1) >= "a" And Strings.Left(bb, a) < "{" Then
+                        g.DrawString(Strings.Left(bb, 1), fonttype3, Brushes.Black, xx + nx, yy - 6 + 3)
+                        If Strings.Left(bb, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             nx = nx + 18
                         Else
                             nx = nx + 18
                         End If
                         j = j + 1
-                    ElseIf Left(bb, 1) = "^" Then
+                    ElseIf Strings.Left(bb, 1) = "^" Then
                         g.DrawString("2", fntt, Brushes.Black, xx + nx, yy)
                         nx = nx + 10
                         j = j + 1
-                    ElseIf Left(bb, 1) >= "'" And Left(bb, 1) < ":" Then
-                        g.DrawString(Left(bb, 1), fonttype1, Brushes.Black, xx + nx, yy - 6 + 7)
+                    ElseIf Strings.Left(bb, 1) >= "'" And Strings.Left(bb, 1) < ":" Then
+                        g.DrawString(Strings.Left(bb, 1), fonttype1, Brushes.Black, xx + nx, yy - 6 + 7)
                         nx = nx + 15
                         j = j + 1
                     Else
-                        g.DrawString(Left(bb, 1), fonttype1, Brushes.Black, xx + nx, yy - 6 + 7)
+                        g.DrawString(Strings.Left(bb, 1), fonttype1, Brushes.Black, xx + nx, yy - 6 + 7)
                         nx = nx + 23
                         j = j + 1
                     End If
@@ -364,11 +364,11 @@ Public Class Form43
                 g.DrawLine(pen1b, xx + nx - seisuu.Length * 16 + 10, yy + 1, xx + nx + 5, yy + 1)
 
 
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Strings.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1)
                 st = st & "   "
                 jd = st.IndexOf("@")
-                seisuu = Left(st, jd)
+                seisuu = Strings.Left(st, jd)
                 t = ""
                 For b As Integer = 1 To seisuu.Length + 2
                     t = t & " "
@@ -380,11 +380,11 @@ Public Class Form43
                 g.DrawString(seisuu, fonttype1, Brushes.Black, xx + nx + 3, yy)
                 nx = nx + seisuu.Length * 16
                 j = j + seisuu.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Strings.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1)
                 st = st & "   "
                 jd = st.IndexOf("¢")
-                seisuu = Left(st, jd)
+                seisuu = Strings.Left(st, jd)
                 t = ""
                 For b As Integer = 1 To seisuu.Length + 2
                     t = t & " "
@@ -402,40 +402,40 @@ Public Class Form43
                 End If
                 nx = nx + seisuu.Length * 16
                 j = j + seisuu.Length
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Strings.Left(st, 1) = "Æ" Then
 
                 ' "Æ" stacks "+" over "-" 10 px apart in a single 17 px slot.
                 g.DrawString("+", fonttype1, Brushes.Black, xx + nx + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + nx + 3, yy + 8)
                 nx = nx + 17
                 j = j + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Strings.Left(st, 1) = "^" Then
                 ' "^" draws a small "2" on the baseline, while "Ò" and "Ó" draw theirs 12 px
                 ' higher.
                 g.DrawString("2", fonttype2, Brushes.Black, xx + nx + 3, yy)
                 nx = nx + 12
                 j = j + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
                 nx = nx + 12
                 j = j + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
                 nx = nx + 12
                 j = j + 1
 
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Strings.Left(st, 1) = "#" Then
                 ' Fraction token "#numerator/denominator#". Both the "/" and the closing "#" are
                 ' required, or Left receives -1 and throws. The appended runs of spaces keep st
                 ' long enough for the remaining passes of the fixed-count loop.
                 st = st.Remove(0, 1)
                 st = st & "  "
                 jd = st.IndexOf("/")
-                bunsu = Left(st, jd)
+                bunsu = Strings.Left(st, jd)
                 st = st.Remove(0, jd + 1)
                 st = st & "                   " & "　  "
                 jd = st.IndexOf("#")
-                bb = Left(st, jd)
+                bb = Strings.Left(st, jd)
                 st = st.Remove(0, jd)
                 st = st & "                    " & "　 "
 
@@ -649,15 +649,15 @@ Public Class Form43
                     End If
                 End If
             Else
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + nx, yy)
+                g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + nx, yy)
                 ' Shift_JIS byte count separates half-width characters (1 byte, 14 px, 1 unit)
                 ' from full-width ones (2 bytes, 28 px, 2 units). "°" is 2 bytes in Shift_JIS but
                 ' only gets a 12 px advance.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     nx = nx + 14
                     j = j + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         nx = nx + 12
                     Else
                         nx = nx + 28
@@ -712,21 +712,21 @@ Public Class Form43
 
         For a As Integer = 1 To st.Length
 
-            If Left(st, 1) >= "a" And Left(st, a) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + nx, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, a) <= "z" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + nx, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     nx = nx + 22
                 Else
                     nx = nx + 15
                 End If
                 j = j + 1
-            ElseIf Left(st, 1) = "$" Then
+            ElseIf Strings.Left(st, 1) = "$" Then
 
                 '多項定数
                 st = st.Remove(0, 1)
                 st = st & "   "
                 jd = st.IndexOf("$")
-                seisuu = Left(st, jd)
+                seisuu = Strings.Left(st, jd)
                 t = ""
                 For b As Integer = 1 To seisuu.Length + 2
                     t = t & " "
@@ -737,34 +737,34 @@ Public Class Form43
                 g.DrawString(seisuu, fnti, Brushes.Black, xx + nx + 3, yy)
                 nx = nx + seisuu.Length * 32
                 j = j + seisuu.Length
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
 
 
                 g.DrawString("2", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
                 nx = nx + 12
                 j = j + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
                 nx = nx + 12
                 j = j + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + nx + 3, yy)
                 nx = nx + 12
                 j = j + 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g3.DrawString("4", fonttype2, Brushes.Black, xx + nx + 3, yy)
                 nx = nx + 12
                 j = j + 1
 
 
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Strings.Left(st, 1) = "Í" Then
                 pg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 pg.DrawString("(", fonttype1, Brushes.Black, -7, 0)
 
                 g3.DrawImage(pic, xx + nx + 5, yy - 12, 50, 200)
                 nx = nx + 11
                 j = j + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Strings.Left(st, 1) = "Ì" Then
                 pg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 pg.DrawString(")", fonttype1, Brushes.Black, -4, 0)
 
@@ -772,14 +772,14 @@ Public Class Form43
 
                 nx = nx + 14 - 5 + 3
                 j = j + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Strings.Left(st, 1) = "Ú" Then
                 pg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 pg.DrawString("{", fonttype1, Brushes.Black, -7, 0)
 
                 g3.DrawImage(pic, xx + nx + 5, yy - 12, 50, 200)
                 nx = nx + 11
                 j = j + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Strings.Left(st, 1) = "Ù" Then
                 pg.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 pg.DrawString("}", fonttype1, Brushes.Black, -4, 0)
 
@@ -787,11 +787,11 @@ Public Class Form43
                 nx = nx + 14 - 5 + 3
                 j = j + 1
 
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Strings.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1)
                 st = st & "   "
                 jd = st.IndexOf("&")
-                seisuu = Left(st, jd)
+                seisuu = Strings.Left(st, jd)
                 t = ""
                 For b As Integer = 1 To seisuu.Length + 2
                     t = t & " "
@@ -805,24 +805,24 @@ Public Class Form43
                 bb = seisuu
                 For c As Integer = 1 To seisuu.Length
 
-                    If Left(bb, 1) >= "a" And Left(bb, a) < "{" Then
-                        g3.DrawString(Left(bb, 1), fntcc, Brushes.Black, xx + nx, yy - 6 + 3)
-                        If Left(bb, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(bb, 1) >= "a" And Strings.Left(bb, a) < "{" Then
+                        g3.DrawString(Strings.Left(bb, 1), fntcc, Brushes.Black, xx + nx, yy - 6 + 3)
+                        If Strings.Left(bb, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             nx = nx + 18
                         Else
                             nx = nx + 18
                         End If
                         j = j + 1
-                    ElseIf Left(bb, 1) = "^" Then
+                    ElseIf Strings.Left(bb, 1) = "^" Then
                         g3.DrawString("2", fntt, Brushes.Black, xx + nx, yy)
                         nx = nx + 10
                         j = j + 1
-                    ElseIf Left(bb, 1) >= "'" And Left(bb, 1) < ":" Then
-                        g3.DrawString(Left(bb, 1), fnt, Brushes.Black, xx + nx, yy - 6 + 7)
+                    ElseIf Strings.Left(bb, 1) >= "'" And Strings.Left(bb, 1) < ":" Then
+                        g3.DrawString(Strings.Left(bb, 1), fnt, Brushes.Black, xx + nx, yy - 6 + 7)
                         nx = nx + 15
                         j = j + 1
                     Else
-                        g3.DrawString(Left(bb, 1), fnt, Brushes.Black, xx + nx, yy - 6 + 7)
+                        g3.DrawString(Strings.Left(bb, 1), fnt, Brushes.Black, xx + nx, yy - 6 + 7)
                         nx = nx + 23
                         j = j + 1
                     End If
@@ -831,11 +831,11 @@ Public Class Form43
                 g3.DrawLine(pen1b, xx + nx - seisuu.Length * 16 + 10, yy + 1, xx + nx + 5, yy + 1)
 
 
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Strings.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1)
                 st = st & "   "
                 jd = st.IndexOf("@")
-                seisuu = Left(st, jd)
+                seisuu = Strings.Left(st, jd)
                 t = ""
                 For b As Integer = 1 To seisuu.Length + 2
                     t = t & " "
@@ -846,11 +846,11 @@ Public Class Form43
                 g3.DrawString(seisuu, fonttype1, Brushes.Black, xx + nx + 3, yy)
                 nx = nx + seisuu.Length * 16
                 j = j + seisuu.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Strings.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1)
                 st = st & "   "
                 jd = st.IndexOf("¢")
-                seisuu = Left(st, jd)
+                seisuu = Strings.Left(st, jd)
                 t = ""
                 For b As Integer = 1 To seisuu.Length + 2
                     t = t & " "
@@ -866,34 +866,34 @@ Public Class Form43
                 End If
                 nx = nx + seisuu.Length * 16
                 j = j + seisuu.Length
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Strings.Left(st, 1) = "Æ" Then
 
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + nx + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + nx + 3, yy + 8)
                 nx = nx + 17
                 j = j + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Strings.Left(st, 1) = "^" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + nx + 3, yy)
                 nx = nx + 12
                 j = j + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
                 nx = nx + 12
                 j = j + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
                 nx = nx + 12
                 j = j + 1
 
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Strings.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1)
                 st = st & "  "
                 jd = st.IndexOf("/")
-                bunsu = Left(st, jd)
+                bunsu = Strings.Left(st, jd)
                 st = st.Remove(0, jd + 1)
                 st = st & "                   " & "　  "
                 jd = st.IndexOf("#")
-                bb = Left(st, jd)
+                bb = Strings.Left(st, jd)
                 st = st.Remove(0, jd)
                 st = st & "                    " & "　 "
 
@@ -1052,12 +1052,12 @@ Public Class Form43
                     End If
                 End If
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + nx, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + nx, yy)
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     nx = nx + 14
                     j = j + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         nx = nx + 12
                     Else
                         nx = nx + 28

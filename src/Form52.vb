@@ -208,16 +208,16 @@ Public Class Form52
         For i = 1 To st.Length
             ' "Þ" and "Ý" draw nothing. They switch kt on and off, which lowers denominator
             ' characters in later fractions.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 kt = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Strings.Left(st, 1) = "Ý" Then
                 kt = False
-            ElseIf Left(st, 1) >= "a" And Left(st, i) < "{" Then
+            ElseIf Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
 
                 ' Lowercase letters use the italic fonttype3. "m" and "w" are wider, so they
                 ' advance 22 px instead of 15.
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + k, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + k, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     k = k + 22
                 Else
                     k = k + 15
@@ -226,14 +226,14 @@ Public Class Form52
 
                 p = p + 1
 
-            ElseIf Left(st, 1) = "$" Then '下線
+            ElseIf Strings.Left(st, 1) = "$" Then '下線
                 ' Paired marker: the text between this "$" and the next one is drawn as one run.
                 ' If the closing "$" is missing, IndexOf returns -1 and Left throws. For "$ab$",
                 ' four characters are consumed and 3 + 4 spaces are appended, so the string stays
                 ' longer than the passes left.
                 st = st.Remove(0, 1) + "   "
                 gan1 = st.IndexOf("$")
-                date1 = Left(st, gan1)
+                date1 = Strings.Left(st, gan1)
                 date2 = ""
                 For ii As Integer = 1 To date1.Length + 2
                     date2 = date2 & " "
@@ -245,27 +245,27 @@ Public Class Form52
                 k = k + date1.Length * 32
                 p = p + (date1.Length)
 
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 ' "Ò" and "Ó" draw a small 2 or 3 raised 12 px. "^", "~" and "¡" draw a small 2, 3
                 ' or 4 at the text's top line without raising it.
                 g.DrawString("2", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 p = p + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 p = p + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + k + 3, yy)
                 k = k + 12
                 p = p + 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
 
                 g.DrawString("4", fonttype2, Brushes.Black, xx + k + 3, yy)
                 k = k + 12
                 p = p + 1
 
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Strings.Left(st, 1) = "Í" Then
                 ' A tall bracket is drawn into imgh and stretched from 100 to 200 px high at the
                 ' same width, so it spans a stacked fraction. imgh is reused between brackets, so
                 ' its glyph area is cleared first.
@@ -274,31 +274,31 @@ Public Class Form52
                 g.DrawImage(imgh, xx + k + 5, yy - 12, 50, 200)
                 k = k + 11
                 p = p + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Strings.Left(st, 1) = "Ì" Then
                 gk.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 gk.DrawString(")", fonttype1, Brushes.Black, -4, 0)
 
                 g.DrawImage(imgh, xx + k + 3, yy - 12, 50, 200)
                 k = k + 14 - 5 + 3
                 p = p + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Strings.Left(st, 1) = "Ú" Then
                 gk.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 gk.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(imgh, xx + k + 5, yy - 12, 50, 200)
                 k = k + 11
                 p = p + 1
 
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Strings.Left(st, 1) = "Ù" Then
                 gk.FillRectangle(Brushes.White, 0, 0, 50, 35)
                 gk.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(imgh, xx + k + 3, yy - 12, 50, 200)
                 k = k + 14 - 5 + 3
                 p = p + 1
 
-            ElseIf Left(st, 1) = "&" Then '根号
+            ElseIf Strings.Left(st, 1) = "&" Then '根号
                 st = st.Remove(0, 1) + "   "
                 gan1 = st.IndexOf("&")
-                date1 = Left(st, gan1)
+                date1 = Strings.Left(st, gan1)
                 date2 = ""
                 For ii As Integer = 1 To date1.Length + 2
                     date2 = date2 & " "
@@ -313,10 +313,10 @@ Public Class Form52
                 ra = date1
                 For i1 As Integer = 1 To ra.Length
 
-                    If Left(ra, 1) >= "a" And Left(ra, i) < "{" Then
+                    If Strings.Left(ra, 1) >= "a" And Strings.Left(ra, i) < "{" Then
 
-                        g.DrawString(Left(ra, 1), fonttype3, Brushes.Black, xx + k, yy - 6 + 3)
-                        If Left(ra, 1) = "m" Or Left(st, 1) = "w" Then
+                        g.DrawString(Strings.Left(ra, 1), fonttype3, Brushes.Black, xx + k, yy - 6 + 3)
+                        If Strings.Left(ra, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             k = k + 18
                         Else
                             k = k + 18
@@ -326,17 +326,17 @@ Public Class Form52
                         p = p + 1
 
 
-                    ElseIf Left(ra, 1) = "^" Then
+                    ElseIf Strings.Left(ra, 1) = "^" Then
                         g.DrawString("2", fntt, Brushes.Black, xx + k, yy)
                         k = k + 10
                         p = p + 1
-                    ElseIf Left(ra, 1) >= "'" And Left(ra, 1) < ":" Then
-                        g.DrawString(Left(ra, 1), fonttype1, Brushes.Black, xx + k, yy - 6 + 7)
+                    ElseIf Strings.Left(ra, 1) >= "'" And Strings.Left(ra, 1) < ":" Then
+                        g.DrawString(Strings.Left(ra, 1), fonttype1, Brushes.Black, xx + k, yy - 6 + 7)
                         k = k + 15
                         p = p + 1
 
                     Else
-                        g.DrawString(Left(ra, 1), fonttype1, Brushes.Black, xx + k, yy - 6 + 7)
+                        g.DrawString(Strings.Left(ra, 1), fonttype1, Brushes.Black, xx + k, yy - 6 + 7)
                         k = k + 23
                         p = p + 1
 
@@ -347,10 +347,10 @@ Public Class Form52
                 ' example, a 2-character radicand ending at k = 100 gives a line from xx + 78 to
                 ' xx + 105.
                 g.DrawLine(pen1b, xx + k - date1.Length * 16 + 10, yy + 1, xx + k + 5, yy + 1)
-            ElseIf Left(st, 1) = "@" Then '小根号
+            ElseIf Strings.Left(st, 1) = "@" Then '小根号
                 st = st.Remove(0, 1) + "   "
                 gan1 = st.IndexOf("@")
-                date1 = Left(st, gan1)
+                date1 = Strings.Left(st, gan1)
                 date2 = ""
                 For ii As Integer = 1 To date1.Length + 2
                     date2 = date2 & " "
@@ -360,10 +360,10 @@ Public Class Form52
                 g.DrawString(date1, fonttype1, Brushes.Black, xx + k + 3, yy)
                 k = k + date1.Length * 16
                 p = p + (date1.Length)
-            ElseIf Left(st, 1) = "¢" Then '線分の分割#～#
+            ElseIf Strings.Left(st, 1) = "¢" Then '線分の分割#～#
                 st = st.Remove(0, 1) + "   "
                 gan1 = st.IndexOf("¢")
-                date1 = Left(st, gan1)
+                date1 = Strings.Left(st, gan1)
                 date2 = ""
                 For ii As Integer = 1 To date1.Length + 2
                     date2 = date2 & " "
@@ -381,35 +381,35 @@ Public Class Form52
 
                 k = k + date1.Length * 16
                 p = p + (date1.Length)
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Strings.Left(st, 1) = "Æ" Then
                 ' "Æ" stacks "+" over "-", 10 px apart, and takes 17 px.
                 g.DrawString("+", fonttype1, Brushes.Black, xx + k + 3, yy - 2)
                 g.DrawString("-", fonttype1, Brushes.Black, xx + k + 3, yy + 8)
                 k = k + 17
                 p = p + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Strings.Left(st, 1) = "^" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + k + 3, yy)
                 k = k + 12
                 p = p + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 p = p + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 p = p + 1
 
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Strings.Left(st, 1) = "#" Then
                 ' Fraction syntax is "#numerator/denominator#". The numerator ends at the first
                 ' "/" and the denominator at the next "#", so fractions cannot nest. A missing
                 ' delimiter gives -1, and Left throws.
                 st = st.Remove(0, 1) + "  "
                 gan1 = st.IndexOf("/")
-                date1 = Left(st, gan1)
+                date1 = Strings.Left(st, gan1)
                 st = st.Remove(0, gan1 + 1) + "                   　  "
                 gan1 = st.IndexOf("#")
-                date2 = Left(st, gan1)
+                date2 = Strings.Left(st, gan1)
                 st = st.Remove(0, gan1) + "                    　 "
                 k = k + 2
 
@@ -609,16 +609,16 @@ Public Class Form52
             Else
 
 
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + k, yy)
+                g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + k, yy)
                 ' When LenB equals the length, the character is single-byte in Shift_JIS: it
                 ' advances 14 px and counts one byte. Double-byte characters advance 28 px and
                 ' count two bytes. The exception is "°", which is double-byte but narrow and
                 ' advances 12 px.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     k = k + 14
                     p = p + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         k = k + 12
                     Else
                         k = k + 28
@@ -674,10 +674,10 @@ Public Class Form52
         p = 0 'バイト数
 
         For i = 1 To st.Length
-            If Left(st, 1) >= "a" And Left(st, 1) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
 
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + k, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + k, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     k = k + 22
                 Else
                     k = k + 15
@@ -686,10 +686,10 @@ Public Class Form52
 
                 p = p + 1
 
-            ElseIf Left(st, 1) = "$" Then '下線
+            ElseIf Strings.Left(st, 1) = "$" Then '下線
                 st = st.Remove(0, 1) + "   "
                 gan1 = st.IndexOf("$")
-                date1 = Left(st, gan1)
+                date1 = Strings.Left(st, gan1)
                 date2 = ""
                 For ii As Integer = 1 To date1.Length + 2
                     date2 = date2 & " "
@@ -699,56 +699,56 @@ Public Class Form52
                 k = k + date1.Length * 32
                 p = p + (date1.Length)
 
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 p = p + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 p = p + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + k + 3, yy)
                 k = k + 12
                 p = p + 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
 
                 g3.DrawString("4", fonttype2, Brushes.Black, xx + k + 3, yy)
                 k = k + 12
                 p = p + 1
 
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Strings.Left(st, 1) = "Í" Then
                 ' Here the whole 50 x 100 imgh is cleared before each bracket.
                 gk.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gk.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(imgh, xx + k + 5, yy - 12, 50, 200)
                 k = k + 11
                 p = p + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Strings.Left(st, 1) = "Ì" Then
                 gk.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gk.DrawString(")", fonttype1, Brushes.Black, -4, 0)
 
                 g3.DrawImage(imgh, xx + k + 3, yy - 12, 50, 200)
                 k = k + 14 - 5 + 3
                 p = p + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Strings.Left(st, 1) = "Ú" Then
                 gk.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gk.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(imgh, xx + k + 5, yy - 12, 50, 200)
                 k = k + 11
                 p = p + 1
 
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Strings.Left(st, 1) = "Ù" Then
                 gk.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 gk.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(imgh, xx + k + 3, yy - 12, 50, 200)
                 k = k + 14 - 5 + 3
                 p = p + 1
 
-            ElseIf Left(st, 1) = "&" Then '根号
+            ElseIf Strings.Left(st, 1) = "&" Then '根号
                 st = st.Remove(0, 1) + "   "
                 gan1 = st.IndexOf("&")
-                date1 = Left(st, gan1)
+                date1 = Strings.Left(st, gan1)
                 date2 = ""
                 For ii As Integer = 1 To date1.Length + 2
                     date2 = date2 & " "
@@ -760,10 +760,10 @@ Public Class Form52
                 ra = date1
                 For i1 As Integer = 1 To ra.Length
 
-                    If Left(ra, 1) >= "a" And Left(ra, i) < "{" Then
+                    If Strings.Left(ra, 1) >= "a" And Strings.Left(ra, i) < "{" Then
 
-                        g3.DrawString(Left(ra, 1), fntcc, Brushes.Black, xx + k, yy - 6 + 3)
-                        If Left(ra, 1) = "m" Or Left(st, 1) = "w" Then
+                        g3.DrawString(Strings.Left(ra, 1), fntcc, Brushes.Black, xx + k, yy - 6 + 3)
+                        If Strings.Left(ra, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             k = k + 18
                         Else
                             k = k + 18
@@ -772,17 +772,17 @@ Public Class Form52
 
                         p = p + 1
 
-                    ElseIf Left(ra, 1) = "^" Then
+                    ElseIf Strings.Left(ra, 1) = "^" Then
                         g3.DrawString("2", fntt, Brushes.Black, xx + k, yy)
                         k = k + 10
                         p = p + 1
-                    ElseIf Left(ra, 1) >= "'" And Left(ra, 1) < ":" Then
-                        g3.DrawString(Left(ra, 1), fnt, Brushes.Black, xx + k, yy - 6 + 7)
+                    ElseIf Strings.Left(ra, 1) >= "'" And Strings.Left(ra, 1) < ":" Then
+                        g3.DrawString(Strings.Left(ra, 1), fnt, Brushes.Black, xx + k, yy - 6 + 7)
                         k = k + 15
                         p = p + 1
 
                     Else
-                        g3.DrawString(Left(ra, 1), fnt, Brushes.Black, xx + k, yy - 6 + 7)
+                        g3.DrawString(Strings.Left(ra, 1), fnt, Brushes.Black, xx + k, yy - 6 + 7)
                         k = k + 23
                         p = p + 1
 
@@ -790,10 +790,10 @@ Public Class Form52
                     ra = ra.Remove(0, 1)
                 Next
                 g3.DrawLine(pen1b, xx + k - date1.Length * 16 + 10, yy + 1, xx + k + 5, yy + 1)
-            ElseIf Left(st, 1) = "@" Then '小根号
+            ElseIf Strings.Left(st, 1) = "@" Then '小根号
                 st = st.Remove(0, 1) + "   "
                 gan1 = st.IndexOf("@")
-                date1 = Left(st, gan1)
+                date1 = Strings.Left(st, gan1)
                 date2 = ""
                 For ii As Integer = 1 To date1.Length + 2
                     date2 = date2 & " "
@@ -802,10 +802,10 @@ Public Class Form52
                 g3.DrawString(date1, fonttype1, Brushes.Black, xx + k + 3, yy)
                 k = k + date1.Length * 16
                 p = p + (date1.Length)
-            ElseIf Left(st, 1) = "¢" Then '線分の分割#～#
+            ElseIf Strings.Left(st, 1) = "¢" Then '線分の分割#～#
                 st = st.Remove(0, 1) + "   "
                 gan1 = st.IndexOf("¢")
-                date1 = Left(st, gan1)
+                date1 = Strings.Left(st, gan1)
                 date2 = ""
                 For ii As Integer = 1 To date1.Length + 2
                     date2 = date2 & " "
@@ -821,31 +821,31 @@ Public Class Form52
 
                 k = k + date1.Length * 16
                 p = p + (date1.Length)
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Strings.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, xx + k + 3, yy - 2)
                 g3.DrawString("-", fonttype1, Brushes.Black, xx + k + 3, yy + 8)
                 k = k + 17
                 p = p + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Strings.Left(st, 1) = "^" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + k + 3, yy)
                 k = k + 12
                 p = p + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 p = p + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 p = p + 1
 
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Strings.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1) + "  "
                 gan1 = st.IndexOf("/")
-                date1 = Left(st, gan1)
+                date1 = Strings.Left(st, gan1)
                 st = st.Remove(0, gan1 + 1) + "                   　  "
                 gan1 = st.IndexOf("#")
-                date2 = Left(st, gan1)
+                date2 = Strings.Left(st, gan1)
                 st = st.Remove(0, gan1) + "                    　 "
                 k = k + 2
 
@@ -977,12 +977,12 @@ Public Class Form52
             Else
 
 
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + k, yy)
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + k, yy)
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     k = k + 14
                     p = p + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         k = k + 12
                     Else
                         k = k + 28

@@ -176,22 +176,22 @@ Public Class Form57
         For k1 = 1 To st.Length
             ' "Þ" and "Ý" draw nothing. They only switch sq on or off, which lowers plain
             ' denominator characters by 4 px.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 sq = True
-            ElseIf Left(st, 1) = "Ý" Then
+            ElseIf Strings.Left(st, 1) = "Ý" Then
                 sq = False
-            ElseIf Left(st, 1) >= "a" And Left(st, k1) < "{" Then
-                g.DrawString(Left(st, 1), fonttype3, Brushes.Black, (xx + a), (yy - 6 + 2))
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            ElseIf Strings.Left(st, 1) >= "a" And Strings.Left(st, k1) < "{" Then
+                g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, (xx + a), (yy - 6 + 2))
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     a = a + 22
                 Else
                     a = a + 15
                 End If
                 b = b + 1
-            ElseIf Left(st, 1) = "$" Then
+            ElseIf Strings.Left(st, 1) = "$" Then
                 st = st.Remove(0, 1) + "   "
                 e = st.IndexOf("$")
-                s1 = Left(st, e)
+                s1 = Strings.Left(st, e)
                 tmp1 = ""
                 For k = 1 To s1.Length + 2
                     tmp1 = tmp1 + " "
@@ -200,25 +200,25 @@ Public Class Form57
                 g.DrawString(s1, fnti, Brushes.Black, (xx + a + 3), (yy))
                 a = a + s1.Length * 32
                 b = b + s1.Length
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 ' "Ò" and "Ó" draw a raised 2 or 3 in the small font. "~", "¡" and "^" draw 3, 4
                 ' or 2 in that font on the baseline.
                 g.DrawString("2", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g.DrawString("3", fonttype2, Brushes.Black, (xx + a + 3), (yy))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g.DrawString("4", fonttype2, Brushes.Black, (xx + a + 3), (yy))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Strings.Left(st, 1) = "Í" Then
                 ' The bracket is drawn into the 50x100 scratch bitmap and stretched to 50x200, so
                 ' it comes out twice as tall as the text around it.
                 bg.FillRectangle(System.Drawing.Brushes.White, 0, 0, 50, 35)
@@ -226,28 +226,28 @@ Public Class Form57
                 g.DrawImage(bmp, (xx + a + 5), yy - 12, 50, 200)
                 a = a + 11
                 b = b + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Strings.Left(st, 1) = "Ì" Then
                 bg.FillRectangle(System.Drawing.Brushes.White, 0, 0, 50, 35)
                 bg.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(bmp, (xx + a + 3), yy - 12, 50, 200)
                 a = a + 14 - 5 + 3
                 b = b + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Strings.Left(st, 1) = "Ú" Then
                 bg.FillRectangle(System.Drawing.Brushes.White, 0, 0, 50, 35)
                 bg.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g.DrawImage(bmp, (xx + a + 5), yy - 12, 50, 200)
                 a = a + 11
                 b = b + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Strings.Left(st, 1) = "Ù" Then
                 bg.FillRectangle(System.Drawing.Brushes.White, 0, 0, 50, 35)
                 bg.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g.DrawImage(bmp, (xx + a + 3), yy - 12, 50, 200)
                 a = a + 14 - 5 + 3
                 b = b + 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Strings.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1) + "   "
                 e = st.IndexOf("&")
-                s1 = Left(st, e)
+                s1 = Strings.Left(st, e)
                 tmp1 = ""
                 For k = 1 To s1.Length + 2
                     tmp1 = tmp1 + " "
@@ -260,34 +260,34 @@ Public Class Form57
                 b = b + 1
                 s2 = s1
                 For k4 = 1 To s1.Length
-                    If Left(s2, 1) >= "a" And Left(s2, k1) < "{" Then
-                        g.DrawString(Left(s2, 1), fonttype3, Brushes.Black, (xx + a), (yy - 6 + 3))
-                        If Left(s2, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(s2, 1) >= "a" And Strings.Left(s2, k1) < "{" Then
+                        g.DrawString(Strings.Left(s2, 1), fonttype3, Brushes.Black, (xx + a), (yy - 6 + 3))
+                        If Strings.Left(s2, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             a = a + 18
                         Else
                             a = a + 18
                         End If
                         b = b + 1
-                    ElseIf Left(s2, 1) = "^" Then
+                    ElseIf Strings.Left(s2, 1) = "^" Then
                         g.DrawString("2", fntt, Brushes.Black, (xx + a), (yy))
                         a = a + 10
                         b = b + 1
-                    ElseIf Left(s2, 1) >= "'" And Left(s2, 1) < ":" Then
-                        g.DrawString(Left(s2, 1), fonttype1, Brushes.Black, (xx + a), (yy - 6 + 7))
+                    ElseIf Strings.Left(s2, 1) >= "'" And Strings.Left(s2, 1) < ":" Then
+                        g.DrawString(Strings.Left(s2, 1), fonttype1, Brushes.Black, (xx + a), (yy - 6 + 7))
                         a = a + 15
                         b = b + 1
                     Else
-                        g.DrawString(Left(s2, 1), fonttype1, Brushes.Black, (xx + a), (yy - 6 + 7))
+                        g.DrawString(Strings.Left(s2, 1), fonttype1, Brushes.Black, (xx + a), (yy - 6 + 7))
                         a = a + 23
                         b = b + 1
                     End If
                     s2 = s2.Remove(0, 1)
                 Next
                 g.DrawLine(pen1b, xx + a - s1.Length * 16 + 10, yy + 1, xx + a + 5, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Strings.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) + "   "
                 e = st.IndexOf("@")
-                s1 = Left(st, e)
+                s1 = Strings.Left(st, e)
                 tmp1 = ""
                 For k = 1 To s1.Length + 2
                     tmp1 = tmp1 + " "
@@ -296,10 +296,10 @@ Public Class Form57
                 g.DrawString(s1, fonttype1, Brushes.Black, (xx + a + 3), (yy))
                 a = a + s1.Length * 16
                 b = b + s1.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Strings.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) + "   "
                 e = st.IndexOf("¢")
-                s1 = Left(st, e)
+                s1 = Strings.Left(st, e)
                 tmp1 = ""
                 For k = 1 To s1.Length + 2
                     tmp1 = tmp1 + " "
@@ -313,34 +313,34 @@ Public Class Form57
                 End If
                 a = a + s1.Length * 16
                 b = b + s1.Length
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Strings.Left(st, 1) = "Æ" Then
                 g.DrawString("+", fonttype1, Brushes.Black, (xx + a + 3), (yy - 2))
                 g.DrawString("-", fonttype1, Brushes.Black, (xx + a + 3), (yy + 8))
                 a = a + 17
                 b = b + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Strings.Left(st, 1) = "^" Then
                 g.DrawString("2", fonttype2, Brushes.Black, (xx + a + 3), (yy))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Strings.Left(st, 1) = "#" Then
                 ' Fraction markup is "#numerator/denominator#". Example "#3/4#": tmp1 = "3", tmp2
                 ' = "4", and st is left starting at the closing "#", which the end-of-pass Remove
                 ' drops. A missing "/" or closing "#" makes IndexOf return -1, and Left then
                 ' throws.
                 st = st.Remove(0, 1) + "  "
                 e = st.IndexOf("/")
-                tmp1 = Left(st, e)
+                tmp1 = Strings.Left(st, e)
                 st = st.Remove(0, e + 1) + "                   　  "
                 e = st.IndexOf("#")
-                tmp2 = Left(st, e)
+                tmp2 = Strings.Left(st, e)
                 st = st.Remove(0, e) + "                    　 "
                 a = a + 2
                 ' A numerator of "0" draws only "0", and a denominator of "1" draws the numerator
@@ -511,12 +511,12 @@ Public Class Form57
                 ' Width comes from the Shift_JIS byte count. A one-byte character advances 14 px
                 ' and counts 1; a two-byte character advances 28 px and counts 2. "°" also counts
                 ' 2 but advances only 12 px.
-                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, (xx + a), (yy))
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, (xx + a), (yy))
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     a = a + 14
                     b = b + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         a = a + 12
                     Else
                         a = a + 28
@@ -577,18 +577,18 @@ Public Class Form57
         a = 0
         b = 0
         For k1 = 1 To st.Length
-            If Left(st, 1) >= "a" And Left(st, k1) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, (xx + a), (yy - 6 + 2))
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, k1) <= "z" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, (xx + a), (yy - 6 + 2))
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     a = a + 22
                 Else
                     a = a + 15
                 End If
                 b = b + 1
-            ElseIf Left(st, 1) = "$" Then
+            ElseIf Strings.Left(st, 1) = "$" Then
                 st = st.Remove(0, 1) + "   "
                 e = st.IndexOf("$")
-                s1 = Left(st, e)
+                s1 = Strings.Left(st, e)
                 tmp1 = ""
                 For k = 1 To s1.Length + 2
                     tmp1 = tmp1 + " "
@@ -597,50 +597,50 @@ Public Class Form57
                 g.DrawString(s1, fnti, Brushes.Black, (xx + a + 3), (yy))
                 a = a + s1.Length * 32
                 b = b + s1.Length
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g.DrawString("2", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g.DrawString("3", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "~" Then
+            ElseIf Strings.Left(st, 1) = "~" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, (xx + a + 3), (yy))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "¡" Then
+            ElseIf Strings.Left(st, 1) = "¡" Then
                 g3.DrawString("4", fonttype2, Brushes.Black, (xx + a + 3), (yy))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "Í" Then
+            ElseIf Strings.Left(st, 1) = "Í" Then
                 bg.FillRectangle(System.Drawing.Brushes.White, 0, 0, 50, 100)
                 bg.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(bmp, (xx + a + 5), yy - 12, 50, 200)
                 a = a + 11
                 b = b + 1
-            ElseIf Left(st, 1) = "Ì" Then
+            ElseIf Strings.Left(st, 1) = "Ì" Then
                 bg.FillRectangle(System.Drawing.Brushes.White, 0, 0, 50, 100)
                 bg.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(bmp, (xx + a + 3), yy - 12, 50, 200)
                 a = a + 14 - 5 + 3
                 b = b + 1
-            ElseIf Left(st, 1) = "Ú" Then
+            ElseIf Strings.Left(st, 1) = "Ú" Then
                 bg.FillRectangle(System.Drawing.Brushes.White, 0, 0, 50, 100)
                 bg.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                 g3.DrawImage(bmp, (xx + a + 5), yy - 12, 50, 200)
                 a = a + 11
                 b = b + 1
-            ElseIf Left(st, 1) = "Ù" Then
+            ElseIf Strings.Left(st, 1) = "Ù" Then
                 bg.FillRectangle(System.Drawing.Brushes.White, 0, 0, 50, 100)
                 bg.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                 g3.DrawImage(bmp, (xx + a + 3), yy - 12, 50, 200)
                 a = a + 14 - 5 + 3
                 b = b + 1
-            ElseIf Left(st, 1) = "&" Then
+            ElseIf Strings.Left(st, 1) = "&" Then
                 st = st.Remove(0, 1) + "   "
                 e = st.IndexOf("&")
-                s1 = Left(st, e)
+                s1 = Strings.Left(st, e)
                 tmp1 = ""
                 For k = 1 To s1.Length + 2
                     tmp1 = tmp1 + " "
@@ -651,34 +651,34 @@ Public Class Form57
                 b = b + 1
                 s2 = s1
                 For k4 = 1 To s1.Length
-                    If Left(s2, 1) >= "a" And Left(s2, k1) < "{" Then
-                        g3.DrawString(Left(s2, 1), fntcc, Brushes.Black, (xx + a), (yy - 6 + 3))
-                        If Left(s2, 1) = "m" Or Left(st, 1) = "w" Then
+                    If Strings.Left(s2, 1) >= "a" And Strings.Left(s2, k1) < "{" Then
+                        g3.DrawString(Strings.Left(s2, 1), fntcc, Brushes.Black, (xx + a), (yy - 6 + 3))
+                        If Strings.Left(s2, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             a = a + 18
                         Else
                             a = a + 18
                         End If
                         b = b + 1
-                    ElseIf Left(s2, 1) = "^" Then
+                    ElseIf Strings.Left(s2, 1) = "^" Then
                         g3.DrawString("2", fntt, Brushes.Black, (xx + a), (yy))
                         a = a + 10
                         b = b + 1
-                    ElseIf Left(s2, 1) >= "'" And Left(s2, 1) < ":" Then
-                        g3.DrawString(Left(s2, 1), fnt, Brushes.Black, (xx + a), (yy - 6 + 7))
+                    ElseIf Strings.Left(s2, 1) >= "'" And Strings.Left(s2, 1) < ":" Then
+                        g3.DrawString(Strings.Left(s2, 1), fnt, Brushes.Black, (xx + a), (yy - 6 + 7))
                         a = a + 15
                         b = b + 1
                     Else
-                        g3.DrawString(Left(s2, 1), fnt, Brushes.Black, (xx + a), (yy - 6 + 7))
+                        g3.DrawString(Strings.Left(s2, 1), fnt, Brushes.Black, (xx + a), (yy - 6 + 7))
                         a = a + 23
                         b = b + 1
                     End If
                     s2 = s2.Remove(0, 1)
                 Next
                 g3.DrawLine(pen1b, xx + a - s1.Length * 16 + 10, yy + 1, xx + a + 5, yy + 1)
-            ElseIf Left(st, 1) = "@" Then
+            ElseIf Strings.Left(st, 1) = "@" Then
                 st = st.Remove(0, 1) + "   "
                 e = st.IndexOf("@")
-                s1 = Left(st, e)
+                s1 = Strings.Left(st, e)
                 tmp1 = ""
                 For k = 1 To s1.Length + 2
                     tmp1 = tmp1 + " "
@@ -687,10 +687,10 @@ Public Class Form57
                 g3.DrawString(s1, fonttype1, Brushes.Black, (xx + a + 3), (yy))
                 a = a + s1.Length * 16
                 b = b + s1.Length
-            ElseIf Left(st, 1) = "¢" Then
+            ElseIf Strings.Left(st, 1) = "¢" Then
                 st = st.Remove(0, 1) + "   "
                 e = st.IndexOf("¢")
-                s1 = Left(st, e)
+                s1 = Strings.Left(st, e)
                 tmp1 = ""
                 For k = 1 To s1.Length + 2
                     tmp1 = tmp1 + " "
@@ -704,30 +704,30 @@ Public Class Form57
                 End If
                 a = a + s1.Length * 16
                 b = b + s1.Length
-            ElseIf Left(st, 1) = "Æ" Then
+            ElseIf Strings.Left(st, 1) = "Æ" Then
                 g3.DrawString("+", fonttype1, Brushes.Black, (xx + a + 3), (yy - 2))
                 g3.DrawString("-", fonttype1, Brushes.Black, (xx + a + 3), (yy + 8))
                 a = a + 17
                 b = b + 1
-            ElseIf Left(st, 1) = "^" Then
+            ElseIf Strings.Left(st, 1) = "^" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, (xx + a + 3), (yy))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "Ò" Then
+            ElseIf Strings.Left(st, 1) = "Ò" Then
                 g3.DrawString("2", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "Ó" Then
+            ElseIf Strings.Left(st, 1) = "Ó" Then
                 g3.DrawString("3", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
                 a = a + 12
                 b = b + 1
-            ElseIf Left(st, 1) = "#" Then
+            ElseIf Strings.Left(st, 1) = "#" Then
                 st = st.Remove(0, 1) + "  "
                 e = st.IndexOf("/")
-                tmp1 = Left(st, e)
+                tmp1 = Strings.Left(st, e)
                 st = st.Remove(0, e + 1) + "                   　  "
                 e = st.IndexOf("#")
-                tmp2 = Left(st, e)
+                tmp2 = Strings.Left(st, e)
                 st = st.Remove(0, e) + "                    　 "
                 a = a + 2
                 If tmp1 = "0" Then
@@ -845,12 +845,12 @@ Public Class Form57
                     b = b + tmp1.ToString.Length + 1
                 End If
             Else
-                g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, (xx + a), (yy))
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, (xx + a), (yy))
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     a = a + 14
                     b = b + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         a = a + 12
                     Else
                         a = a + 28

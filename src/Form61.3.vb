@@ -28,26 +28,26 @@ Partial Public Class Form61
         ' never runs out. Those trailing spaces are drawn as blanks and still count toward
         ' wrapping.
         For r = 1 To st.Length                                             '文字数分
-            If Left(st, 1) = "Þ" Then               '下付き
+            If Strings.Left(st, 1) = "Þ" Then               '下付き
                 spl = True
-            ElseIf Left(st, 1) = "Ý" Then            '下付き終了
+            ElseIf Strings.Left(st, 1) = "Ý" Then            '下付き終了
                 spl = False
-            ElseIf Left(st, 1) >= "a" And Left(st, r) < "{" Then
+            ElseIf Strings.Left(st, 1) >= "a" And Strings.Left(st, r) < "{" Then
                 ' Letters use fntcc and sit 4 px higher than fnt text; "m" and "w" need 22 px, the
                 ' rest 15 px.
-                g3.DrawString(Left(st, 1), fntcc, Brushes.Black, xx + spp, yy - 6 + 2)
-                If (Left(st, 1) = "m" Or Left(st, 1) = "w") Then
+                g3.DrawString(Strings.Left(st, 1), fntcc, Brushes.Black, xx + spp, yy - 6 + 2)
+                If (Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w") Then
                     spp = spp + 22
                 Else
                     spp = spp + 15
                 End If
                 sp = sp + 1
-            ElseIf Left(st, 1) = "$" Then
+            ElseIf Strings.Left(st, 1) = "$" Then
                 ' A "$" segment needs a closing "$", because Left with a length of -1 throws. The
                 ' closing marker is left at the front and removed at the bottom of the pass.
                 st = st.Remove(0, 1) & "   "
                 dmy = st.IndexOf("$")
-                sr = Left(st, dmy)
+                sr = Strings.Left(st, dmy)
                 svx = ""
                 For x = 1 To sr.Length + 2
                     svx = svx & " "
@@ -56,23 +56,23 @@ Partial Public Class Form61
                 g.DrawString(sr, fnti, Brushes.Black, xx + spp + 3, yy)
                 spp = spp + sr.Length * 32
                 sp = sp + sr.Length
-            ElseIf Left(st, 1) = "Ò" Then                        '二乗
+            ElseIf Strings.Left(st, 1) = "Ò" Then                        '二乗
                 g.DrawString("2", fntt, Brushes.Black, xx + spp + 3, yy - 12)
                 spp = spp + 12
                 sp = sp + 1
-            ElseIf Left(st, 1) = "Ó" Then                        '三乗
+            ElseIf Strings.Left(st, 1) = "Ó" Then                        '三乗
                 g.DrawString("3", fntt, Brushes.Black, xx + spp + 3, yy - 12)
                 spp = spp + 12
                 sp = sp + 1
-            ElseIf Left(st, 1) = "~" Then                        '三乗（ｙ＝）
+            ElseIf Strings.Left(st, 1) = "~" Then                        '三乗（ｙ＝）
                 g3.DrawString("3", fntt, Brushes.Black, xx + spp + 3, yy)
                 spp = spp + 12
                 sp = sp + 1
-            ElseIf Left(st, 1) = "¡" Then                        '四乗（ｙ＝）
+            ElseIf Strings.Left(st, 1) = "¡" Then                        '四乗（ｙ＝）
                 g3.DrawString("4", fntt, Brushes.Black, xx + spp + 3, yy)
                 spp = spp + 12
                 sp = sp + 1
-            ElseIf Left(st, 1) = "Í" Then                        '左丸括弧（1.打ち消し線有り）
+            ElseIf Strings.Left(st, 1) = "Í" Then                        '左丸括弧（1.打ち消し線有り）
                 ' The bracket is drawn into the 50x100 bitmap and stretched to 50x200, so it
                 ' appears twice as tall. The white fill covers a 50x70 px block on g3 from the
                 ' bracket onward, hiding anything already there.
@@ -81,28 +81,28 @@ Partial Public Class Form61
                 g3.DrawImage(b, xx + spp + 5, yy - 12, 50, 200) '追加プラス（スクロール表示）
                 spp = spp + 11
                 sp = sp + 1
-            ElseIf Left(st, 1) = "Ì" Then                        '右丸括弧（1.打ち消し線有り）
+            ElseIf Strings.Left(st, 1) = "Ì" Then                        '右丸括弧（1.打ち消し線有り）
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)   '追加プラス（スクロール表示）
                 g2.DrawString(")", fnt, Brushes.Black, -4, 0)
                 g3.DrawImage(b, xx + spp + 3, yy - 12, 50, 200)
                 spp = spp + 14 - 5 + 3
                 sp = sp + 1
-            ElseIf Left(st, 1) = "Ú" Then                        '左波括弧（1.打ち消し線有り）
+            ElseIf Strings.Left(st, 1) = "Ú" Then                        '左波括弧（1.打ち消し線有り）
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)   '追加プラス（スクロール表示）
                 g2.DrawString("{", fnt, Brushes.Black, -7, 0)
                 g3.DrawImage(b, xx + spp + 5, yy - 12, 50, 200)
                 spp = spp + 11
                 sp = sp + 1
-            ElseIf Left(st, 1) = "Ù" Then                        '右波括弧（1.打ち消し線有り）
+            ElseIf Strings.Left(st, 1) = "Ù" Then                        '右波括弧（1.打ち消し線有り）
                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)   '追加プラス（スクロール表示）
                 g2.DrawString("}", fnt, Brushes.Black, -4, 0)
                 g3.DrawImage(b, xx + spp + 3, yy - 12, 50, 200)
                 spp = spp + 14 - 5 + 3
                 sp = sp + 1
-            ElseIf Left(st, 1) = "&" Then                       '二重根号
+            ElseIf Strings.Left(st, 1) = "&" Then                       '二重根号
                 st = st.Remove(0, 1) & "   "
                 dmy = st.IndexOf("&")
-                sr = Left(st, dmy)
+                sr = Strings.Left(st, dmy)
                 svx = ""
                 For x = 1 To sr.Length + 2
                     svx = svx & " "
@@ -112,23 +112,23 @@ Partial Public Class Form61
                 spp = spp + 22
                 svkk = spp
                 For x = 1 To sr.Length
-                    If Left(sr, 1) >= "a" And Left(sr, r) < "{" Then
-                        g3.DrawString(Left(sr, 1), fntcc, Brushes.Black, xx + spp, yy - 6 + 2)
-                        If (Left(sr, 1) = "m" Or Left(sr, 1) = "w") Then
+                    If Strings.Left(sr, 1) >= "a" And Strings.Left(sr, r) < "{" Then
+                        g3.DrawString(Strings.Left(sr, 1), fntcc, Brushes.Black, xx + spp, yy - 6 + 2)
+                        If (Strings.Left(sr, 1) = "m" Or Strings.Left(sr, 1) = "w") Then
                             spp = spp + 22                      '追加プラス
                         Else
                             spp = spp + 15                      '追加プラス
                         End If
                         sp = sp + 1
-                    ElseIf Left(sr, 1) = "^" Then
+                    ElseIf Strings.Left(sr, 1) = "^" Then
                         g3.DrawString("2", fntt, Brushes.Black, xx + spp + 3, yy)
                         spp = spp + 12
                         sp = sp + 1
                     Else
-                        g3.DrawString(Left(sr, 1), fnt, Brushes.Black, xx + spp, yy)
+                        g3.DrawString(Strings.Left(sr, 1), fnt, Brushes.Black, xx + spp, yy)
                         ' Inside the root, characters from "(" to "9" take 14 px and anything else
                         ' 28 px.
-                        If Left(sr, 1) >= "(" And Left(sr, r) < ":" Then    'プラス処理
+                        If Strings.Left(sr, 1) >= "(" And Strings.Left(sr, r) < ":" Then    'プラス処理
                             spp = spp + 14
                             sp = sp + 1
                         Else
@@ -140,10 +140,10 @@ Partial Public Class Form61
                 Next
                 ' The overline runs at yy+1 from just after the √ to the end of the radicand.
                 g3.DrawLine(pen1b, xx + svkk, yy + 1, xx + spp, yy + 1)
-            ElseIf Left(st, 1) = "@" Then                       'xを打つ
+            ElseIf Strings.Left(st, 1) = "@" Then                       'xを打つ
                 st = st.Remove(0, 1) & "   "
                 dmy = st.IndexOf("@")
-                sr = Left(st, dmy)
+                sr = Strings.Left(st, dmy)
                 svx = ""
                 For x = 1 To sr.Length + 2
                     svx = svx & " "
@@ -152,10 +152,10 @@ Partial Public Class Form61
                 g3.DrawString(sr, fnt, Brushes.Black, xx + spp + 3, yy)
                 spp = spp + sr.Length * 16
                 sp = sp + sr.Length
-            ElseIf Left(st, 1) = "¢" Then                       '三点リーダー             
+            ElseIf Strings.Left(st, 1) = "¢" Then                       '三点リーダー             
                 st = st.Remove(0, 1) & "   "
                 dmy = st.IndexOf("¢")
-                sr = Left(st, dmy)
+                sr = Strings.Left(st, dmy)
                 svx = ""
                 For x = 1 To sr.Length + 2
                     svx = svx & " "
@@ -172,33 +172,33 @@ Partial Public Class Form61
                 spp = spp + sr.Length * 16
 
                 sp = sp + sr.Length
-            ElseIf Left(st, 1) = "Æ" Then                       'プラスマイナス 
+            ElseIf Strings.Left(st, 1) = "Æ" Then                       'プラスマイナス 
                 g3.DrawString("+", fnt, Brushes.Black, xx + spp + 3, yy - 2)
                 g3.DrawString("-", fnt, Brushes.Black, xx + spp + 3, yy + 8)
                 spp = spp + 17
                 sp = sp + 1
-            ElseIf Left(st, 1) = "^" Then                        '二乗
+            ElseIf Strings.Left(st, 1) = "^" Then                        '二乗
                 g3.DrawString("2", fntt, Brushes.Black, xx + spp + 3, yy)
                 spp = spp + 12
                 sp = sp + 1
-            ElseIf Left(st, 1) = "Ò" Then                        '二乗
+            ElseIf Strings.Left(st, 1) = "Ò" Then                        '二乗
                 g3.DrawString("2", fntt, Brushes.Black, xx + spp + 3, yy - 12)
                 spp = spp + 12
                 sp = sp + 1
-            ElseIf Left(st, 1) = "Ó" Then                        '三乗
+            ElseIf Strings.Left(st, 1) = "Ó" Then                        '三乗
                 g3.DrawString("3", fntt, Brushes.Black, xx + spp + 3, yy - 12)
                 spp = spp + 12                                   '追加プラス（100%以外）
                 sp = sp + 1                                        '追加プラス（100%以外）
-            ElseIf Left(st, 1) = "#" Then                       '分数
+            ElseIf Strings.Left(st, 1) = "#" Then                       '分数
                 ' Fraction format is "#numerator/denominator#", and both "/" and the closing "#"
                 ' are required. A numerator of "0" draws only 0, and a denominator of "1" draws
                 ' the numerator alone.
                 st = st.Remove(0, 1) & "  "
                 dmy = st.IndexOf("/")
-                sr = Left(st, dmy)
+                sr = Strings.Left(st, dmy)
                 st = st.Remove(0, dmy + 1) & "                                       　  "
                 dmy = st.IndexOf("#")
-                svx = Left(st, dmy)
+                svx = Strings.Left(st, dmy)
                 st = st.Remove(0, dmy) & "                                    　 "
                 spp = spp + 2
                 If sr = "0" Then
@@ -360,14 +360,14 @@ Partial Public Class Form61
                     sp = sp + sr.ToString.Length + 1
                 End If
             Else
-                g3.DrawString(Left(st, 1), fnt, Brushes.Black, xx + spp, yy)                          '通常
+                g3.DrawString(Strings.Left(st, 1), fnt, Brushes.Black, xx + spp, yy)                          '通常
                 ' Characters where LenB equals the length count as one unit and 14 px; others
                 ' count as two units and 28 px, except "°" at 12 px.
-                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                     spp = spp + 14
                     sp = sp + 1
                 Else
-                    If Left(st, 1) = "°" Then
+                    If Strings.Left(st, 1) = "°" Then
                         spp = spp + 12
                     Else
                         spp = spp + 28

@@ -220,25 +220,25 @@ Public Class Form72
         For i = 1 To stcount
             ' 'Þ' and 'Ý' draw nothing and take no width; they only switch sflag1, which lowers
             ' plain denominator characters by 4 pixels in the fractions that follow.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 sflag1 = True
             Else
-                If Left(st, 1) = "Ý" Then
+                If Strings.Left(st, 1) = "Ý" Then
                     sflag1 = False
                 Else
-                    If Left(st, 1) >= "a" And Left(st, i) < "{" Then
+                    If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
 
                         ' Lowercase letters use the italic fonttype3; 'm' and 'w' get 22 pixels,
                         ' the rest 15.
-                        g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + gx, yy - 6 + 2)
-                        If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                        g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + gx, yy - 6 + 2)
+                        If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             gx = gx + 22
                         Else
                             gx = gx + 15
                         End If
                         b = b + 1
                     Else
-                        If Left(st, 1) = "$" Then
+                        If Strings.Left(st, 1) = "$" Then
                             ' The opening '$' is dropped and the block runs to the next '$';
                             ' without a closing '$', IndexOf returns -1 and Left throws. The
                             ' appended spaces make up for the characters this single pass
@@ -248,7 +248,7 @@ Public Class Form72
 
 
                             stpos = st.IndexOf("$")
-                            st3 = Left(st, stpos)
+                            st3 = Strings.Left(st, stpos)
                             st4 = ""
 
                             For k = 1 To (st3.Length + 2)
@@ -264,7 +264,7 @@ Public Class Form72
                             gx = gx + st3.Length * 32
                             b = b + st3.Length
                         Else
-                            If Left(st, 1) = "Ò" Then
+                            If Strings.Left(st, 1) = "Ò" Then
                                 ' 'Ò' and 'Ó' draw a small 2 or 3 raised 12 pixels. In the main
                                 ' text, '~', '¡' and '^' draw 3, 4 and 2 in the same small font at
                                 ' yy, not raised.
@@ -272,22 +272,22 @@ Public Class Form72
                                 gx = gx + 12
                                 b = b + 1
                             Else
-                                If Left(st, 1) = "Ó" Then
+                                If Strings.Left(st, 1) = "Ó" Then
                                     g.DrawString("3", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
                                     gx = gx + 12
                                     b = b + 1
                                 Else
-                                    If Left(st, 1) = "~" Then
+                                    If Strings.Left(st, 1) = "~" Then
                                         g.DrawString("3", fonttype2, Brushes.Black, xx + gx + 3, yy)
                                         gx = gx + 12
                                         b = b + 1
                                     Else
-                                        If Left(st, 1) = "¡" Then
+                                        If Strings.Left(st, 1) = "¡" Then
                                             g.DrawString("4", fonttype2, Brushes.Black, xx + gx + 3, yy)
                                             gx = gx + 12
                                             b = b + 1
                                         Else
-                                            If Left(st, 1) = "Í" Then
+                                            If Strings.Left(st, 1) = "Í" Then
 
                                                 g4.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                 g4.DrawString("(", fonttype1, Brushes.Black, -7, 0)
@@ -300,7 +300,7 @@ Public Class Form72
                                                 gx = gx + 11
                                                 b = b + 1
                                             Else
-                                                If Left(st, 1) = "Ì" Then
+                                                If Strings.Left(st, 1) = "Ì" Then
 
                                                     g4.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                     g4.DrawString(")", fonttype1, Brushes.Black, -4, 0)
@@ -310,7 +310,7 @@ Public Class Form72
                                                     gx = gx + 14 - 5 + 3
                                                     b = b + 1
                                                 Else
-                                                    If Left(st, 1) = "Ú" Then
+                                                    If Strings.Left(st, 1) = "Ú" Then
 
                                                         g4.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                         g4.DrawString("{", fonttype1, Brushes.Black, -7, 0)
@@ -318,7 +318,7 @@ Public Class Form72
                                                         gx = gx + 11
                                                         b = b + 1
                                                     Else
-                                                        If Left(st, 1) = "Ù" Then
+                                                        If Strings.Left(st, 1) = "Ù" Then
 
                                                             g4.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                             g4.DrawString("}", fonttype1, Brushes.Black, -4, 0)
@@ -326,11 +326,11 @@ Public Class Form72
                                                             gx = gx + 14 - 5 + 3
                                                             b = b + 1
                                                         Else
-                                                            If Left(st, 1) = "&" Then
+                                                            If Strings.Left(st, 1) = "&" Then
                                                                 st = st.Remove(0, 1) & "   "
 
                                                                 stpos = st.IndexOf("&")
-                                                                st3 = Left(st, stpos)
+                                                                st3 = Strings.Left(st, stpos)
                                                                 st4 = ""
                                                                 For k = 1 To (st3.Length + 2)
                                                                     st4 = st4 & " "
@@ -353,45 +353,45 @@ Public Class Form72
                                                                 b = b + 1
                                                                 stgetu = st3
                                                                 For kk1 = 1 To st3.Length
-                                                                    If Left(stgetu, 1) >= "a" And Left(stgetu, i) < "{" Then
+                                                                    If Strings.Left(stgetu, 1) >= "a" And Strings.Left(stgetu, i) < "{" Then
 
-                                                                        g.DrawString(Left(stgetu, 1), fonttype3, Brushes.Black, xx + gx, yy - 6 + 3)
-                                                                        If Left(stgetu, 1) = "m" Or Left(st, 1) = "w" Then
+                                                                        g.DrawString(Strings.Left(stgetu, 1), fonttype3, Brushes.Black, xx + gx, yy - 6 + 3)
+                                                                        If Strings.Left(stgetu, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                                                                             gx = gx + 18
                                                                         Else
                                                                             gx = gx + 18
                                                                         End If
                                                                         b = b + 1
                                                                     Else
-                                                                        If Left(stgetu, 1) = "^" Then
+                                                                        If Strings.Left(stgetu, 1) = "^" Then
 
                                                                             g.DrawString("2", fntt, Brushes.Black, xx + gx + 4, yy)
 
                                                                             gx = gx + 10
                                                                             b = b + 1
                                                                         Else
-                                                                            If Left(stgetu, 1) = "~" Then
+                                                                            If Strings.Left(stgetu, 1) = "~" Then
 
                                                                                 g.DrawString("3", fntt, Brushes.Black, xx + gx + 4, yy)
 
                                                                                 gx = gx + 10
                                                                                 b = b + 1
                                                                             Else
-                                                                                If Left(stgetu, 1) = "¡" Then
+                                                                                If Strings.Left(stgetu, 1) = "¡" Then
 
                                                                                     g.DrawString("4", fntt, Brushes.Black, xx + gx + 4, yy)
 
                                                                                     gx = gx + 10
                                                                                     b = b + 1
                                                                                 Else
-                                                                                    If Left(stgetu, 1) >= "'" And Left(stgetu, 1) < ":" Then
+                                                                                    If Strings.Left(stgetu, 1) >= "'" And Strings.Left(stgetu, 1) < ":" Then
 
-                                                                                        g.DrawString(Left(stgetu, 1), fonttype1, Brushes.Black, xx + gx, yy - 6 + 7)
+                                                                                        g.DrawString(Strings.Left(stgetu, 1), fonttype1, Brushes.Black, xx + gx, yy - 6 + 7)
                                                                                         gx = gx + 15
                                                                                         b = b + 1
                                                                                     Else
 
-                                                                                        g.DrawString(Left(stgetu, 1), fonttype1, Brushes.Black, xx + gx, yy - 6 + 7)
+                                                                                        g.DrawString(Strings.Left(stgetu, 1), fonttype1, Brushes.Black, xx + gx, yy - 6 + 7)
                                                                                         gx = gx + 23
                                                                                         b = b + 1
                                                                                     End If
@@ -404,12 +404,12 @@ Public Class Form72
                                                                 Next
                                                                 g.DrawLine(pen1b, xx + hx1, yy + 1, xx + gx + 5, yy + 1)
                                                             Else
-                                                                If Left(st, 1) = "@" Then
+                                                                If Strings.Left(st, 1) = "@" Then
                                                                     st = st.Remove(0, 1) & "   "
 
 
                                                                     stpos = st.IndexOf("@")
-                                                                    st3 = Left(st, stpos)
+                                                                    st3 = Strings.Left(st, stpos)
                                                                     st4 = ""
                                                                     For k = 1 To (st3.Length + 2)
                                                                         st4 = st4 & " "
@@ -426,12 +426,12 @@ Public Class Form72
                                                                     b = b + st3.Length
 
                                                                 Else
-                                                                    If Left(st, 1) = "¢" Then
+                                                                    If Strings.Left(st, 1) = "¢" Then
                                                                         st = st.Remove(0, 1) & "   "
 
 
                                                                         stpos = st.IndexOf("¢")
-                                                                        st3 = Left(st, stpos)
+                                                                        st3 = Strings.Left(st, stpos)
                                                                         st4 = ""
                                                                         For k = 1 To (st3.Length + 2)
                                                                             st4 = st4 & " "
@@ -454,7 +454,7 @@ Public Class Form72
                                                                         gx = gx + st3.Length * 16
                                                                         b = b + st3.Length
                                                                     Else
-                                                                        If Left(st, 1) = "Æ" Then
+                                                                        If Strings.Left(st, 1) = "Æ" Then
                                                                             ' 'Æ' stacks '+' 10 pixels above '-' in one 17-pixel
                                                                             ' cell.
                                                                             g.DrawString("+", fonttype1, Brushes.Black, xx + gx + 3, yy - 2)
@@ -462,17 +462,17 @@ Public Class Form72
                                                                             gx = gx + 17
                                                                             b = b + 1
                                                                         Else
-                                                                            If Left(st, 1) = "^" Then
+                                                                            If Strings.Left(st, 1) = "^" Then
                                                                                 g.DrawString("2", fonttype2, Brushes.Black, xx + gx + 3, yy)
                                                                                 gx = gx + 12
                                                                                 b = b + 1
                                                                             Else
-                                                                                If Left(st, 1) = "Ò" Then
+                                                                                If Strings.Left(st, 1) = "Ò" Then
                                                                                     g.DrawString("2", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
                                                                                     gx = gx + 12
                                                                                     b = b + 1
                                                                                 Else
-                                                                                    If Left(st, 1) = "Ó" Then
+                                                                                    If Strings.Left(st, 1) = "Ó" Then
 
                                                                                         g.DrawString("3", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
                                                                                         gx = gx + 12
@@ -485,7 +485,7 @@ Public Class Form72
                                                                                         ' starts. The overline is drawn later; sflag2 and
                                                                                         ' sx12 carry its start point until a pass reaches
                                                                                         ' the check below.
-                                                                                        If Left(st, 1) = "¶" Then
+                                                                                        If Strings.Left(st, 1) = "¶" Then
 
                                                                                             g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                                                                             g4.DrawString("√", fonttype1, Brushes.Black, -7, 0)
@@ -497,7 +497,7 @@ Public Class Form72
                                                                                             sx12 = xx + gx + 3
 
                                                                                         Else
-                                                                                            If Left(st, 1) = "#" Then
+                                                                                            If Strings.Left(st, 1) = "#" Then
                                                                                                 ' '#numerator/denominator#' draws a fraction. hamifx
                                                                                                 ' is the text up to '/', hamiabzx the text up to the
                                                                                                 ' closing '#', which stays at the head of st for the
@@ -507,11 +507,11 @@ Public Class Form72
                                                                                                 ' here.
                                                                                                 st = st.Remove(0, 1) & "  "
                                                                                                 stpos = st.IndexOf("/")
-                                                                                                hamifx = Left(st, stpos)
+                                                                                                hamifx = Strings.Left(st, stpos)
 
                                                                                                 st = st.Remove(0, stpos + 1) & "                   　  "
                                                                                                 stpos = st.IndexOf("#")
-                                                                                                hamiabzx = Left(st, stpos)
+                                                                                                hamiabzx = Strings.Left(st, stpos)
                                                                                                 st = st.Remove(0, stpos) & "                    　 "
 
                                                                                                 gx = gx + 2
@@ -822,20 +822,20 @@ Public Class Form72
                                                                                                     End If
                                                                                                 End If
                                                                                             Else
-                                                                                                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + gx, yy)
+                                                                                                g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + gx, yy)
                                                                                                 ' LenB tells half-width from full-width. One
                                                                                                 ' Shift_JIS byte advances 14 pixels and one column,
                                                                                                 ' two bytes 28 pixels and two columns. Example:
                                                                                                 ' '(１)' takes 1 + 2 + 1 = 4 columns and 14 + 28 + 14
                                                                                                 ' = 56 pixels.
-                                                                                                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                                                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                                                                                                     gx = gx + 14
                                                                                                     b = b + 1
                                                                                                 Else
                                                                                                     ' '°' is two bytes in Shift_JIS but narrow when
                                                                                                     ' drawn, so it advances only 12 pixels while still
                                                                                                     ' counting two columns.
-                                                                                                    If Left(st, 1) = "°" Then
+                                                                                                    If Strings.Left(st, 1) = "°" Then
                                                                                                         gx = gx + 12
                                                                                                     Else
                                                                                                         gx = gx + 28
@@ -937,11 +937,11 @@ Public Class Form72
         b = 0
         stcount = st.Length
         For i = 1 To stcount
-            If Left(st, 1) >= "a" And Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
 
 
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + gx, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + gx, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     gx = gx + 22
                 Else
                     gx = gx + 15
@@ -950,12 +950,12 @@ Public Class Form72
 
             Else
 
-                If Left(st, 1) = "$" Then
+                If Strings.Left(st, 1) = "$" Then
                     st = st.Remove(0, 1) & "   "
 
 
                     stpos = st.IndexOf("$")
-                    st3 = Left(st, stpos)
+                    st3 = Strings.Left(st, stpos)
                     st4 = ""
 
                     For k = 1 To (st3.Length + 2)
@@ -970,30 +970,30 @@ Public Class Form72
                     gx = gx + st3.Length * 32
                     b = b + st3.Length
                 Else
-                    If Left(st, 1) = "Ò" Then
+                    If Strings.Left(st, 1) = "Ò" Then
 
                         g.DrawString("2", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
                         gx = gx + 12
                         b = b + 1
                     Else
-                        If Left(st, 1) = "Ó" Then
+                        If Strings.Left(st, 1) = "Ó" Then
 
                             g.DrawString("3", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
                             gx = gx + 12
                             b = b + 1
                         Else
-                            If Left(st, 1) = "~" Then
+                            If Strings.Left(st, 1) = "~" Then
                                 g3.DrawString("3", fonttype2, Brushes.Black, xx + gx + 3, yy)
                                 gx = gx + 12
                                 b = b + 1
                             Else
-                                If Left(st, 1) = "¡" Then
+                                If Strings.Left(st, 1) = "¡" Then
                                     g3.DrawString("4", fonttype2, Brushes.Black, xx + gx + 3, yy)
                                     gx = gx + 12
                                     b = b + 1
                                 Else
 
-                                    If Left(st, 1) = "Í" Then
+                                    If Strings.Left(st, 1) = "Í" Then
 
 
                                         g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
@@ -1006,7 +1006,7 @@ Public Class Form72
 
                                     Else
 
-                                        If Left(st, 1) = "Ì" Then
+                                        If Strings.Left(st, 1) = "Ì" Then
                                             g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                             g4.DrawString(")", fonttype1, Brushes.Black, -4, 0)
 
@@ -1016,7 +1016,7 @@ Public Class Form72
 
                                         Else
 
-                                            If Left(st, 1) = "Ú" Then
+                                            If Strings.Left(st, 1) = "Ú" Then
 
 
                                                 g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
@@ -1026,7 +1026,7 @@ Public Class Form72
                                                 b = b + 1
 
                                             Else
-                                                If Left(st, 1) = "Ù" Then
+                                                If Strings.Left(st, 1) = "Ù" Then
 
                                                     g4.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                                     g4.DrawString("}", fonttype1, Brushes.Black, -4, 0)
@@ -1035,12 +1035,12 @@ Public Class Form72
                                                     b = b + 1
 
                                                 Else
-                                                    If Left(st, 1) = "&" Then
+                                                    If Strings.Left(st, 1) = "&" Then
                                                         st = st.Remove(0, 1) & "   "
 
 
                                                         stpos = st.IndexOf("&")
-                                                        st3 = Left(st, stpos)
+                                                        st3 = Strings.Left(st, stpos)
                                                         st4 = ""
                                                         For k = 1 To (st3.Length + 2)
                                                             st4 = st4 & " "
@@ -1056,10 +1056,10 @@ Public Class Form72
                                                         b = b + 1
                                                         stgetu = st3
                                                         For kk1 = 1 To st3.Length
-                                                            If Left(stgetu, 1) >= "a" And Left(stgetu, i) < "{" Then
+                                                            If Strings.Left(stgetu, 1) >= "a" And Strings.Left(stgetu, i) < "{" Then
 
-                                                                g3.DrawString(Left(stgetu, 1), fntcc, Brushes.Black, xx + gx, yy - 6 + 3)
-                                                                If Left(stgetu, 1) = "m" Or Left(st, 1) = "w" Then
+                                                                g3.DrawString(Strings.Left(stgetu, 1), fntcc, Brushes.Black, xx + gx, yy - 6 + 3)
+                                                                If Strings.Left(stgetu, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                                                                     gx = gx + 18
                                                                 Else
                                                                     gx = gx + 18
@@ -1068,22 +1068,22 @@ Public Class Form72
                                                                 b = b + 1
                                                             Else
 
-                                                                If Left(stgetu, 1) = "^" Then
+                                                                If Strings.Left(stgetu, 1) = "^" Then
 
                                                                     g3.DrawString("2", fntt, Brushes.Black, xx + gx, yy)
 
                                                                     gx = gx + 10
                                                                     b = b + 1
                                                                 Else
-                                                                    If Left(stgetu, 1) >= "'" And Left(stgetu, 1) < ":" Then
+                                                                    If Strings.Left(stgetu, 1) >= "'" And Strings.Left(stgetu, 1) < ":" Then
 
-                                                                        g3.DrawString(Left(stgetu, 1), fnt, Brushes.Black, xx + gx, yy - 6 + 7)
+                                                                        g3.DrawString(Strings.Left(stgetu, 1), fnt, Brushes.Black, xx + gx, yy - 6 + 7)
 
                                                                         gx = gx + 15
                                                                         b = b + 1
                                                                     Else
 
-                                                                        g3.DrawString(Left(stgetu, 1), fnt, Brushes.Black, xx + gx, yy - 6 + 7)
+                                                                        g3.DrawString(Strings.Left(stgetu, 1), fnt, Brushes.Black, xx + gx, yy - 6 + 7)
 
                                                                         gx = gx + 23
                                                                         b = b + 1
@@ -1098,12 +1098,12 @@ Public Class Form72
                                                         ' 10, not taken from a stored start point.
                                                         g3.DrawLine(pen1b, xx + gx - st3.Length * 16 + 10, yy + 1, xx + gx + 5, yy + 1)
                                                     Else
-                                                        If Left(st, 1) = "@" Then
+                                                        If Strings.Left(st, 1) = "@" Then
                                                             st = st.Remove(0, 1) & "   "
 
 
                                                             stpos = st.IndexOf("@")
-                                                            st3 = Left(st, stpos)
+                                                            st3 = Strings.Left(st, stpos)
                                                             st4 = ""
                                                             For k = 1 To (st3.Length + 2)
                                                                 st4 = st4 & " "
@@ -1116,12 +1116,12 @@ Public Class Form72
                                                             b = b + st3.Length
 
                                                         Else
-                                                            If Left(st, 1) = "¢" Then
+                                                            If Strings.Left(st, 1) = "¢" Then
                                                                 st = st.Remove(0, 1) & "   "
 
 
                                                                 stpos = st.IndexOf("¢")
-                                                                st3 = Left(st, stpos)
+                                                                st3 = Strings.Left(st, stpos)
                                                                 st4 = ""
                                                                 For k = 1 To (st3.Length + 2)
                                                                     st4 = st4 & " "
@@ -1138,39 +1138,39 @@ Public Class Form72
                                                                 gx = gx + st3.Length * 16
                                                                 b = b + st3.Length
                                                             Else
-                                                                If Left(st, 1) = "Æ" Then
+                                                                If Strings.Left(st, 1) = "Æ" Then
                                                                     g3.DrawString("+", fonttype1, Brushes.Black, xx + gx + 3, yy - 2)
                                                                     g3.DrawString("-", fonttype1, Brushes.Black, xx + gx + 3, yy + 8)
                                                                     gx = gx + 17
                                                                     b = b + 1
                                                                 Else
-                                                                    If Left(st, 1) = "^" Then
+                                                                    If Strings.Left(st, 1) = "^" Then
                                                                         g3.DrawString("2", fonttype2, Brushes.Black, xx + gx + 3, yy)
                                                                         gx = gx + 12
                                                                         b = b + 1
                                                                     Else
 
-                                                                        If Left(st, 1) = "Ò" Then
+                                                                        If Strings.Left(st, 1) = "Ò" Then
 
                                                                             g3.DrawString("2", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
                                                                             gx = gx + 12
                                                                             b = b + 1
                                                                         Else
-                                                                            If Left(st, 1) = "Ó" Then
+                                                                            If Strings.Left(st, 1) = "Ó" Then
                                                                                 g3.DrawString("3", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
 
                                                                                 gx = gx + 12
                                                                                 b = b + 1
                                                                             Else
 
-                                                                                If Left(st, 1) = "#" Then
+                                                                                If Strings.Left(st, 1) = "#" Then
                                                                                     st = st.Remove(0, 1) & "  "
                                                                                     stpos = st.IndexOf("/")
-                                                                                    hamifx = Left(st, stpos)
+                                                                                    hamifx = Strings.Left(st, stpos)
 
                                                                                     st = st.Remove(0, stpos + 1) & "                   　  "
                                                                                     stpos = st.IndexOf("#")
-                                                                                    hamiabzx = Left(st, stpos)
+                                                                                    hamiabzx = Strings.Left(st, stpos)
                                                                                     st = st.Remove(0, stpos) & "                    　 "
 
                                                                                     gx = gx + 2
@@ -1329,12 +1329,12 @@ Public Class Form72
                                                                                     End If
 
                                                                                 Else
-                                                                                    g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + gx, yy)
-                                                                                    If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                                    g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + gx, yy)
+                                                                                    If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                                                                                         gx = gx + 14
                                                                                         b = b + 1
                                                                                     Else
-                                                                                        If Left(st, 1) = "°" Then
+                                                                                        If Strings.Left(st, 1) = "°" Then
                                                                                             gx = gx + 12
                                                                                         Else
                                                                                             gx = gx + 28

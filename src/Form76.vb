@@ -33,7 +33,7 @@ Public Class Form76
     Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
     Dim fntc As New Font("Times New Roman", 26)
     Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
-    Dim fntccb As New Font("Times New Roman", 22, FontStyle.Italic + FontStyle.Bold)
+    Dim fntccb As New Font("Times New Roman", 22, FontStyle.Italic Or FontStyle.Bold)
 
     Dim fntg As New Font("ＭＳ 明朝", 16)
     Dim fntgi As New Font("ＭＳ 明朝", 16, FontStyle.Italic)
@@ -210,20 +210,20 @@ Public Class Form76
         For ruiji = 1 To st.Length
             ' "Þ" and "Ý" turn flg on and off. They draw nothing and advance neither han nor zen.
             ' flg only affects how plain denominator characters are placed inside later fractions.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 flg = True
             Else
-                If Left(st, 1) = "Ý" Then
+                If Strings.Left(st, 1) = "Ý" Then
                     flg = False
 
                 Else
                     ' Only a to z reach this branch, because "{" comes right after "z" in
                     ' character order. Lowercase letters are variables and use fonttype3.
-                    If Left(st, 1) >= "a" And Left(st, ruiji) < "{" Then
-                        g.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + han, yy - 6 + 2)
+                    If Strings.Left(st, 1) >= "a" And Strings.Left(st, ruiji) < "{" Then
+                        g.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + han, yy - 6 + 2)
                         ' "m" and "w" get 22 px instead of 15 px because they are wider in the
                         ' italic font.
-                        If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                        If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             han = han + 22
                         Else
                             han = han + 15
@@ -233,7 +233,7 @@ Public Class Form76
                     Else
                         ' Exponent token, written as "$text$". The whole body is drawn as one
                         ' italic string and advances 32 px per character.
-                        If Left(st, 1) = "$" Then '累乗の値を取得
+                        If Strings.Left(st, 1) = "$" Then '累乗の値を取得
                             st = st.Remove(0, 1)
                             ' The token body is whatever lies between this marker and the next
                             ' "$". The closing "$" must be present: without it IndexOf returns -1.
@@ -242,7 +242,7 @@ Public Class Form76
                             ' loop ends.
                             st = st & "   " '小さい文字の幅を取得する都合
                             kz = st.IndexOf("$")
-                            sts = Left(st, kz)
+                            sts = Strings.Left(st, kz)
                             stu = ""
                             For ik = 1 To sts.Length + 2
                                 stu = stu & " "
@@ -254,24 +254,24 @@ Public Class Form76
                             zen = zen + sts.Length
                         Else
                             ' "Ò" and "Ó" draw a small 2 or 3 raised 12 px above the row.
-                            If Left(st, 1) = "Ò" Then '学年
+                            If Strings.Left(st, 1) = "Ò" Then '学年
                                 g.DrawString("2", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
                                 han = han + 12
                                 zen = zen + 1
                             Else
-                                If Left(st, 1) = "Ó" Then '学期
+                                If Strings.Left(st, 1) = "Ó" Then '学期
                                     g.DrawString("3", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
                                     han = han + 12
                                     zen = zen + 1
                                 Else
                                     ' "~" and "¡" draw a small 3 or 4 at the row's own top offset,
                                     ' not raised.
-                                    If Left(st, 1) = "~" Then '下付き文字9 進数の3
+                                    If Strings.Left(st, 1) = "~" Then '下付き文字9 進数の3
                                         g.DrawString("3", fonttype2, Brushes.Black, xx + han + 3, yy + 0)
                                         han = han + 12
                                         zen = zen + 1
                                     Else
-                                        If Left(st, 1) = "¡" Then '下付き文字　学期番号
+                                        If Strings.Left(st, 1) = "¡" Then '下付き文字　学期番号
                                             g.DrawString("4", fonttype2, Brushes.Black, xx + han + 3, yy + 0)
                                             han = han + 12
                                             zen = zen + 1
@@ -281,7 +281,7 @@ Public Class Form76
                                             ' bracket spans the two rows of a fraction. The tile's
                                             ' whitened area covers whatever was already drawn
                                             ' below it on the sheet.
-                                            If Left(st, 1) = "Í" Then '（掛
+                                            If Strings.Left(st, 1) = "Í" Then '（掛
                                                 gb.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                 gb.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                                                 g.DrawImage(bmp, xx + han + 5, yy - 12, 50, 200)
@@ -289,7 +289,7 @@ Public Class Form76
                                                 han = han + 11
                                                 zen = zen + 1
                                             Else
-                                                If Left(st, 1) = "Ì" Then '/）掛
+                                                If Strings.Left(st, 1) = "Ì" Then '/）掛
                                                     gb.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                     gb.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                                                     g.DrawImage(bmp, xx + han + 3, yy - 12, 50, 200)
@@ -298,7 +298,7 @@ Public Class Form76
                                                 Else
                                                     ' "Ú" and "Ù" are brace counterparts of "Í" and "Ì",
                                                     ' with the same offsets and advances.
-                                                    If Left(st, 1) = "Ú" Then '分子合併
+                                                    If Strings.Left(st, 1) = "Ú" Then '分子合併
                                                         gb.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                         gb.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                                                         g.DrawImage(bmp, xx + han + 5, yy - 12, 50, 200)
@@ -306,7 +306,7 @@ Public Class Form76
                                                         han = han + 11
                                                         zen = zen + 1
                                                     Else
-                                                        If Left(st, 1) = "Ù" Then '分母合併
+                                                        If Strings.Left(st, 1) = "Ù" Then '分母合併
                                                             gb.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                             gb.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                                                             g.DrawImage(bmp, xx + han + 3, yy - 12, 50, 200)
@@ -316,11 +316,11 @@ Public Class Form76
                                                             ' Root token, written as "&radicand&". The √ and
                                                             ' each radicand character are drawn one at a time,
                                                             ' then a bar is drawn over them at yy + 1.
-                                                            If Left(st, 1) = "&" Then '根号
+                                                            If Strings.Left(st, 1) = "&" Then '根号
                                                                 st = st.Remove(0, 1)
                                                                 st = st & "   "
                                                                 kz = st.IndexOf("&")
-                                                                sts = Left(st, kz)
+                                                                sts = Strings.Left(st, kz)
                                                                 stu = ""
                                                                 For ik = 1 To sts.Length + 2
                                                                     stu = stu & " "
@@ -338,9 +338,9 @@ Public Class Form76
 
                                                                 stf = sts
                                                                 For ik = 1 To sts.Length
-                                                                    If Left(stf, 1) >= "a" And Left(stf, ruiji) < "{" Then
-                                                                        g.DrawString(Left(stf, 1), fonttype3, Brushes.Black, xx + han, yy - 6 + 3)
-                                                                        If Left(stf, 1) = "m" Or Left(st, 1) = "w" Then
+                                                                    If Strings.Left(stf, 1) >= "a" And Strings.Left(stf, ruiji) < "{" Then
+                                                                        g.DrawString(Strings.Left(stf, 1), fonttype3, Brushes.Black, xx + han, yy - 6 + 3)
+                                                                        If Strings.Left(stf, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                                                                             han = han + 18
                                                                         Else
                                                                             han = han + 18
@@ -350,17 +350,17 @@ Public Class Form76
                                                                     Else
                                                                         ' Inside a radicand, "^", "~" and "¡" become small
                                                                         ' 2, 3 and 4, each 10 px wide.
-                                                                        If Left(stf, 1) = "^" Then
+                                                                        If Strings.Left(stf, 1) = "^" Then
                                                                             g.DrawString("2", fntt, Brushes.Black, xx + han + 4, yy)
                                                                             han = han + 10
                                                                             zen = zen + 1
                                                                         Else
-                                                                            If Left(stf, 1) = "~" Then
+                                                                            If Strings.Left(stf, 1) = "~" Then
                                                                                 g.DrawString("3", fntt, Brushes.Black, xx + han + 4, yy)
                                                                                 han = han + 10
                                                                                 zen = zen + 1
                                                                             Else
-                                                                                If Left(stf, 1) = "¡" Then
+                                                                                If Strings.Left(stf, 1) = "¡" Then
                                                                                     g.DrawString("4", fntt, Brushes.Black, xx + han + 4, yy)
                                                                                     han = han + 10
                                                                                     zen = zen + 1
@@ -368,12 +368,12 @@ Public Class Form76
                                                                                     ' The range ' to 9 covers the ASCII digits and the
                                                                                     ' punctuation ' ( ) * + , - . /. These advance 15
                                                                                     ' px. Every other character advances 23 px.
-                                                                                    If Left(stf, 1) >= "'" And Left(stf, 1) < ":" Then
-                                                                                        g.DrawString(Left(stf, 1), fonttype1, Brushes.Black, xx + han, yy - 6 + 7)  '\のところでいれる
+                                                                                    If Strings.Left(stf, 1) >= "'" And Strings.Left(stf, 1) < ":" Then
+                                                                                        g.DrawString(Strings.Left(stf, 1), fonttype1, Brushes.Black, xx + han, yy - 6 + 7)  '\のところでいれる
                                                                                         han = han + 15
                                                                                         zen = zen + 1
                                                                                     Else
-                                                                                        g.DrawString(Left(stf, 1), fonttype1, Brushes.Black, xx + han, yy - 6 + 7)  '\のところではいらないから
+                                                                                        g.DrawString(Strings.Left(stf, 1), fonttype1, Brushes.Black, xx + han, yy - 6 + 7)  '\のところではいらないから
                                                                                         han = han + 23
                                                                                         zen = zen + 1
                                                                                     End If
@@ -389,11 +389,11 @@ Public Class Form76
                                                                 ' string, so its characters keep the font's own
                                                                 ' spacing. It advances 16 px and one zen unit per
                                                                 ' character.
-                                                                If Left(st, 1) = "@" Then '合併させる文字
+                                                                If Strings.Left(st, 1) = "@" Then '合併させる文字
                                                                     st = st.Remove(0, 1)
                                                                     st = st & "   "
                                                                     kz = st.IndexOf("@")
-                                                                    sts = Left(st, kz)
+                                                                    sts = Strings.Left(st, kz)
                                                                     stu = ""
                                                                     For ik = 1 To sts.Length + 2
                                                                         stu = stu & " "
@@ -408,11 +408,11 @@ Public Class Form76
                                                                     ' sweeping 170° is the upper half of a 10 px-high
                                                                     ' ellipse, drawn just above the text. It is 24 px
                                                                     ' wide for two characters and 36 px otherwise.
-                                                                    If Left(st, 1) = "¢" Then '弧
+                                                                    If Strings.Left(st, 1) = "¢" Then '弧
                                                                         st = st.Remove(0, 1)
                                                                         st = st & "   "
                                                                         kz = st.IndexOf("¢")
-                                                                        sts = Left(st, kz)
+                                                                        sts = Strings.Left(st, kz)
                                                                         stu = ""
                                                                         For ik = 1 To sts.Length + 2
                                                                             stu = stu & " "
@@ -431,7 +431,7 @@ Public Class Form76
                                                                     Else
                                                                         ' ± is built from a "+" and a "-" drawn 10 px apart,
                                                                         ' in a slot 17 px wide.
-                                                                        If Left(st, 1) = "Æ" Then '±
+                                                                        If Strings.Left(st, 1) = "Æ" Then '±
                                                                             g.DrawString("+", fonttype1, Brushes.Black, xx + han + 3, yy - 2)
                                                                             g.DrawString("-", fonttype1, Brushes.Black, xx + han + 3, yy + 8)
                                                                             han = han + 17
@@ -440,17 +440,17 @@ Public Class Form76
 
                                                                             ' "^" outside a root or fraction is a small 2 at the
                                                                             ' row's top offset, 12 px wide.
-                                                                            If Left(st, 1) = "^" Then
+                                                                            If Strings.Left(st, 1) = "^" Then
                                                                                 g.DrawString("2", fonttype2, Brushes.Black, xx + han + 3, yy + 0)
                                                                                 han = han + 12
                                                                                 zen = zen + 1
                                                                             Else
-                                                                                If Left(st, 1) = "Ò" Then '学年
+                                                                                If Strings.Left(st, 1) = "Ò" Then '学年
                                                                                     g.DrawString("2", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
                                                                                     han = han + 12
                                                                                     zen = zen + 1
                                                                                 Else
-                                                                                    If Left(st, 1) = "Ó" Then '学期
+                                                                                    If Strings.Left(st, 1) = "Ó" Then '学期
                                                                                         g.DrawString("3", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
                                                                                         han = han + 12
                                                                                         zen = zen + 1
@@ -460,7 +460,7 @@ Public Class Form76
                                                                                         ' to 180 px high, so it reaches below the row. flg2
                                                                                         ' and itetsu2 carry the bar's start into the next
                                                                                         ' pass.
-                                                                                        If Left(st, 1) = "¶" Then '根号  横書きの下付き
+                                                                                        If Strings.Left(st, 1) = "¶" Then '根号  横書きの下付き
                                                                                             gb.FillRectangle(Brushes.White, 0, 0, 50, 100)
 
                                                                                             gb.DrawString("√", fonttype1, Brushes.Black, -7, 0)
@@ -485,15 +485,15 @@ Public Class Form76
                                                                                             ' the end of the pass. Both parts go into this one
                                                                                             ' pass, so the long padding appended twice keeps the
                                                                                             ' fixed loop count fed.
-                                                                                            If Left(st, 1) = "#" Then '分数
+                                                                                            If Strings.Left(st, 1) = "#" Then '分数
                                                                                                 st = st.Remove(0, 1)
                                                                                                 st = st & "  "
                                                                                                 kz = st.IndexOf("/")
-                                                                                                sts = Left(st, kz)
+                                                                                                sts = Strings.Left(st, kz)
                                                                                                 st = st.Remove(0, kz + 1)
                                                                                                 st = st & "                   　  "  '幅が足らない場合があるため添加
                                                                                                 kz = st.IndexOf("#")
-                                                                                                stu = Left(st, kz)
+                                                                                                stu = Strings.Left(st, kz)
                                                                                                 st = st.Remove(0, kz)
                                                                                                 st = st & "                    　 "
                                                                                                 han = han + 2
@@ -792,14 +792,14 @@ Public Class Form76
 
                                                                                                 ' Plain character. Its advance depends on half- or
                                                                                                 ' full-width, as tested below.
-                                                                                                g.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + han, yy)
+                                                                                                g.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + han, yy)
 
                                                                                                 ' A character whose Shift_JIS byte count equals its
                                                                                                 ' length is treated as half-width: 14 px and one
                                                                                                 ' unit of zen. Anything else is full-width: 28 px
                                                                                                 ' and two units. For example, "A" is one byte and
                                                                                                 ' "あ" is two.
-                                                                                                If Left(st, 1).Length = LenB(Left(st, 1)) Then  ' 半角である？
+                                                                                                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then  ' 半角である？
                                                                                                     han = han + 14
                                                                                                     zen = zen + 1
 
@@ -807,7 +807,7 @@ Public Class Form76
                                                                                                     ' "°" counts as full-width for wrapping, since it
                                                                                                     ' takes two Shift_JIS bytes, but it advances only 12
                                                                                                     ' px.
-                                                                                                    If Left(st, 1) = "°" Then
+                                                                                                    If Strings.Left(st, 1) = "°" Then
                                                                                                         han = han + 12
                                                                                                     Else
                                                                                                         han = han + 28
@@ -905,9 +905,9 @@ Public Class Form76
 
         For ruiji = 1 To st.Length
 
-            If Left(st, 1) >= "a" And Left(st, ruiji) <= "z" Then
-                g3.DrawString(Left(st, 1), fonttype3, Brushes.Black, xx + han, yy - 6 + 2)
-                If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, ruiji) <= "z" Then
+                g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + han, yy - 6 + 2)
+                If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     han = han + 22
                 Else
                     han = han + 15
@@ -915,11 +915,11 @@ Public Class Form76
 
                 zen = zen + 1
             Else
-                If Left(st, 1) = "$" Then '累乗の値を取得
+                If Strings.Left(st, 1) = "$" Then '累乗の値を取得
                     st = st.Remove(0, 1)
                     st = st & "   " '小さい文字の幅を取得する都合
                     kz = st.IndexOf("$")
-                    sts = Left(st, kz)
+                    sts = Strings.Left(st, kz)
                     stu = ""
                     For ik = 1 To sts.Length + 2
                         stu = stu & " "
@@ -930,27 +930,27 @@ Public Class Form76
                     han = han + sts.Length * 32
                     zen = zen + sts.Length
                 Else
-                    If Left(st, 1) = "Ò" Then '学年
+                    If Strings.Left(st, 1) = "Ò" Then '学年
                         g.DrawString("2", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
                         han = han + 12
                         zen = zen + 1
                     Else
-                        If Left(st, 1) = "Ó" Then '学期
+                        If Strings.Left(st, 1) = "Ó" Then '学期
                             g.DrawString("3", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
                             han = han + 12
                             zen = zen + 1
                         Else
-                            If Left(st, 1) = "~" Then '下付き文字9 進数の3
+                            If Strings.Left(st, 1) = "~" Then '下付き文字9 進数の3
                                 g3.DrawString("3", fonttype2, Brushes.Black, xx + han + 3, yy + 0)
                                 han = han + 12
                                 zen = zen + 1
                             Else
-                                If Left(st, 1) = "¡" Then '下付き文字4 学期番号
+                                If Strings.Left(st, 1) = "¡" Then '下付き文字4 学期番号
                                     g3.DrawString("4", fonttype2, Brushes.Black, xx + han + 3, yy + 0)
                                     han = han + 12
                                     zen = zen + 1
                                 Else
-                                    If Left(st, 1) = "Í" Then '（掛
+                                    If Strings.Left(st, 1) = "Í" Then '（掛
                                         gb.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                         gb.DrawString("(", fonttype1, Brushes.Black, -7, 0)
                                         g3.DrawImage(bmp, xx + han + 5, yy - 12, 50, 200)
@@ -958,14 +958,14 @@ Public Class Form76
                                         han = han + 11
                                         zen = zen + 1
                                     Else
-                                        If Left(st, 1) = "Ì" Then '/）掛
+                                        If Strings.Left(st, 1) = "Ì" Then '/）掛
                                             gb.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                             gb.DrawString(")", fonttype1, Brushes.Black, -4, 0)
                                             g3.DrawImage(bmp, xx + han + 3, yy - 12, 50, 200)
                                             han = han + 14 - 5 + 3
                                             zen = zen + 1
                                         Else
-                                            If Left(st, 1) = "Ú" Then '分子合併
+                                            If Strings.Left(st, 1) = "Ú" Then '分子合併
                                                 gb.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                                 gb.DrawString("{", fonttype1, Brushes.Black, -7, 0)
                                                 g3.DrawImage(bmp, xx + han + 5, yy - 12, 50, 200)
@@ -973,18 +973,18 @@ Public Class Form76
                                                 han = han + 11
                                                 zen = zen + 1
                                             Else
-                                                If Left(st, 1) = "Ù" Then '分母合併
+                                                If Strings.Left(st, 1) = "Ù" Then '分母合併
                                                     gb.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                                     gb.DrawString("}", fonttype1, Brushes.Black, -4, 0)
                                                     g3.DrawImage(bmp, xx + han + 3, yy - 12, 50, 200)
                                                     han = han + 14 - 5 + 3
                                                     zen = zen + 1
                                                 Else
-                                                    If Left(st, 1) = "&" Then '根号
+                                                    If Strings.Left(st, 1) = "&" Then '根号
                                                         st = st.Remove(0, 1)
                                                         st = st & "   "
                                                         kz = st.IndexOf("&")
-                                                        sts = Left(st, kz)
+                                                        sts = Strings.Left(st, kz)
                                                         stu = ""
                                                         For ik = 1 To sts.Length + 2
                                                             stu = stu & " "
@@ -998,9 +998,9 @@ Public Class Form76
                                                         zen = zen + 1
                                                         stf = sts
                                                         For ik = 1 To sts.Length
-                                                            If Left(stf, 1) >= "a" And Left(stf, ruiji) < "{" Then
-                                                                g3.DrawString(Left(stf, 1), fntcc, Brushes.Black, xx + han, yy - 6 + 3)
-                                                                If Left(stf, 1) = "m" Or Left(st, 1) = "w" Then
+                                                            If Strings.Left(stf, 1) >= "a" And Strings.Left(stf, ruiji) < "{" Then
+                                                                g3.DrawString(Strings.Left(stf, 1), fntcc, Brushes.Black, xx + han, yy - 6 + 3)
+                                                                If Strings.Left(stf, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                                                                     han = han + 18
                                                                 Else
                                                                     han = han + 18
@@ -1008,17 +1008,17 @@ Public Class Form76
 
                                                                 zen = zen + 1
                                                             Else
-                                                                If Left(stf, 1) = "^" Then
+                                                                If Strings.Left(stf, 1) = "^" Then
                                                                     g3.DrawString("2", fntt, Brushes.Black, xx + han, yy)
                                                                     han = han + 10
                                                                     zen = zen + 1
                                                                 Else
-                                                                    If Left(stf, 1) >= "'" And Left(stf, 1) < ":" Then
-                                                                        g3.DrawString(Left(stf, 1), fnt, Brushes.Black, xx + han, yy - 6 + 7)  '\のところでいれる
+                                                                    If Strings.Left(stf, 1) >= "'" And Strings.Left(stf, 1) < ":" Then
+                                                                        g3.DrawString(Strings.Left(stf, 1), fnt, Brushes.Black, xx + han, yy - 6 + 7)  '\のところでいれる
                                                                         han = han + 15
                                                                         zen = zen + 1
                                                                     Else
-                                                                        g3.DrawString(Left(stf, 1), fnt, Brushes.Black, xx + han, yy - 6 + 7)  '\のところではいらないから
+                                                                        g3.DrawString(Strings.Left(stf, 1), fnt, Brushes.Black, xx + han, yy - 6 + 7)  '\のところではいらないから
                                                                         han = han + 23
                                                                         zen = zen + 1
                                                                     End If
@@ -1032,11 +1032,11 @@ Public Class Form76
                                                         ' xx+h+27 to xx+h+54.
                                                         g3.DrawLine(pen1b, xx + han - sts.Length * 16 + 10, yy + 1, xx + han + 5, yy + 1)
                                                     Else
-                                                        If Left(st, 1) = "@" Then '合併させる文字
+                                                        If Strings.Left(st, 1) = "@" Then '合併させる文字
                                                             st = st.Remove(0, 1)
                                                             st = st & "   "
                                                             kz = st.IndexOf("@")
-                                                            sts = Left(st, kz)
+                                                            sts = Strings.Left(st, kz)
                                                             stu = ""
                                                             For ik = 1 To sts.Length + 2
                                                                 stu = stu & " "
@@ -1047,11 +1047,11 @@ Public Class Form76
                                                             han = han + sts.Length * 16
                                                             zen = zen + sts.Length
                                                         Else
-                                                            If Left(st, 1) = "¢" Then '弧
+                                                            If Strings.Left(st, 1) = "¢" Then '弧
                                                                 st = st.Remove(0, 1)
                                                                 st = st & "   "
                                                                 kz = st.IndexOf("¢")
-                                                                sts = Left(st, kz)
+                                                                sts = Strings.Left(st, kz)
                                                                 stu = ""
                                                                 For ik = 1 To sts.Length + 2
                                                                     stu = stu & " "
@@ -1068,38 +1068,38 @@ Public Class Form76
                                                                 han = han + sts.Length * 16
                                                                 zen = zen + sts.Length
                                                             Else
-                                                                If Left(st, 1) = "Æ" Then '±
+                                                                If Strings.Left(st, 1) = "Æ" Then '±
                                                                     g3.DrawString("+", fonttype1, Brushes.Black, xx + han + 3, yy - 2)
                                                                     g3.DrawString("-", fonttype1, Brushes.Black, xx + han + 3, yy + 8)
                                                                     han = han + 17
                                                                     zen = zen + 1
                                                                 Else
-                                                                    If Left(st, 1) = "^" Then '上付き文字
+                                                                    If Strings.Left(st, 1) = "^" Then '上付き文字
                                                                         g3.DrawString("2", fonttype2, Brushes.Black, xx + han + 3, yy + 0)
                                                                         han = han + 12
                                                                         zen = zen + 1
                                                                     Else
-                                                                        If Left(st, 1) = "Ò" Then '学年
+                                                                        If Strings.Left(st, 1) = "Ò" Then '学年
                                                                             g3.DrawString("2", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
                                                                             han = han + 12
                                                                             zen = zen + 1
                                                                         Else
-                                                                            If Left(st, 1) = "Ó" Then '学期
+                                                                            If Strings.Left(st, 1) = "Ó" Then '学期
                                                                                 g3.DrawString("3", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
                                                                                 han = han + 12
                                                                                 zen = zen + 1
 
 
                                                                             Else
-                                                                                If Left(st, 1) = "#" Then '分数
+                                                                                If Strings.Left(st, 1) = "#" Then '分数
                                                                                     st = st.Remove(0, 1)
                                                                                     st = st & "  "
                                                                                     kz = st.IndexOf("/")
-                                                                                    sts = Left(st, kz)
+                                                                                    sts = Strings.Left(st, kz)
                                                                                     st = st.Remove(0, kz + 1)
                                                                                     st = st & "                   　  "  '幅が足らない場合があるため添加
                                                                                     kz = st.IndexOf("#")
-                                                                                    stu = Left(st, kz)
+                                                                                    stu = Strings.Left(st, kz)
                                                                                     st = st.Remove(0, kz)
                                                                                     st = st & "                    　 "
                                                                                     han = han + 2
@@ -1248,15 +1248,15 @@ Public Class Form76
                                                                                     End If
                                                                                 Else
 
-                                                                                    g3.DrawString(Left(st, 1), fonttype1, Brushes.Black, xx + han, yy)
+                                                                                    g3.DrawString(Strings.Left(st, 1), fonttype1, Brushes.Black, xx + han, yy)
 
-                                                                                    If Left(st, 1).Length = LenB(Left(st, 1)) Then  ' 半角である？
+                                                                                    If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then  ' 半角である？
                                                                                         han = han + 14
                                                                                         zen = zen + 1
 
 
                                                                                     Else
-                                                                                        If Left(st, 1) = "°" Then
+                                                                                        If Strings.Left(st, 1) = "°" Then
                                                                                             han = han + 12
                                                                                         Else
                                                                                             han = han + 28
