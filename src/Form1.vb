@@ -28,4 +28,8 @@ Public Class Form1
         Form71.Show()
     End Sub
 
+    Private Sub Button15_Click(sender As Object, e As EventArgs) Handles Button15.Click
+        Form151.Show()
+    End Sub
+
 End Class

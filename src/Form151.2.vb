@@ -3,13 +3,15 @@ Imports System.Data.OleDb
 Partial Public Class Form151
     Inherits Form
 
-    Dim g As Graphics
-    Dim g3 As Graphics
-    Dim fnt As Font
-    Dim fnti As Font
-    Dim fntcc As Font
-    Dim fntt As Font
-    Dim pen1b As Pen
+    Dim img As New Bitmap(1300, 610)
+    Dim g As Graphics = Graphics.FromImage(img)
+    Dim img3 As New Bitmap(1980 * 1 \ 2 + 100, 140)
+    Dim g3 As Graphics = Graphics.FromImage(img3)
+    Dim fnt As New Font("ＭＳ 明朝", 20)
+    Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
+    Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
+    Dim fntt As New Font("ＭＳ Ｐゴシック", 12)
+    Dim pen1b As New Pen(Color.Black, 1)
 
     ''' <summary>
     ''' Draws st from (xx, yy), turning inline codes into maths notation and wrapping by su. j

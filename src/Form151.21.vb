@@ -639,7 +639,7 @@ Partial Public Class Form151
             If rnd.Next(0, 2) < 1 Then
                 b = -1 * b
             End If
-        Loop While Math.Abs(a) = Math.Abs(b)
+        Loop While Math.Abs(a) = Math.Abs(b) Or Math.Abs(a + b) > 55
 
         ' Repeats until |c| ≠ |d|, c*d ≠ a*b and c+d = a+b. So re is always 0 and rp never is, and
         ' the right side holds only a constant. Example: a=2, b=3, c=1, d=4 gives "(x+1)(x+4)=-2".

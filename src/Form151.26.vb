@@ -779,6 +779,7 @@ Partial Public Class Form151
         If stkota0 = stkota1 Then '例えばa= -b　など
             stkota1 = stkota2
             stkota2 = stkota3
+            stkota3 = ""
         End If
 
         monst0 = mon

@@ -1,9 +1,9 @@
 Partial Public Class Form151
     Inherits System.Windows.Forms.Form
 
-    Public moniti() As Integer
-    Public monkotas(), mondai() As String
-    Public monstkota0(), monstkota1(), monstkota2() As String
+    Public moniti(100) As Integer
+    Public monkotas(100), mondai(100) As String
+    Public monstkota0(100), monstkota1(100), monstkota2(100) As String
 
     ''' <summary>
     ''' Builds one problem: where the parabola y=(b/a)x^ meets the line through its points at one
@@ -428,7 +428,7 @@ Partial Public Class Form151
         ' When the first equation already matches its expanded form, the later steps move up one
         ' place so the same equation is not listed twice.
         If stkota0 = stkota1 Then
-            stkota1 = stkota2 : stkota2 = stkota3
+            stkota1 = stkota2 : stkota2 = stkota3 : stkota3 = ""
         End If
     End Sub
 

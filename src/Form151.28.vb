@@ -3,14 +3,14 @@ Imports System.Text
 Partial Public Class Form151
     Inherits System.Windows.Forms.Form
 
-    Public monstkota3() As String     '表示用
-    Public monstkota4() As String     '表示用
-    Public monstkota5() As String     '表示用
-    Public monstkota6() As String     '表示用
-    Public monstkota7() As String     '表示用
-    Public monstkota8() As String     '表示用
+    Public monstkota3(100) As String     '表示用
+    Public monstkota4(100) As String     '表示用
+    Public monstkota5(100) As String     '表示用
+    Public monstkota6(100) As String     '表示用
+    Public monstkota7(100) As String     '表示用
+    Public monstkota8(100) As String     '表示用
 
-    Public mkind() As Integer
+    Public mkind(100) As Integer
     ''' <summary>
     ''' Number of the six problems for which miti(10) was 20 after the SikiAtai call.
     ''' </summary>

@@ -4,7 +4,7 @@ Partial Public Class Form151
     ''' <summary>
     ''' Must hold a Random before any Siki method runs, since every one of them calls rnd.Next.
     ''' </summary>
-    Dim rnd As Random
+    Dim rnd As New Random()
 
     ''' <summary>
     ''' Returns the factors of num over the primes 2 to 109 as text, in ascending order, with each
@@ -187,14 +187,15 @@ Partial Public Class Form151
     End Function
 
     Sub syoki()
-
+        stkota0 = "" : stkota1 = "" : stkota2 = "" : stkota3 = "" : stkota4 = ""
+        stkota5 = "" : stkota6 = "" : stkota7 = "" : stkota8 = ""
     End Sub
     ''' <summary>
     ''' monst needs index 0 and miti needs index 1 allocated before a Siki method is called. The
     ''' methods write into these arrays but never size them.
     ''' </summary>
-    Public monst() As String
-    Public miti() As Integer
+    Public monst(20) As String
+    Public miti(20) As Integer
     ''' <summary>
     ''' Each Siki method leaves the question in monst0, the worked step in stkota0 and the expanded
     ''' answer in both mkota0 and stkota1, and it clears stkota2.

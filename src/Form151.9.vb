@@ -29,14 +29,16 @@ Partial Public Class Form151
             Case 0 : s3 = "x"
             Case 1 : s3 = "a"
         End Select
-        ' c is 1 to 5 and d is ±1 to 5, so the loop only rejects a positive d equal to c.
         Do
-            c = rnd.Next(1, 6)
-            d = rnd.Next(1, 6) : If rnd.Next(0, 2) < 1 Then d = -1 * d
-        Loop Until c <> d
-        e = rnd.Next(1, 7)
-        b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b
-        a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a
+            ' c is 1 to 5 and d is ±1 to 5, so the loop only rejects a positive d equal to c.
+            Do
+                c = rnd.Next(1, 6)
+                d = rnd.Next(1, 6) : If rnd.Next(0, 2) < 1 Then d = -1 * d
+            Loop Until c <> d
+            e = rnd.Next(1, 7)
+            b = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then b = -1 * b
+            a = rnd.Next(1, 10) : If rnd.Next(0, 2) < 1 Then a = -1 * a
+        Loop While e = c * c And -2 * c * d + e * (b + a) = 0 And e * b * a = d * d
         Select Case c
             Case Is < -1 : s1 = c.ToString & s3
             Case -1 : s1 = "-" & s3

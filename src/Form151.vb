@@ -2,6 +2,46 @@ Partial Public Class Form151
     Inherits Form
 
     ''' <summary>
+    ''' Gives the Shift_JIS byte count: 1 for ASCII and half-width katakana, 2 for full-width
+    ''' characters. Gyou2 uses it to tell half-width from full-width.
+    ''' </summary>
+    Public Shared Function LenB(ByVal stTarget As String) As Integer
+        Return System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(stTarget)
+    End Function
+
+    ''' <summary>
+    ''' Returns the whole string when iLength exceeds its length. A negative iLength makes Substring
+    ''' throw.
+    ''' </summary>
+    Public Shared Function SRight(ByVal stTarget As String, ByVal iLength As Integer) As String
+
+        If iLength > stTarget.Length Then
+            Return stTarget
+        End If
+
+        Return stTarget.Substring(stTarget.Length - iLength)
+
+    End Function
+
+    ''' <summary>
+    ''' Returns the whole string when iLength exceeds its length. A negative iLength makes Substring
+    ''' throw.
+    ''' </summary>
+    Public Shared Function SLeft(ByVal stTarget As String, ByVal iLength As Integer) As String
+
+        If iLength > stTarget.Length Then
+            Return stTarget
+        End If
+
+        Return stTarget.Substring(0, iLength)
+
+    End Function
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    ''' <summary>
     ''' Draws st at (xx, yy) onto g, one character per pass, and turns markup characters into
     ''' notation. Mozikosuu is the pen's pixel offset from xx. LineMozikosuu is the current line's
     ''' width in half-width units. su sets where a line wraps.
@@ -50,30 +90,30 @@ Partial Public Class Form151
             ' Þ and Ý only set and clear Tugihajimari. They draw nothing, move the pen by nothing
             ' and do not count toward the wrap limit. While Tugihajimari is set, plain lower-row
             ' characters of a pair sit 4 px lower.
-            If Left(st, 1) = "Þ" Then
+            If Strings.Left(st, 1) = "Þ" Then
                 Tugihajimari = True
             Else
-                If Left(st, 1) = "Ý" Then
+                If Strings.Left(st, 1) = "Ý" Then
                     Tugihajimari = False
                 Else
-                    If Left(st, 1) >= "a" And Left(st, i) < "{" Then
+                    If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) < "{" Then
                         ' Lowercase letters use fntcc at yy - 4 (yy - 6 + 2). m and w advance 22
                         ' px, the others 15.
-                        g.DrawString(Left(st, 1), fntcc, Brushes.Black, xx + Mozikosuu, yy - 6 + 2)
-                        If Left(st, 1) = "m" Or Left(st, 1) = "w" Then
+                        g.DrawString(Strings.Left(st, 1), fntcc, Brushes.Black, xx + Mozikosuu, yy - 6 + 2)
+                        If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                             Mozikosuu = Mozikosuu + 22
                         Else
                             Mozikosuu = Mozikosuu + 15
                         End If
                         LineMozikosuu = LineMozikosuu + 1
                     Else
-                        If Left(st, 1) = "$" Then
+                        If Strings.Left(st, 1) = "$" Then
                             '$の場合、小さい文字で表示。一文字独立して飛び出るタイプ
                             st = st.Remove(0, 1) + "   "
                             ' Every opening "$" needs a closing "$" later in st. With none,
                             ' IndexOf gives -1 and Left rejects the negative length.
                             soeji = st.IndexOf("$")
-                            tugi = Left(st, soeji)
+                            tugi = Strings.Left(st, soeji)
                             tugi2 = ""
                             ' Builds tugi.Length + 2 spaces for the pad.
                             For oku = 1 To tugi.Length + 2
@@ -87,32 +127,32 @@ Partial Public Class Form151
                             Mozikosuu = Mozikosuu + tugi.Length * 32
                             LineMozikosuu = LineMozikosuu + tugi.Length
                         Else
-                            If Left(st, 1) = "Ò" Then
+                            If Strings.Left(st, 1) = "Ò" Then
                                 '吹き出し記号
                                 g.DrawString("2", fntt, Brushes.Black, xx + Mozikosuu + 3, yy - 12)
                                 Mozikosuu = Mozikosuu + 12
                                 LineMozikosuu = LineMozikosuu + 1
 
                             Else
-                                If Left(st, 1) = "Ó" Then
+                                If Strings.Left(st, 1) = "Ó" Then
                                     '吹き出し記号
                                     g.DrawString("3", fntt, Brushes.Black, xx + Mozikosuu + 3, yy - 12)
                                     Mozikosuu = Mozikosuu + 12
                                     LineMozikosuu = LineMozikosuu + 1
                                 Else
-                                    If Left(st, 1) = "~" Then
+                                    If Strings.Left(st, 1) = "~" Then
                                         ' Unlike the raised 2 and 3, this "3" and the "4" below
                                         ' sit at the line top, not 12 px above it.
                                         g.DrawString("3", fntt, Brushes.Black, xx + Mozikosuu + 3, yy)
                                         Mozikosuu = Mozikosuu + 12
                                         LineMozikosuu = LineMozikosuu + 1
                                     Else
-                                        If Left(st, 1) = "¡" Then
+                                        If Strings.Left(st, 1) = "¡" Then
                                             g.DrawString("4", fntt, Brushes.Black, xx + Mozikosuu + 3, yy)
                                             Mozikosuu = Mozikosuu + 12
                                             LineMozikosuu = LineMozikosuu + 1
                                         Else
-                                            If Left(st, 1) = "Í" Then
+                                            If Strings.Left(st, 1) = "Í" Then
                                                 ' Only the top 35 of the tile's 100 rows are painted
                                                 ' white here; the ¶ branch paints all 100.
                                                 g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
@@ -133,7 +173,7 @@ Partial Public Class Form151
 
                                                 LineMozikosuu = LineMozikosuu + 1
                                             Else
-                                                If Left(st, 1) = "Ì" Then
+                                                If Strings.Left(st, 1) = "Ì" Then
                                                     g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                     g2.DrawString(")", fnt, Brushes.Black, -4, 0)
 
@@ -144,7 +184,7 @@ Partial Public Class Form151
                                                     LineMozikosuu = LineMozikosuu + 1
                                                 Else
 
-                                                    If Left(st, 1) = "Ú" Then
+                                                    If Strings.Left(st, 1) = "Ú" Then
                                                         g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                         g2.DrawString("{", fnt, Brushes.Black, -7, 0)
 
@@ -152,7 +192,7 @@ Partial Public Class Form151
                                                         Mozikosuu = Mozikosuu + 11
                                                         LineMozikosuu = LineMozikosuu + 1
                                                     Else
-                                                        If Left(st, 1) = "Ù" Then
+                                                        If Strings.Left(st, 1) = "Ù" Then
                                                             g2.FillRectangle(Brushes.White, 0, 0, 50, 35)
                                                             g2.DrawString("}", fnt, Brushes.Black, -4, 0)
 
@@ -165,11 +205,11 @@ Partial Public Class Form151
                                                             ' the span a bar is drawn 1 px below the line top.
                                                             ' The same pairing rule as for "$" applies: a
                                                             ' missing closing "&" makes Left fail.
-                                                            If Left(st, 1) = "&" Then
+                                                            If Strings.Left(st, 1) = "&" Then
                                                                 '部分下線の中にルートの場合
                                                                 st = st.Remove(0, 1) + "   "
                                                                 soeji = st.IndexOf("&")
-                                                                tugi = Left(st, soeji)
+                                                                tugi = Strings.Left(st, soeji)
                                                                 tugi2 = ""
                                                                 For oku = 1 To tugi.Length + 2
                                                                     tugi2 = tugi2 & " "
@@ -183,36 +223,36 @@ Partial Public Class Form151
                                                                 ' per radicand character and always reads the first
                                                                 ' one.
                                                                 For flag = 1 To tugi.Length
-                                                                    If Left(tugi, 1) >= "a" And Left(tugi, i) < "{" Then
-                                                                        g.DrawString(Left(tugi, 1), fntcc, Brushes.Black, xx + Mozikosuu, yy - 6 + 2)
-                                                                        If Left(tugi, 1) = "m" Or Left(tugi, 1) = "w" Then
+                                                                    If Strings.Left(tugi, 1) >= "a" And Strings.Left(tugi, i) < "{" Then
+                                                                        g.DrawString(Strings.Left(tugi, 1), fntcc, Brushes.Black, xx + Mozikosuu, yy - 6 + 2)
+                                                                        If Strings.Left(tugi, 1) = "m" Or Strings.Left(tugi, 1) = "w" Then
                                                                             Mozikosuu = Mozikosuu + 22
                                                                         Else
                                                                             Mozikosuu = Mozikosuu + 15
                                                                         End If
                                                                         LineMozikosuu = LineMozikosuu + 1
                                                                     Else
-                                                                        If Left(tugi, 1) = "^" Then
+                                                                        If Strings.Left(tugi, 1) = "^" Then
                                                                             ' Small digits inside the root sit 1 px further
                                                                             ' right than on the main line.
                                                                             g.DrawString("2", fntt, Brushes.Black, xx + Mozikosuu + 4, yy)
                                                                             Mozikosuu = Mozikosuu + 12
                                                                             LineMozikosuu = LineMozikosuu + 1
                                                                         Else
-                                                                            If Left(tugi, 1) = "~" Then
+                                                                            If Strings.Left(tugi, 1) = "~" Then
                                                                                 g.DrawString("3", fntt, Brushes.Black, xx + Mozikosuu + 4, yy)
                                                                                 Mozikosuu = Mozikosuu + 12
                                                                                 LineMozikosuu = LineMozikosuu + 1
                                                                             Else
-                                                                                If Left(tugi, 1) = "¡" Then
+                                                                                If Strings.Left(tugi, 1) = "¡" Then
                                                                                     g.DrawString("4", fntt, Brushes.Black, xx + Mozikosuu + 4, yy)
                                                                                     ' Inside the root a "4" advances 10 px, not the 12
                                                                                     ' it takes on the main line.
                                                                                     Mozikosuu = Mozikosuu + 10
                                                                                     LineMozikosuu = LineMozikosuu + 1
                                                                                 Else
-                                                                                    g.DrawString(Left(tugi, 1), fnt, Brushes.Black, xx + Mozikosuu, yy)
-                                                                                    If Left(tugi, 1) >= "(" And Left(tugi, i) < ":" Then
+                                                                                    g.DrawString(Strings.Left(tugi, 1), fnt, Brushes.Black, xx + Mozikosuu, yy)
+                                                                                    If Strings.Left(tugi, 1) >= "(" And Strings.Left(tugi, i) < ":" Then
                                                                                         Mozikosuu = Mozikosuu + 14
                                                                                         LineMozikosuu = LineMozikosuu + 1
                                                                                     Else
@@ -233,11 +273,11 @@ Partial Public Class Form151
                                                                 ' the last digit by 5.
                                                                 g.DrawLine(pen1b, xx + mae, yy + 1, xx + Mozikosuu + 5, yy + 1)
                                                             Else
-                                                                If Left(st, 1) = "@" Then
+                                                                If Strings.Left(st, 1) = "@" Then
                                                                     '上下文字
                                                                     st = st.Remove(0, 1) + "   "
                                                                     soeji = st.IndexOf("@")
-                                                                    tugi = Left(st, soeji)
+                                                                    tugi = Strings.Left(st, soeji)
                                                                     tugi2 = ""
                                                                     For oku = 1 To tugi.Length + 2
                                                                         tugi2 = tugi2 & " "
@@ -249,11 +289,11 @@ Partial Public Class Form151
                                                                     Mozikosuu = Mozikosuu + tugi.Length * 16
                                                                     LineMozikosuu = LineMozikosuu + tugi.Length
                                                                 Else
-                                                                    If Left(st, 1) = "¢" Then
+                                                                    If Strings.Left(st, 1) = "¢" Then
                                                                         '鉤かっこのつもり
                                                                         st = st.Remove(0, 1) + "   "
                                                                         soeji = st.IndexOf("¢")
-                                                                        tugi = Left(st, soeji)
+                                                                        tugi = Strings.Left(st, soeji)
                                                                         tugi2 = ""
                                                                         For oku = 1 To tugi.Length + 2
                                                                             tugi2 = tugi2 & " "
@@ -275,7 +315,7 @@ Partial Public Class Form151
                                                                         LineMozikosuu = LineMozikosuu + tugi.Length
                                                                     Else
 
-                                                                        If Left(st, 1) = "Æ" Then
+                                                                        If Strings.Left(st, 1) = "Æ" Then
                                                                             '＋と−
                                                                             g.DrawString("+", fnt, Brushes.Black, xx + Mozikosuu + 3, yy - 2)
                                                                             g.DrawString("-", fnt, Brushes.Black, xx + Mozikosuu + 3, yy + 8)
@@ -283,25 +323,25 @@ Partial Public Class Form151
                                                                             LineMozikosuu = LineMozikosuu + 1
 
                                                                         Else
-                                                                            If Left(st, 1) = "^" Then
+                                                                            If Strings.Left(st, 1) = "^" Then
                                                                                 '２乗と3乗。上付き。左に付く
                                                                                 g.DrawString("2", fntt, Brushes.Black, xx + Mozikosuu + 3, yy)
                                                                                 Mozikosuu = Mozikosuu + 12
                                                                                 LineMozikosuu = LineMozikosuu + 1
                                                                             Else
-                                                                                If Left(st, 1) = "Ò" Then
+                                                                                If Strings.Left(st, 1) = "Ò" Then
                                                                                     '吹き出し記号
                                                                                     g.DrawString("2", fntt, Brushes.Black, xx + Mozikosuu + 3, yy - 12)
                                                                                     Mozikosuu = Mozikosuu + 12
                                                                                     LineMozikosuu = LineMozikosuu + 1
                                                                                 Else
-                                                                                    If Left(st, 1) = "Ó" Then
+                                                                                    If Strings.Left(st, 1) = "Ó" Then
                                                                                         '吹き出し記号
                                                                                         g.DrawString("3", fntt, Brushes.Black, xx + Mozikosuu + 3, yy - 12)
                                                                                         Mozikosuu = Mozikosuu + 12
                                                                                         LineMozikosuu = LineMozikosuu + 1
                                                                                     Else
-                                                                                        If Left(st, 1) = "¶" Then
+                                                                                        If Strings.Left(st, 1) = "¶" Then
                                                                                             g2.FillRectangle(Brushes.White, 0, 0, 50, 100)
                                                                                             g2.DrawString("√", fnt, Brushes.Black, -7, 0)
 
@@ -329,7 +369,7 @@ Partial Public Class Form151
                                                                                             ' the opening "#" to the next "#". The first "/" in
                                                                                             ' it splits main (upper row) from sub_ (lower row),
                                                                                             ' so neither row can hold "/" or "#".
-                                                                                            If Left(st, 1) = "#" Then
+                                                                                            If Strings.Left(st, 1) = "#" Then
                                                                                                 'ペア項目用　main-sub
                                                                                                 '　　　O#O/O# O形式　本来はO行を二つに分けるシンボル
 
@@ -842,15 +882,15 @@ Partial Public Class Form151
                                                                                                 End If
 
                                                                                             Else
-                                                                                                g.DrawString(Left(st, 1), fnt, Brushes.Black, xx + Mozikosuu, yy)
+                                                                                                g.DrawString(Strings.Left(st, 1), fnt, Brushes.Black, xx + Mozikosuu, yy)
                                                                                                 ' Characters whose length equals LenB advance 14 px
                                                                                                 ' and count 1. The rest count 2 and advance 28 px,
                                                                                                 ' except "°", which advances 12.
-                                                                                                If Left(st, 1).Length = LenB(Left(st, 1)) Then
+                                                                                                If Strings.Left(st, 1).Length = LenB(Strings.Left(st, 1)) Then
                                                                                                     Mozikosuu = Mozikosuu + 14
                                                                                                     LineMozikosuu = LineMozikosuu + 1
                                                                                                 Else
-                                                                                                    If Left(st, 1) = "°" Then
+                                                                                                    If Strings.Left(st, 1) = "°" Then
                                                                                                         Mozikosuu = Mozikosuu + 12
                                                                                                     Else
                                                                                                         Mozikosuu = Mozikosuu + 28
