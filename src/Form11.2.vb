@@ -1,14 +1,16 @@
 Partial Public Class Form11
     Inherits Form
 
-    Dim g As Graphics
-    Dim g3 As Graphics
-    Dim fnt As Font
-    Dim fnti As Font
-    Dim fntcc As Font
-    Dim fntt As Font
+    Dim img As New Bitmap(1300, 610)
+    Dim g As Graphics = Graphics.FromImage(img)
+    Dim g3 As Graphics = Graphics.FromImage(New Bitmap(1090, 140))
+    Dim fnt As New Font("ＭＳ 明朝", 20)
+    Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
+    Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
+    Dim fntt As New Font("ＭＳ Ｐゴシック", 12)
+    Dim fntc As New Font("Times New Roman", 26)
 
-    Dim pen1b As Pen
+    Dim pen1b As New Pen(Color.Black, 1)
 
     Sub Gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, su As Integer)
         '１行

@@ -1,19 +1,51 @@
 Partial Public Class Form11
     Inherits System.Windows.Forms.Form
 
-    Dim img As Bitmap
-    Dim rnd As Random
+    Dim rnd As New Random()
     ''' <summary>
     ''' monst(0) holds the title, and monst(1..10) and mkota(1..10) hold the questions and answers.
     ''' Every Mon routine overwrites all of them.
     ''' </summary>
-    Public mkota(), monst(), stkota() As String
-    Public miti() As Integer
+    Public mkota(20), monst(20), stkota(100) As String
+    Public miti(20) As Integer
 
     Friend WithEvents Button12 As Button
     Friend WithEvents RadioButton6 As RadioButton
     Friend WithEvents RadioButton5 As RadioButton
     Friend WithEvents PictureBox1 As PictureBox
+    Friend WithEvents Button9 As Button
+    Friend WithEvents Button8 As Button
+    Friend WithEvents Button7 As Button
+    Friend WithEvents Button6 As Button
+    Friend WithEvents Button5 As Button
+    Friend WithEvents Button4 As Button
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents Button3 As Button
+    Friend WithEvents Button2 As Button
+    Friend WithEvents Button10 As Button
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents RadioButton4 As RadioButton
+    Friend WithEvents RadioButton3 As RadioButton
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents TextBox2 As TextBox
+    Friend WithEvents RadioButton39 As RadioButton
+    Friend WithEvents RadioButton40 As RadioButton
+    Friend WithEvents Label1 As Label
+    Friend WithEvents TextBox1 As TextBox
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents RadioButton2 As RadioButton
+    Friend WithEvents RadioButton1 As RadioButton
+    Friend WithEvents Button1 As Button
+    Friend WithEvents Label4 As Label
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents Label7 As Label
+    Friend WithEvents Label6 As Label
+    Friend WithEvents Label5 As Label
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
 
     ''' <summary>
     ''' This runs first in every Mon routine. Button12 is shown only while RadioButton6 is checked.

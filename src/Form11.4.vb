@@ -1,11 +1,11 @@
 Partial Public Class Form11
     Inherits System.Windows.Forms.Form
 
-    Public moniti() As Integer
+    Public moniti(100) As Integer
 
-    Public monkotas() As String
-    Public mondai() As String
-    Public monstkota() As String
+    Public monkotas(100) As String
+    Public mondai(100) As String
+    Public monstkota(100) As String
     ''' <summary>
     ''' Builds ten problems of the form (g/h)M3 × (d M3 + e M4 + f); d, e and f are h times a, b and
     ''' c, so the denominator cancels and the answer has whole coefficients g·a, g·b and g·c.
@@ -1044,7 +1044,7 @@ Partial Public Class Form11
     End Sub
 
 
-    Private Sub Button10_Click(sender As Object, e As EventArgs)
+    Private Sub Button10_Click(sender As Object, e As EventArgs) Handles Button10.Click
         Dim yy As Integer = 0
         Do
             mondai(yy) = monst(yy)

@@ -1,11 +1,11 @@
 Partial Public Class Form41
     Inherits System.Windows.Forms.Form
 
-    Dim fnt As Font
-    Dim fnti As Font
-    Dim fntcc As Font
-    Dim fntt As Font
-    Dim pen1b As Pen
+    Dim fnt As New Font("ＭＳ 明朝", 20)
+    Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
+    Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
+    Dim fntt As New Font("ＭＳ Ｐゴシック", 12)
+    Dim pen1b As New Pen(Color.Black, 1)
 
     ''' <summary>
     ''' Draws st from (xx, yy), reading marker characters as maths notation. su is the line width in

@@ -1,15 +1,14 @@
 Partial Public Class Form41
     Inherits System.Windows.Forms.Form
 
-    Dim img As Bitmap
-    Dim rnd As Random
+    Dim rnd As New Random()
     ''' <summary>
     ''' monst(0) holds the heading and monst(1..10) the questions, and mkota(1..10) holds the
     ''' answers. stkota(i), stkota(i+10) and stkota(i+20) hold the three working lines for question
     ''' i.
     ''' </summary>
-    Public mkota(), monst(), stkota() As String
-    Public miti() As Integer
+    Public mkota(20), monst(20), stkota(100) As String
+    Public miti(20) As Integer
 
     ''' <summary>
     ''' Hides the answer button unless RadioButton6 is selected, and clears working entries 1 to

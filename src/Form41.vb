@@ -35,6 +35,10 @@ Partial Public Class Form41
     Friend WithEvents Label6 As Label
     Friend WithEvents Label5 As Label
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     ''' <summary>
     ''' 文字列の長さを調べ、バイト数を返す関数
     ''' </summary>
@@ -91,11 +95,12 @@ Partial Public Class Form41
     End Function
 
 
-    Private g As Graphics
+    Private img As New Bitmap(1300, 610)
+    Private g As Graphics = Graphics.FromImage(img)
 
-    Private g3 As Graphics
+    Private g3 As Graphics = Graphics.FromImage(New Bitmap(1090, 140))
 
-    Private fntc As Font
+    Private fntc As New Font("Times New Roman", 26)
 
 
     ''' <summary>
