@@ -2,13 +2,16 @@ Partial Public Class Form101
     Inherits Form
 
     'Form101のメンバー変数です
-    Dim g As Graphics 'Graphicオブジェクトの宣言
-    Dim g3 As Graphics 'Graphicオブジェクトの宣言
-    Dim fnt As Font
-    Dim fnti As Font
-    Dim fntcc As Font
-    Dim fntt As Font
-    Dim pen1b As Pen
+    Dim img As New Bitmap(1300, 610)
+    Dim g As Graphics = Graphics.FromImage(img) 'Graphicオブジェクトの宣言
+    Dim img3 As New Bitmap(1090, 140)
+    Dim g3 As Graphics = Graphics.FromImage(img3) 'Graphicオブジェクトの宣言
+    Dim fnt As New Font("ＭＳ 明朝", 20)
+    Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
+    Dim fntc As New Font("Times New Roman", 26)
+    Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
+    Dim fntt As New Font("ＭＳ Ｐゴシック", 12)
+    Dim pen1b As New Pen(Color.Black, 1)
 
     Sub Gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
         Dim st1, st2 As String, x, y, i, non1, max, w2, non2, sta, h, kai, htt, hon, hon2, szz, rootx As Integer

@@ -1,17 +1,16 @@
 Partial Public Class Form101
     Inherits System.Windows.Forms.Form
 
-    Dim img As Bitmap
-    Dim rnd As Random
+    Dim rnd As New Random
     ''' <summary>
     ''' These arrays are indexed by question number 1 to 10. monst holds the question text, with
     ''' index 0 the heading, and mkota holds the answer. stkota holds the expanded step in 1 to 10
     ''' and the answer again in 11 to 20.
     ''' </summary>
-    Public mkota() As String
-    Public monst() As String
-    Public stkota() As String
-    Public miti() As Integer
+    Public mkota(20) As String
+    Public monst(20) As String
+    Public stkota(100) As String
+    Public miti(20) As Integer
 
     Friend WithEvents Button12 As System.Windows.Forms.Button
     Friend WithEvents RadioButton6 As System.Windows.Forms.RadioButton

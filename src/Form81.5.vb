@@ -318,7 +318,7 @@ Partial Public Class Form81
             ' square taken out. For 18 ÷ 4 the first step is "¶#9/2#", the second is "Þ#3/√2#Ý"
             ' and the answer is "#3√2/2#". The branches below replace this text when a radicand
             ' becomes 1, so no root of 1 is written.
-            stkota(i + 10) = "Þ" & "#" & sb1 & "√" & kon1.ToString & "/" & sb2 & "ß" & kon2.ToString & "#" & "Ý"
+            stkota(i + 10) = "Þ" & "#" & sb1 & "√" & kon1.ToString & "/" & sb2 & If(kon2.ToString.Length = 1, "ß", "á") & kon2.ToString & "#" & "Ý"
             If kon2 = 1 Then
                 If gn3 = 1 Then
                     stkota(i + 10) = sb1 & "&" & kon1.ToString & "&"
