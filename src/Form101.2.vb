@@ -4,8 +4,7 @@ Partial Public Class Form101
     'Form101のメンバー変数です
     Dim img As New Bitmap(1300, 610)
     Dim g As Graphics = Graphics.FromImage(img) 'Graphicオブジェクトの宣言
-    Dim img3 As New Bitmap(1090, 140)
-    Dim g3 As Graphics = Graphics.FromImage(img3) 'Graphicオブジェクトの宣言
+    Dim g3 As Graphics 'Graphicオブジェクトの宣言
     Dim fnt As New Font("ＭＳ 明朝", 20)
     Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
     Dim fntc As New Font("Times New Roman", 26)

@@ -23,20 +23,7 @@ Partial Public Class Form91
         End If
     End Function
     ''' <summary>
-    ''' Draws the brace from fntc onto g3, so fntc and g3 must be set before calling.
-    ''' </summary>
-    Public Sub Kakko(xx As Integer, yy As Integer, bai As Integer)
-        Dim bmp As New System.Drawing.Bitmap(30, 60)
-        Dim g2 As Graphics = Graphics.FromImage(bmp)
-        ' The white fill is drawn too, so the pasted area hides whatever was under it.
-        g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
-        g2.DrawString("{", fntc, Brushes.Black, 0, 0)
-        ' Only the height is scaled: 60 pixels stretch to bai, so bai = 120 doubles the brace's
-        ' height.
-        g3.DrawImage(bmp, xx - 10, yy - 13, 30, bai)
-    End Sub
-    ''' <summary>
-    ''' Same drawing as Kakko, but onto g.
+    ''' Draws the brace from fntc onto g.
     ''' </summary>
     Public Sub Gkakko(xx As Integer, yy As Integer, bai As Integer)
         Dim bmp As New System.Drawing.Bitmap(30, 60)

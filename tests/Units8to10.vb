@@ -38,8 +38,9 @@ Public Class Units8to10
         Try
             Dim f = hiraku(tan)
             Dim pb = CType(botan(f, "PictureBox1"), PictureBox)
-            CType(botan(f, "RadioButton6"), RadioButton).Checked = True
             For Each n In {1, 2, 3, 4, 5, 6, 7, 8, 9, 11, 15, 16}
+                '答なし（答表示の後は答ありに戻る）
+                CType(botan(f, "RadioButton6"), RadioButton).Checked = True
                 CType(botan(f, "Button" & n), Button).PerformClick()
                 Dim mae = CType(CType(pb.Image, Bitmap).Clone(), Bitmap)
                 Assert.True(kaita(mae, 50, 600), "set " & n)
