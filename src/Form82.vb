@@ -733,7 +733,7 @@ Public Class Form82
         Next
     End Sub
 
-    Private Sub Form82_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Protected Overridable Sub Form82_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim a As Integer
 
         If oyabotan("RadioButton1").Checked Then

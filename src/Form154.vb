@@ -1,0 +1,12 @@
+'問題一覧の文字式 101～196（Form151 の Button1 の後半）。97 番目は 96 番目のくり返しなので書かない
+Public Class Form154
+    Inherits Form152
+
+    Protected Overrides Function kazu() As Integer
+        Return 96
+    End Function
+    Protected Overrides Function bangou(i As Integer) As Integer
+        Return i + 100
+    End Function
+
+End Class
