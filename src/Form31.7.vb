@@ -222,7 +222,7 @@ Partial Public Class Form31
             If ss2 < 0 Then
                 stkota(i) = "(" & ka & ten & ")^-2" & "×" & si3.Replace("+", "").Replace("-", "") & "×(" & ka & ten & ")" & "+" & si3.Replace("+", "").Replace("-", "") & "^"
             Else
-                stkota(i) = "(" & ka & ten & ")^-2" & "×" & si3.Replace("+", "").Replace("-", "") & "×(" & ka & ten & ")" & "+" & si3.Replace("+", "").Replace("-", "") & "^"
+                stkota(i) = "(" & ka & ten & ")^+2" & "×" & si3.Replace("+", "").Replace("-", "") & "×(" & ka & ten & ")" & "+" & si3.Replace("+", "").Replace("-", "") & "^"
             End If
             ' The fully expanded answer is the second hint step, and the third is left empty.
             stkota(i + 10) = mStr

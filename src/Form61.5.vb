@@ -875,15 +875,15 @@ Partial Public Class Form61
             c = b + d
             Select Case c
                 Case Is < -1
-                    y1 = (b + d).ToString & "(" & a1 & x1 & ")" & b1
+                    y1 = (b + d).ToString & "(" & a1 & x1 & ")"
                 Case -1
-                    y1 = "-(" & a1 & x1 & ")" & b1
+                    y1 = "-(" & a1 & x1 & ")"
                 Case 0
                     y1 = ""
                 Case 1
-                    y1 = "+(" & a1 & x1 & ")" & b1
+                    y1 = "+(" & a1 & x1 & ")"
                 Case Is > 1
-                    y1 = "+" & (b + d).ToString & "(" & a1 & x1 & ")" & b1
+                    y1 = "+" & (b + d).ToString & "(" & a1 & x1 & ")"
             End Select
             c = d * b
             Select Case c

@@ -1740,7 +1740,7 @@ Public Class Form71
                     ha = som1 * som2
 
                     ha2 = 1
-                    For tank2 As Integer = 1 To 30
+                    For tank2 As Integer = 1 To 50
                         If ha Mod (tank2 * tank2) = 0 Then
                             ha2 = tank2
                         End If
