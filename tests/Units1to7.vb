@@ -1,0 +1,148 @@
+Public Class Units1to7
+    Implements IDisposable
+
+    Public Shared ReadOnly Property Sets As IEnumerable(Of Object())
+        Get
+            Return From n In Enumerable.Range(1, 7), k In {1, 2, 3, 4, 5, 6, 7, 8, 9, 11, 15, 16} Select New Object() {n, k}
+        End Get
+    End Property
+
+    Public Shared ReadOnly Property Sheets As IEnumerable(Of Object())
+        Get
+            Return From n In Enumerable.Range(1, 7), s In {"10:2", "20:3", "21:4", "13:6", "14:7"} Select New Object() {n, s}
+        End Get
+    End Property
+
+    Private Shared Function Ctl(Of T As Control)(f As Form, name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    Private Shared Function Hiraku(name As String) As Form
+        Return Application.OpenForms(name)
+    End Function
+
+    ' Form1 のボタンで単元の選択フォームを開く
+    Private Shared Function Tangen(n As Integer) As Form
+        _3年小テスト.My.MyProject.Forms.Form1.Show()
+        Ctl(Of Button)(_3年小テスト.My.MyProject.Forms.Form1, "Button" & n).PerformClick()
+        Return Hiraku("Form" & n & "1")
+    End Function
+
+    ' y0～y1 の行にある黒い点の数（一部だけの LockBits は Mono では上に書き戻されるので全体を読む）
+    Private Shared Function Sumi(img As Image, haba As Integer, y0 As Integer, y1 As Integer) As Integer
+        Dim b = CType(img, Bitmap)
+        Dim d = b.LockBits(New Rectangle(0, 0, b.Width, b.Height), Drawing.Imaging.ImageLockMode.ReadOnly, Drawing.Imaging.PixelFormat.Format32bppArgb)
+        Dim px(d.Stride * d.Height - 1) As Byte
+        Runtime.InteropServices.Marshal.Copy(d.Scan0, px, 0, px.Length)
+        b.UnlockBits(d)
+        Dim kazu = 0
+        For y = y0 To y1 - 1
+            For x = 0 To haba - 1
+                If px(y * d.Stride + x * 4) < 128 AndAlso px(y * d.Stride + x * 4 + 3) > 128 Then kazu += 1
+            Next
+        Next
+        Return kazu
+    End Function
+
+    <Theory>
+    <InlineData(1)>
+    <InlineData(2)>
+    <InlineData(3)>
+    <InlineData(4)>
+    <InlineData(5)>
+    <InlineData(6)>
+    <InlineData(7)>
+    Public Sub Form1noButtonga_TangenwoHiraku(n As Integer)
+        Assert.True(Tangen(n).Visible)
+    End Sub
+
+    <Theory>
+    <MemberData(NameOf(Sets))>
+    Public Sub SetButtonga_10MonToKotaewoKaku(n As Integer, k As Integer)
+        Dim f = Tangen(n)
+        Ctl(Of RadioButton)(f, "RadioButton6").Checked = True
+        Ctl(Of Button)(f, "Button" & k).PerformClick()
+        Dim pic = Ctl(Of PictureBox)(f, "PictureBox1")
+        Dim mon = Sumi(pic.Image, 600, 0, 610)
+        Assert.True(Sumi(pic.Image, 600, 555, 610) > 0, "10問目")
+        Assert.True(Ctl(Of Button)(f, "Button12").Visible)
+        Ctl(Of Button)(f, "Button12").PerformClick()
+        Assert.True(Sumi(pic.Image, 600, 0, 610) > mon, "答表示")
+    End Sub
+
+    <Theory>
+    <MemberData(NameOf(Sheets))>
+    Public Sub Sheetga_MondaiToKaitouwoKaku(n As Integer, s As String)
+        Dim f = Tangen(n)
+        Ctl(Of Button)(f, "Button1").PerformClick()
+        For t = 3 To 8
+            Ctl(Of TextBox)(f, "TextBox" & t).Text = If(s = "13:6", (t - 2).ToString(), If(s = "14:7" And t < 7, (t + 4).ToString(), ""))
+        Next
+        Ctl(Of Button)(f, "Button" & s.Split(":"c)(0)).PerformClick()
+        Dim img = Ctl(Of PictureBox)(Hiraku("Form" & n & s.Split(":"c)(1)), "PictureBox1").Image
+        Assert.True(Sumi(img, 1300, 0, 1040) > 0, "問題")
+        Assert.True(Sumi(img, 1300, 1040, img.Height) > 0, "解答")
+    End Sub
+
+    <Theory>
+    <InlineData(1, 12, 16)>
+    <InlineData(2, 7, 7)>
+    <InlineData(3, 12, 16)>
+    <InlineData(4, 4, 4)>
+    <InlineData(5, 4, 4)>
+    <InlineData(6, 4, 4)>
+    <InlineData(7, 8, 8)>
+    Public Sub Tilega_SonoSetdeTangenwoHiraku(n As Integer, tile As Integer, k As Integer)
+        Dim f As Object = Tangen(n)
+        Ctl(Of Button)(f, "Button" & k).PerformClick()
+        Dim kata As String = f.monst(0) & f.miti(1)
+        Ctl(Of Button)(f, "Button1").PerformClick()
+        Ctl(Of Button)(f, "Button24").PerformClick()
+        Dim pb = Ctl(Of PictureBox)(Hiraku("Form" & n & "5"), "PictureBox" & tile)
+        Assert.NotNull(pb.Image)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pb, {EventArgs.Empty})
+        Dim f2 As Object = Hiraku("Form" & n & "1")
+        Assert.NotSame(f, f2)
+        Assert.Equal(kata, f2.monst(0) & f2.miti(1))
+        Assert.True(Sumi(Ctl(Of PictureBox)(f2, "PictureBox1").Image, 600, 555, 610) > 0)
+    End Sub
+
+    ' 単元3 の (ax+by+c)^ の途中式は c の符号で ±2×c×(ax+by)
+    <Fact>
+    Public Sub Tenkai_NijouNoTochuuShikiNoFugou()
+        Dim f As Object = Tangen(3)
+        Ctl(Of Button)(f, "Button11").PerformClick()
+        For i = 1 To 10
+            Dim fugou = Text.RegularExpressions.Regex.Match(f.monst(i), "([+-])\d+\)\^$").Groups(1).Value
+            Assert.Contains(")^" & fugou & "2×", f.stkota(i))
+        Next
+    End Sub
+
+    ' 単元6 の (x+ay)^+p(x+ay)+q の途中式に余分な文字がない
+    <Fact>
+    Public Sub Insuubunkai_OkikaeNoTochuuShiki()
+        Dim f As Object = Tangen(6)
+        Ctl(Of Button)(f, "Button16").PerformClick()
+        For i = 1 To 10
+            Assert.DoesNotMatch("\)[a-z]", f.stkota(i + 10))
+        Next
+    End Sub
+
+    <Theory>
+    <InlineData("&15&-&11&", 104)>
+    <InlineData("√ßá", 51)>
+    <InlineData("Æ^~", 34)>
+    <InlineData("xmw", 59)>
+    <InlineData("×÷あ", 84)>
+    <InlineData("1(-", 42)>
+    Public Sub Mojinagasa(s As String, naga As Integer)
+        Assert.Equal(naga, _3年小テスト.mojinagasa(s))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+            f.Close()
+        Next
+    End Sub
+
+End Class
