@@ -1,8 +1,11 @@
 Partial Public Class Form111
     Inherits System.Windows.Forms.Form
 
-    Dim fnt, fnti, fntcc, fntt As Font
-    Dim pen1b As Pen
+    Dim fnt As New Font("ＭＳ 明朝", 20)
+    Dim fnti As New Font("ＭＳ 明朝", 20, FontStyle.Italic)
+    Dim fntcc As New Font("Times New Roman", 22, FontStyle.Italic)
+    Dim fntt As New Font("ＭＳ Ｐゴシック", 12)
+    Dim pen1b As New Pen(Color.Black, 1)
 
     Sub Gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
 

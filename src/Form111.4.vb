@@ -1,15 +1,14 @@
 Partial Public Class Form111
     Inherits System.Windows.Forms.Form
 
-    Dim img As Bitmap
-    Dim rnd As Random
+    Dim rnd As New Random()
     ''' <summary>
     ''' monst holds the heading at 0 and the questions at 1 to 10, and mkota holds the answers at 1
     ''' to 10. stkota keeps hint steps in blocks of ten: slot n + 10k is step k of problem n, for k
     ''' from 0 to 3.
     ''' </summary>
-    Public mkota(), monst(), stkota() As String
-    Public miti() As Integer
+    Public mkota(20), monst(20), stkota(100) As String
+    Public miti(20) As Integer
 
     ''' <summary>
     ''' Resets the form before a new sheet. Button12 is shown only while RadioButton6 is checked.

@@ -1,10 +1,10 @@
 Partial Public Class Form111
     Inherits System.Windows.Forms.Form
 
-    Public moniti() As Integer
-    Public monkotas() As String
-    Public mondai() As String
-    Public monstkota() As String
+    Public moniti(100) As Integer
+    Public monkotas(100) As String
+    Public mondai(100) As String
+    Public monstkota(100) As String
 
 
     ''' <summary>

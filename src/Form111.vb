@@ -41,9 +41,16 @@ Partial Public Class Form111
     Friend WithEvents Label6 As System.Windows.Forms.Label
     Friend WithEvents Label5 As System.Windows.Forms.Label
 
-    Dim g As Graphics
-    Dim g3 As Graphics
-    Dim fntc As Font
+    Dim img As New Bitmap(1300, 610)
+    Dim g As Graphics = Graphics.FromImage(img)
+    Dim img3 As New Bitmap(1090, 140)
+    Dim g3 As Graphics = Graphics.FromImage(img3)
+    Dim fntc As New Font("Times New Roman", 26)
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     Public Shared Function LenB(ByVal stTarget As String) As Integer
         ' Shift_JIS counts half-width characters as 1 byte and full-width characters as 2, so "あA"
         ' gives 3.
