@@ -1018,9 +1018,8 @@ Partial Public Class Form111
                 Case Is > 0
                     tmp6 = tmp1 & "+" & y1.ToString
             End Select
-            ' Unlike the question, this step writes k in digits and has no "=0": k = 3 gives
-            ' "3(x+2)(x-5)".
-            stkota(n) = y2.ToString & "(" & tmp5 & ")(" & tmp6 & ")"
+            ' This step writes k in digits: k = 3 gives "3(x+2)(x-5)=0".
+            stkota(n) = y2.ToString & "(" & tmp5 & ")(" & tmp6 & ")=0"
             stkota(n + 10) = tmp5 & "=0，" & tmp6 & "=0"
             stkota(n + 20) = tmp7
             stkota(n + 30) = ""

@@ -194,9 +194,9 @@ Partial Public Class Form111
             ' moved over and their signs flipped. For the example above it is "x^-3x-4+8x+10=0".
             stkota(i) = sa & "^" & sc1 & mi1 & sb & sc & "=0"
 
-            Select Case a + b
+            Select Case x + y
                 Case Is < -1
-                    sb = (a + b).ToString & sa
+                    sb = (x + y).ToString & sa
                 Case -1
                     sb = "-" & sa
                 Case 0
@@ -204,38 +204,38 @@ Partial Public Class Form111
                 Case 1
                     sb = "+" & sa
                 Case Is > 1
-                    sb = "+" & (a + b).ToString & sa
+                    sb = "+" & (x + y).ToString & sa
             End Select
 
-            If a * b < 0 Then
-                sc = (a * b).ToString
+            If x * y < 0 Then
+                sc = (x * y).ToString
             Else
-                sc = "+" & (a * b).ToString
+                sc = "+" & (x * y).ToString
             End If
 
-            If a * b = 0 Then
+            If x * y = 0 Then
                 sc = ""
             End If
 
             stkota(i + 10) = sa & "^" & sb & sc & "=0"
 
-            Select Case a
+            Select Case x
                 Case Is < 0
-                    sb = a.ToString
+                    sb = x.ToString
                 Case 0
                     sb = ""
                 Case Is > 0
-                    sb = "+" & a.ToString
+                    sb = "+" & x.ToString
             End Select
 
 
-            Select Case b
+            Select Case y
                 Case Is < 0
-                    sc = b.ToString
+                    sc = y.ToString
                 Case 0
                     sc = ""
                 Case Is > 0
-                    sc = "+" & b.ToString
+                    sc = "+" & y.ToString
             End Select
 
             stkota(i + 20) = "(" & sa & sb & ")(" & sa & sc & ")=0"
@@ -426,9 +426,9 @@ Partial Public Class Form111
 
             stkota(i) = sa & "^" & sc1 & mi1 & sb & sc & "=0"
 
-            Select Case a + b
+            Select Case x + y
                 Case Is < -1
-                    sb = (a + b).ToString & sa
+                    sb = (x + y).ToString & sa
                 Case -1
                     sb = "-" & sa
                 Case 0
@@ -436,39 +436,39 @@ Partial Public Class Form111
                 Case 1
                     sb = "+" & sa
                 Case Is > 1
-                    sb = "+" & (a + b).ToString & sa
+                    sb = "+" & (x + y).ToString & sa
             End Select
 
-            If a * b < 0 Then
-                sc = (a * b).ToString
+            If x * y < 0 Then
+                sc = (x * y).ToString
             Else
-                sc = "+" & (a * b).ToString
+                sc = "+" & (x * y).ToString
             End If
 
-            If a * b = 0 Then
+            If x * y = 0 Then
                 sc = ""
             End If
 
 
             stkota(i + 10) = sa & "^" & sb & sc & "=0"
 
-            Select Case a
+            Select Case x
                 Case Is < 0
-                    sb = a.ToString
+                    sb = x.ToString
                 Case 0
                     sb = ""
                 Case Is > 0
-                    sb = "+" & a.ToString
+                    sb = "+" & x.ToString
             End Select
 
 
-            Select Case b
+            Select Case y
                 Case Is < 0
-                    sc = b.ToString
+                    sc = y.ToString
                 Case 0
                     sc = ""
                 Case Is > 0
-                    sc = "+" & b.ToString
+                    sc = "+" & y.ToString
             End Select
 
             stkota(i + 20) = "(" & sa & sb & ")(" & sa & sc & ")=0"
@@ -543,7 +543,7 @@ Partial Public Class Form111
                 If rnd.Next(0, 2) < 1 Then
                     y = -1 * y
                 End If
-            Loop While Math.Abs(x) = Math.Abs(y)
+            Loop While Math.Abs(x) = Math.Abs(y) Or Math.Abs(x + y) > 55
 
             Do
 
@@ -661,9 +661,9 @@ Partial Public Class Form111
 
             stkota(i) = sa & "^" & sc1 & mi1 & sb & sc & "=0"
 
-            Select Case a + b
+            Select Case x + y
                 Case Is < -1
-                    sb = (a + b).ToString & sa
+                    sb = (x + y).ToString & sa
                 Case -1
                     sb = "-" & sa
                 Case 0
@@ -671,39 +671,39 @@ Partial Public Class Form111
                 Case 1
                     sb = "+" & sa
                 Case Is > 1
-                    sb = "+" & (a + b).ToString & sa
+                    sb = "+" & (x + y).ToString & sa
             End Select
 
-            If a * b < 0 Then
-                sc = (a * b).ToString
+            If x * y < 0 Then
+                sc = (x * y).ToString
             Else
-                sc = "+" & (a * b).ToString
+                sc = "+" & (x * y).ToString
             End If
 
-            If a * b = 0 Then
+            If x * y = 0 Then
                 sc = ""
             End If
 
 
             stkota(i + 10) = sa & "^" & sb & sc & "=0"
 
-            Select Case a
+            Select Case x
                 Case Is < 0
-                    sb = a.ToString
+                    sb = x.ToString
                 Case 0
                     sb = ""
                 Case Is > 0
-                    sb = "+" & a.ToString
+                    sb = "+" & x.ToString
             End Select
 
 
-            Select Case b
+            Select Case y
                 Case Is < 0
-                    sc = b.ToString
+                    sc = y.ToString
                 Case 0
                     sc = ""
                 Case Is > 0
-                    sc = "+" & b.ToString
+                    sc = "+" & y.ToString
             End Select
 
             stkota(i + 20) = "(" & sa & sb & ")(" & sa & sc & ")=0"

@@ -634,7 +634,7 @@ Partial Public Class Form131
 
             monst(k) = mt : mkota(k) = mk
 
-            stkota(k + 10) = kx & kdou & "=&" & b.ToString & "&"
+            stkota(k + 10) = kx & kdou & "=Æ&" & b.ToString & "&"
             stkota(k + 20) = kx & "=" & toke & "Æ" & c.ToString
             stkota(k + 30) = mk
 

@@ -578,7 +578,7 @@ Partial Public Class Form131
 
                     ' a runs from 1 to 10, b from ±1 to ±29 and c from ±1 to ±99. All three are
                     ' divided by their common factor (a ≤ 10, so w up to 10 reaches it), and draws
-                    ' with a negative discriminant are repeated.
+                    ' with a zero or negative discriminant are repeated.
                     x = rnd.Next(1, 11)
                     xx = rnd.Next(1, 30)
                     If rnd.Next(0, 2) < 1 Then
@@ -601,7 +601,7 @@ Partial Public Class Form131
 
                     bs1 = xx * xx - 4 * x * xxx
 
-                Loop While bs1 < 0
+                Loop While bs1 <= 0
 
                 ' A leading coefficient of 1 is not written.
                 If x = 1 Then
@@ -856,7 +856,7 @@ Partial Public Class Form131
 
                     bs1 = xx * xx - 4 * x * xxx
 
-                Loop While bs1 < 0
+                Loop While bs1 <= 0
 
                 If x = 1 Then
                     f2 = f1 & "^"

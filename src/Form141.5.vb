@@ -6,7 +6,7 @@ Partial Public Class Form141
     ''' </summary>
     Sub Mon6()   ',解の公式、実数解を求める
         syoki()
-        miti(1) = 4
+        miti(1) = 3
 
         g.FillRectangle(Brushes.White, 0, 0, 600, 610)
 
@@ -223,7 +223,7 @@ Partial Public Class Form141
 
             monst(z) = u
             mkota(z) = v
-            stkota(z + 10) = w & "=" & (b * b).ToString & "+" & a.ToString
+            stkota(z + 10) = w & "^=" & (b * b).ToString & "+" & a.ToString
             stkota(z + 20) = w & "^=" & r.ToString : stkota(z + 30) = v
 
         Next
