@@ -11,6 +11,7 @@ Public Class Form82
     Dim fntt As New Font("ＭＳ Ｐゴシック", 12)
     Dim fnttb As New Font("ＭＳ Ｐゴシック", 12, FontStyle.Bold)
     Protected pen1b As New Pen(Color.Black, 1)
+    Dim fntc As New Font("Times New Roman", 26)
 
     Public moniti(100) As Integer
     Public monkotas(100) As String
@@ -845,6 +846,101 @@ Public Class Form82
                 End If
             Next
         End If
+        '--------------------------------------------------
+        'モード３（方程式）、５（連立方程式）
+        If moniti(1) = 3 Or moniti(1) = 5 Then
+            gyou2(0, 90, mondai(0), 20)
+            gyou2(0, 90 + a, mondai(0), 20)
+            For i = 1 To 10
+                If i = 10 Then st = "(10)" Else st = "(" & StrConv(i.ToString, VbStrConv.Wide) & ")"
+                If i Mod 2 = 0 Then
+                    mon35(650, 75 * i, a, st, i, {50, 100}, {})
+                Else
+                    mon35(0, 75 * i + 75, a, st, i, {50, 100}, {})
+                End If
+            Next
+        End If
+    End Sub
+
+    'モード３、５の１問。x, y は問題の位置、a は解答の位置、bango は (１) など
+    'dan3, dan5 は途中式の行（問題からの下がり）。モード３はモード２の途中式の行、モード５は連立の２行の下
+    Protected Sub mon35(x As Integer, y As Integer, a As Integer, bango As String, n As Integer, dan3() As Integer, dan5() As Integer)
+        Dim h As Integer
+        Dim st() As String
+        Dim kou As New List(Of String)
+        For Each t In {n, n + 10, n + 20, n + 30}
+            If monstkota(t) <> "" And monstkota(t) <> monkotas(n) Then kou.Add(monstkota(t))
+        Next
+        If moniti(1) = 3 Then
+            gyou2(x, y, bango & "  " & mondai(n), 30)
+            gyou2(x, y + a, bango & "  " & mondai(n), 35)
+            '解は問題の横。入らないときは途中式のあと
+            h = x + Math.Max(400, haba(bango & "  " & mondai(n)) + 40)
+            If h + haba(monkotas(n)) <= x + 640 Then
+                gyou2(h, y + a, monkotas(n), 35)
+            Else
+                kou.Add(monkotas(n))
+            End If
+            tumeru(x + 70, y + a, dan3, kou)
+        Else
+            '連立方程式（選択フォームの答表示 Case 5 と同じ）。２式と２点は "\" で区切ってある
+            st = mondai(n).Split("\"c)
+            For Each b In {0, a}
+                gyou2(x, y + b, bango, 20)
+                Gkakko(x + 70, y + b + 10, 150)
+                gyou2(x + 86, y + b, st(0), 20)
+                gyou2(x + 86, y + b + 55, st(1), 20)
+            Next
+            h = x + 86 + Math.Max(haba(st(0)), haba(st(1))) + 40
+            st = monkotas(n).Split("\"c)
+            If h + haba(st(0) & "," & st(1)) <= x + 640 Then
+                gyou2(h, y + a + 25, st(0) & "," & st(1), 35)
+            Else
+                gyou2(h, y + a, st(0) & ",", 35)
+                gyou2(h, y + a + 55, st(1), 35)
+            End If
+            tumeru(x + 70, y + a, dan5, kou)
+        End If
+    End Sub
+
+    '途中式を dan の行に。行が足りないときは１行に詰める。入らない分は書かない
+    Protected Sub tumeru(x As Integer, y As Integer, dan() As Integer, kou As List(Of String))
+        Dim d As Integer = 0
+        Dim h As Integer = x
+        For k = 0 To kou.Count - 1
+            If h > x And (kou.Count - k <= dan.Length - d - 1 Or h + haba(kou(k)) > x + 570) Then
+                d = d + 1
+                h = x
+            End If
+            If d >= dan.Length Then Exit Sub
+            gyou2(h, y + dan(d), kou(k), 35)
+            h = h + haba(kou(k)) + 40
+        Next
+    End Sub
+
+    '書いたときの幅（分数は長い方の段の幅）
+    Protected Function haba(st As String) As Integer
+        Dim k As Integer
+        Dim bu() As String
+        haba = 0
+        Do While st.IndexOf("#") >= 0
+            k = st.IndexOf("#")
+            haba = haba + mojinagasa(st.Substring(0, k))
+            st = st.Substring(k + 1)
+            k = st.IndexOf("#")
+            bu = st.Substring(0, k).Split("/"c)
+            haba = haba + Math.Max(mojinagasa(bu(0)), mojinagasa(bu(1))) + 12
+            st = st.Substring(k + 1)
+        Loop
+        haba = haba + mojinagasa(st)
+    End Function
+
+    Sub Gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
+        Dim bmp3 As New Bitmap(30, 60)
+        Dim gb3 As Graphics = Graphics.FromImage(bmp3)
+        gb3.FillRectangle(Brushes.White, 0, 0, 30, 60)
+        gb3.DrawString("{", fntc, Brushes.Black, 0, 0)
+        g.DrawImage(bmp3, xx - 10, yy - 13, 30, bai)
     End Sub
 
     Protected Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click

@@ -41,6 +41,19 @@ Public Class Form83
                 End If
             Next
         End If
+        'モード３（方程式）、５（連立方程式）
+        If moniti(1) = 3 Or moniti(1) = 5 Then
+            gyou2(0, 90, mondai(0), 20)
+            gyou2(0, 90 + a, mondai(0), 20)
+            For i = 1 To 6
+                n = bangou(i)
+                If i Mod 2 = 0 Then
+                    mon35(650, 125 * i - 100, a, "(" & StrConv(i.ToString, VbStrConv.Wide) & ")", n, {60, 120, 180}, {120, 180})
+                Else
+                    mon35(0, 125 * i + 25, a, "(" & StrConv(i.ToString, VbStrConv.Wide) & ")", n, {60, 120, 180}, {120, 180})
+                End If
+            Next
+        End If
     End Sub
 
 End Class

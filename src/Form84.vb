@@ -41,6 +41,19 @@ Public Class Form84
                 End If
             Next
         End If
+        'モード３（方程式）、５（連立方程式）
+        If moniti(1) = 3 Or moniti(1) = 5 Then
+            gyou2(0, 90, mondai(0), 20)
+            gyou2(0, 90 + a, mondai(0), 20)
+            For j = 1 To 4
+                n = bangou(j)
+                If j Mod 2 = 0 Then
+                    mon35(650, 190 * j - 200, a, "(" & StrConv(j.ToString, VbStrConv.Wide) & ")", n, {60, 120, 180}, {120, 180, 240, 300})
+                Else
+                    mon35(0, 190 * j - 10, a, "(" & StrConv(j.ToString, VbStrConv.Wide) & ")", n, {60, 120, 180}, {120, 180, 240, 300})
+                End If
+            Next
+        End If
     End Sub
 
 End Class

@@ -1,0 +1,8 @@
+Public Class Form136
+    Inherits Form86
+
+    Protected Overrides Function oya() As Object
+        Return Form131
+    End Function
+
+End Class
