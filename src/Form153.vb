@@ -4,15 +4,6 @@ Public Class Form153
 
     Dim img As New Bitmap(1310, 1940)
     Dim pen2b As New Pen(Color.Black, 2)
-    Dim fntc As New Font("Times New Roman", 26)
-
-    Sub gkakko(xx As Integer, yy As Integer, bai As Integer)
-        Dim img4 As Bitmap = New Bitmap(30, 60)
-        Dim g4 As Graphics = Graphics.FromImage(img4)
-        g4.FillRectangle(Brushes.White, 0, 0, 30, 60)
-        g4.DrawString("{", fntc, Brushes.Black, 0, 0)
-        g.DrawImage(img4, xx - 10, yy - 13, 30, bai)
-    End Sub
 
     Protected Overrides Sub Form82_Load(sender As Object, e As EventArgs)
         Dim a, x, y, su, k, kei As Integer
@@ -104,7 +95,7 @@ Public Class Form153
                 If moniti(i) = 5 Then
                     siki = mondai(i).Split("\"c)
                     gyou2(x, y, ban, su)
-                    gkakko(x + 70, y + 10, 150)
+                    Gkakko(x + 70, y + 10, 150)
                     gyou2(x + 86, y, siki(0), 15)
                     gyou2(x + 86, y + 55, siki(1), 15)
                     If k = a Then
