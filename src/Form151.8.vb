@@ -799,29 +799,31 @@ Partial Public Class Form151
                 n1 = "a"
         End Select
 
-        ' p1 is positive (1..5). p2 is redrawn only when it equals p1.
         Do
-            p1 = rnd.Next(1, 6)
-            p2 = rnd.Next(1, 6)
+            ' p1 is positive (1..5). p2 is redrawn only when it equals p1.
+            Do
+                p1 = rnd.Next(1, 6)
+                p2 = rnd.Next(1, 6)
+                If rnd.Next(0, 2) < 1 Then
+                    p2 = -1 * p2
+                End If
+            Loop Until p1 <> p2
+
+            p3 = rnd.Next(1, 10)
             If rnd.Next(0, 2) < 1 Then
-                p2 = -1 * p2
+                p3 = -1 * p3
             End If
-        Loop Until p1 <> p2
 
-        p3 = rnd.Next(1, 10)
-        If rnd.Next(0, 2) < 1 Then
-            p3 = -1 * p3
-        End If
+            p4 = rnd.Next(1, 10)
+            If rnd.Next(0, 2) < 1 Then
+                p4 = -1 * p4
+            End If
 
-        p4 = rnd.Next(1, 10)
-        If rnd.Next(0, 2) < 1 Then
-            p4 = -1 * p4
-        End If
-
-        p5 = rnd.Next(1, 10)
-        If rnd.Next(0, 2) < 1 Then
-            p5 = -1 * p5
-        End If
+            p5 = rnd.Next(1, 10)
+            If rnd.Next(0, 2) < 1 Then
+                p5 = -1 * p5
+            End If
+        Loop While p1 * p1 + p3 = 0 And 2 * p1 * p2 + p3 * (p4 + p5) = 0 And p2 * p2 + p3 * p4 * p5 = 0
 
         Select Case p1
             Case Is < -1

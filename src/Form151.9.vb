@@ -466,7 +466,7 @@ Partial Public Class Form151
                     End If
                 End If
             End If
-        Loop Until e < 100 And i < 100
+        Loop Until e < 100 And i < 100 And s0 <> ""
         monst0 = s00
         mkota0 = s0
         'x *******************************

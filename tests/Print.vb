@@ -1,8 +1,11 @@
 Public Class Print
 
+    Private Shared osita As New List(Of String)
+
     Private Shared Sub OkOsu(ctl As Control)
         For Each c As Control In ctl.Controls
-            If TypeOf c Is Button AndAlso c.Text = "OK" Then
+            If TypeOf c Is Button AndAlso (c.Text = "OK" Or c.Text = "Yes") Then
+                osita.Add(c.Text)
                 CType(c, Button).PerformClick()
                 Exit Sub
             End If
@@ -38,6 +41,30 @@ Public Class Print
             i = i + 1
         Loop
         Assert.True(IO.Directory.GetFiles(pdf).Length > mae)
+    End Sub
+
+    ' 用紙の図をクリックして「はい」でクリップボードへ写し、「コピーしました」が出る
+    ' (mono の X11 のクリップボードは図を持たないので、図そのものは読めない)
+    <Fact>
+    Public Sub ClipboardNiUtsusu()
+        Dim f21 = _3年小テスト.My.MyProject.Forms.Form21
+        f21.Show()
+        f21.Button1.PerformClick()
+        f21.Button10.PerformClick()
+        Dim f22 = _3年小テスト.My.MyProject.Forms.Form22
+        osita.Clear()
+        Dim t As New Timer With {.Interval = 300}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                   If f IsNot f21 AndAlso f IsNot f22 Then OkOsu(f)
+                               Next
+                           End Sub
+        t.Start()
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f22.PictureBox1, {EventArgs.Empty})
+        t.Stop()
+        f22.Close()
+        f21.Close()
+        Assert.Equal({"Yes", "OK"}, osita)
     End Sub
 
 End Class
