@@ -60,7 +60,7 @@ Public Class Print
                                Next
                            End Sub
         t.Start()
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f22.PictureBox1, {EventArgs.Empty})
+        Kurikku(f22.PictureBox1)
         t.Stop()
         f22.Close()
         f21.Close()

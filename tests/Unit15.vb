@@ -1,35 +1,14 @@
-Imports _3年小テスト.My
-
 Public Class Unit15
 
     'Form1 のボタン 15 で Form151 を開く
     Private Function hiraku() As Form151
-        Dim f1 = MyProject.Forms.Form1
-        f1.Show()
-        f1.Button15.PerformClick()
-        Return CType(Application.OpenForms.Cast(Of Form)().First(Function(f) f.GetType().Name = "Form151"), Form151)
+        Return CType(Tangen(15), Form151)
     End Function
 
     Private Function sheet(namae As String) As Bitmap
         Dim s = Application.OpenForms.Cast(Of Form)().First(Function(f) f.GetType().Name = namae)
         Return CType(CType(s.Controls.Find("PictureBox1", True)(0), PictureBox).Image, Bitmap)
     End Function
-
-    '黒い点がある（x0 から x1、y0 から y1 の間）
-    Private Function kaita(b As Bitmap, x0 As Integer, x1 As Integer, y0 As Integer, y1 As Integer) As Boolean
-        For y = y0 To Math.Min(y1, b.Height - 1) Step 2
-            For x = x0 To Math.Min(x1, b.Width - 1) Step 2
-                If b.GetPixel(x, y).R < 128 Then Return True
-            Next
-        Next
-        Return False
-    End Function
-
-    Private Sub tojiru()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Dispose()
-        Next
-    End Sub
 
     '作業フォルダーを data\3Kmon、data\3KRmon のある一時フォルダーに
     Private Function sagyou() As String
@@ -48,13 +27,13 @@ Public Class Unit15
             hiraku().Button1.PerformClick()
             For Each namae In {"Form152", "Form154"}
                 Dim b = sheet(namae)
-                Assert.True(kaita(b, 0, 1300, 100, 300), namae)
+                Assert.True(Kaita(b, 0, 1300, 100, 300), namae)
                 '最後の段（右の列）の答え
-                Assert.True(kaita(b, 650, 1300, b.Height - 100, b.Height - 1), namae)
+                Assert.True(Kaita(b, 650, 1300, b.Height - 100, b.Height - 1), namae)
             Next
             Assert.True(sheet("Form154").Height > sheet("Form152").Height)
         Finally
-            tojiru()
+            Tojiru()
         End Try
     End Sub
 
@@ -76,8 +55,8 @@ Public Class Unit15
                 Dim x = 650 * ((i + 1) Mod 2)
                 Dim y = 250 * ((i - 1) \ 2) + 150
                 Dim aru = (n(i - 1) >= 1 And n(i - 1) <= 72) Or (n(i - 1) >= 101 And n(i - 1) <= 196)
-                Assert.True(aru = kaita(b, x, x + 640, y - 25, y + 200), "問題 " & n(i - 1))
-                Assert.True(aru = kaita(b, x, x + 640, y + 1040 - 25, y + 1240), "解答 " & n(i - 1))
+                Assert.True(aru = Kaita(b, x, x + 640, y - 25, y + 200), "問題 " & n(i - 1))
+                Assert.True(aru = Kaita(b, x, x + 640, y + 1040 - 25, y + 1240), "解答 " & n(i - 1))
                 Dim tigau = False
                 For yy = y - 45 To y + 200 Step 2
                     For xx = x To x + 640 Step 2
@@ -88,7 +67,7 @@ Public Class Unit15
                 Assert.True(aru = tigau, n(i - 1))
             Next
         Finally
-            tojiru()
+            Tojiru()
         End Try
     End Sub
 
@@ -108,9 +87,9 @@ Public Class Unit15
             Assert.Contains(CInt(f.Label19.Text), {7, 196})
             Assert.Contains(CInt(f.Label20.Text), {18, 60})
             Assert.Equal("194", f.Label21.Text)
-            Assert.True(kaita(sheet("Form153"), 0, 1300, 1190, 1900))
+            Assert.True(Kaita(sheet("Form153"), 0, 1300, 1190, 1900))
         Finally
-            tojiru()
+            Tojiru()
         End Try
     End Sub
 
@@ -138,7 +117,7 @@ Public Class Unit15
                 Assert.Equal(tr(i - 1), f.Controls.Find("TextBox" & (i + 8), True)(0).Text)
             Next
         Finally
-            tojiru()
+            Tojiru()
             Environment.CurrentDirectory = mae
         End Try
     End Sub
@@ -162,7 +141,7 @@ Public Class Unit15
                 Assert.Equal(k(i - 1), f.Controls.Find("TextBox" & (i + 8), True)(0).Text)
             Next
         Finally
-            tojiru()
+            Tojiru()
             Environment.CurrentDirectory = mae
         End Try
     End Sub
@@ -183,7 +162,7 @@ Public Class Unit15
                 Next
             Next
         Finally
-            tojiru()
+            Tojiru()
         End Try
     End Sub
 

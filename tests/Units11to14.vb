@@ -7,10 +7,6 @@ Public Class Units11to14
         Return CType(GetType(_3年小テスト.My.MyProject.MyForms).GetProperty("Form" & n & k).GetValue(_3年小テスト.My.MyProject.Forms), Form)
     End Function
 
-    Shared Function Ctl(f As Form, name As String) As Control
-        Return f.Controls.Find(name, True)(0)
-    End Function
-
     Shared Sub Osu(f As Form, name As String)
         CType(Ctl(f, name), Button).PerformClick()
     End Sub
@@ -112,7 +108,7 @@ Public Class Units11to14
                   c.Show()
                   Osu(c, "Button24")
                   Dim t = Application.OpenForms("Form" & n & "5")
-                  GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ctl(t, "PictureBox10"), {EventArgs.Empty})
+                  Kurikku(Ctl(t, "PictureBox10"))
                   c = Sentaku(n)
                   Assert.True(c.Visible)
                   Assert.False(String.IsNullOrEmpty(CallByName(c, "monst", CallType.Get)(10)))

@@ -13,19 +13,8 @@ Public Class Units1to7
         End Get
     End Property
 
-    Private Shared Function Ctl(Of T As Control)(f As Form, name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
-    End Function
-
     Private Shared Function Hiraku(name As String) As Form
         Return Application.OpenForms(name)
-    End Function
-
-    ' Form1 のボタンで単元の選択フォームを開く
-    Private Shared Function Tangen(n As Integer) As Form
-        _3年小テスト.My.MyProject.Forms.Form1.Show()
-        Ctl(Of Button)(_3年小テスト.My.MyProject.Forms.Form1, "Button" & n).PerformClick()
-        Return Hiraku("Form" & n & "1")
     End Function
 
     ' y0～y1 の行にある黒い点の数（一部だけの LockBits は Mono では上に書き戻されるので全体を読む）
@@ -100,7 +89,7 @@ Public Class Units1to7
         Ctl(Of Button)(f, "Button24").PerformClick()
         Dim pb = Ctl(Of PictureBox)(Hiraku("Form" & n & "5"), "PictureBox" & tile)
         Assert.NotNull(pb.Image)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pb, {EventArgs.Empty})
+        Kurikku(pb)
         Dim f2 As Object = Hiraku("Form" & n & "1")
         Assert.NotSame(f, f2)
         Assert.Equal(kata, f2.monst(0) & f2.miti(1))

@@ -1,34 +1,4 @@
-Imports _3年小テスト.My
-
 Public Class Units8to10
-
-    '単元 N の選択フォームを Form1 のボタン N で開く
-    Private Function hiraku(tan As Integer) As Form
-        Dim f1 = MyProject.Forms.Form1
-        f1.Show()
-        CType(f1.Controls("Button" & tan), Button).PerformClick()
-        Return Application.OpenForms.Cast(Of Form)().First(Function(f) f.GetType().Name = "Form" & tan & "1")
-    End Function
-
-    Private Function botan(f As Form, namae As String) As Control
-        Return f.Controls.Find(namae, True)(0)
-    End Function
-
-    '黒い点がある（y0 から y1 の間）
-    Private Function kaita(b As Bitmap, y0 As Integer, y1 As Integer) As Boolean
-        For y = y0 To Math.Min(y1, b.Height - 1) Step 2
-            For x = 0 To b.Width - 1 Step 2
-                If b.GetPixel(x, y).R < 128 Then Return True
-            Next
-        Next
-        Return False
-    End Function
-
-    Private Sub tojiru()
-        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-            f.Dispose()
-        Next
-    End Sub
 
     <Theory>
     <InlineData(8)>
@@ -36,15 +6,15 @@ Public Class Units8to10
     <InlineData(10)>
     Public Sub Setto_to_Kotaehyouji(tan As Integer)
         Try
-            Dim f = hiraku(tan)
-            Dim pb = CType(botan(f, "PictureBox1"), PictureBox)
+            Dim f = Tangen(tan)
+            Dim pb = CType(Ctl(f, "PictureBox1"), PictureBox)
             For Each n In {1, 2, 3, 4, 5, 6, 7, 8, 9, 11, 15, 16}
                 '答なし（答表示の後は答ありに戻る）
-                CType(botan(f, "RadioButton6"), RadioButton).Checked = True
-                CType(botan(f, "Button" & n), Button).PerformClick()
+                CType(Ctl(f, "RadioButton6"), RadioButton).Checked = True
+                CType(Ctl(f, "Button" & n), Button).PerformClick()
                 Dim mae = CType(CType(pb.Image, Bitmap).Clone(), Bitmap)
-                Assert.True(kaita(mae, 50, 600), "set " & n)
-                Dim b12 = botan(f, "Button12")
+                Assert.True(Kaita(mae, 50, 600), "set " & n)
+                Dim b12 = Ctl(f, "Button12")
                 Assert.True(b12.Visible, "set " & n)
                 CType(b12, Button).PerformClick()
                 Assert.False(b12.Visible)
@@ -59,7 +29,7 @@ Public Class Units8to10
                 Assert.True(kawatta, "答表示 set " & n)
             Next
         Finally
-            tojiru()
+            Tojiru()
         End Try
     End Sub
 
@@ -82,22 +52,22 @@ Public Class Units8to10
     <InlineData(10, 16, "Button14", "Form107")>
     Public Sub Sheet(tan As Integer, setto As Integer, nbotan As String, sheetmei As String)
         Try
-            Dim f = hiraku(tan)
-            CType(botan(f, "Button" & setto), Button).PerformClick()
-            CType(botan(f, "RadioButton3"), RadioButton).Checked = True
+            Dim f = Tangen(tan)
+            CType(Ctl(f, "Button" & setto), Button).PerformClick()
+            CType(Ctl(f, "RadioButton3"), RadioButton).Checked = True
             For n = 3 To 8
-                botan(f, "TextBox" & n).Text = (11 - n).ToString
+                Ctl(f, "TextBox" & n).Text = (11 - n).ToString
             Next
-            CType(botan(f, nbotan), Button).PerformClick()
+            CType(Ctl(f, nbotan), Button).PerformClick()
             Dim s = Application.OpenForms.Cast(Of Form)().First(Function(x) x.GetType().Name = sheetmei)
-            Dim b = CType(CType(botan(s, "PictureBox1"), PictureBox).Image, Bitmap)
+            Dim b = CType(CType(Ctl(s, "PictureBox1"), PictureBox).Image, Bitmap)
             Dim mondai = CType(s.GetType().GetField("mondai").GetValue(s), String())
             Assert.Equal(CType(f.GetType().GetField("monst").GetValue(f), String())(1), mondai(1))
             '問題の半分、解答の半分（名前の枠の下）
-            Assert.True(kaita(b, 140, 1000))
-            Assert.True(kaita(b, 1180, 1940))
+            Assert.True(Kaita(b, 140, 1000))
+            Assert.True(Kaita(b, 1180, 1940))
         Finally
-            tojiru()
+            Tojiru()
         End Try
     End Sub
 
@@ -107,14 +77,14 @@ Public Class Units8to10
     <InlineData(10, "Button24", "Form105")>
     Public Sub Tile(tan As Integer, nbotan As String, tile As String)
         Try
-            CType(botan(hiraku(tan), nbotan), Button).PerformClick()
+            CType(Ctl(Tangen(tan), nbotan), Button).PerformClick()
             Dim t = Application.OpenForms.Cast(Of Form)().First(Function(x) x.GetType().Name = tile)
             'タイル 3 をクリック（PictureBox には PerformClick がない）
-            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(botan(t, "PictureBox3"), {EventArgs.Empty})
+            Kurikku(Ctl(t, "PictureBox3"))
             Dim f = Application.OpenForms.Cast(Of Form)().First(Function(x) x.GetType().Name = "Form" & tan & "1" AndAlso x.Visible)
-            Assert.True(kaita(CType(CType(botan(f, "PictureBox1"), PictureBox).Image, Bitmap), 50, 600))
+            Assert.True(Kaita(CType(CType(Ctl(f, "PictureBox1"), PictureBox).Image, Bitmap), 50, 600))
         Finally
-            tojiru()
+            Tojiru()
         End Try
     End Sub
 

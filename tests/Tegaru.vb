@@ -1,0 +1,45 @@
+'テストで共通に使うもの：Form1 から単元を開く、コントロールを名前で探してクリックする、黒い点を探す、フォームを閉じる
+Module Tegaru
+
+    'Form1 のボタン n で単元 n の選択フォームを開く
+    Function Tangen(n As Integer) As Form
+        Dim f1 = _3年小テスト.My.MyProject.Forms.Form1
+        f1.Show()
+        Ctl(Of Button)(f1, "Button" & n).PerformClick()
+        Return Application.OpenForms("Form" & n & "1")
+    End Function
+
+    Function Ctl(f As Form, name As String) As Control
+        Return f.Controls.Find(name, True)(0)
+    End Function
+
+    Function Ctl(Of T As Control)(f As Form, name As String) As T
+        Return CType(Ctl(f, name), T)
+    End Function
+
+    'PictureBox などのクリック（PerformClick がない）
+    Sub Kurikku(c As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    '黒い点がある（x0 から x1、y0 から y1 の間、2 px おき）
+    Function Kaita(b As Bitmap, x0 As Integer, x1 As Integer, y0 As Integer, y1 As Integer) As Boolean
+        For y = y0 To Math.Min(y1, b.Height - 1) Step 2
+            For x = x0 To Math.Min(x1, b.Width - 1) Step 2
+                If b.GetPixel(x, y).R < 128 Then Return True
+            Next
+        Next
+        Return False
+    End Function
+
+    Function Kaita(b As Bitmap, y0 As Integer, y1 As Integer) As Boolean
+        Return Kaita(b, 0, b.Width - 1, y0, y1)
+    End Function
+
+    Sub Tojiru()
+        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+            f.Dispose()
+        Next
+    End Sub
+
+End Module
