@@ -1,5 +1,3 @@
-Imports System.Text.RegularExpressions
-
 Public Class Units11to14
 
     '選択フォーム（既定のインスタンス）とそのコントロール
@@ -22,21 +20,16 @@ Public Class Units11to14
         Return n
     End Function
 
-    '既定のインスタンスはスレッドごと。時間内に終わらない（止まる）と失敗
+    '時間内に終わらない（止まる）と失敗。別のスレッドではフォームを表示しない（mono が落ちる）
     Shared Sub Kigen(act As Action)
         Dim err As Exception = Nothing
-        Dim mae = Application.OpenForms.Cast(Of Form).ToArray()
         Dim t As New Threading.Thread(Sub()
                                           Try
                                               act()
                                           Catch ex As Exception
                                               err = ex
                                           End Try
-                                          For Each f In Application.OpenForms.Cast(Of Form).Except(mae).ToArray()
-                                              f.Close()
-                                          Next
                                       End Sub)
-        t.SetApartmentState(Threading.ApartmentState.STA)
         t.IsBackground = True
         t.Start()
         Assert.True(t.Join(60000), "time limit")
@@ -51,24 +44,26 @@ Public Class Units11to14
     <InlineData(13)>
     <InlineData(14)>
     Public Sub Form1kara_SubeteNoSettoTo答表示(n As Integer)
-        Kigen(Sub()
-                  _3年小テスト.My.MyProject.Forms.Form1.Show()
-                  Osu(_3年小テスト.My.MyProject.Forms.Form1, "Button" & n)
-                  Dim c = Sentaku(n)
-                  Assert.True(c.Visible)
-                  Dim pb = CType(Ctl(c, "PictureBox1"), PictureBox)
-                  For Each b In setto
-                      CType(Ctl(c, "RadioButton6"), RadioButton).Checked = True
-                      Osu(c, b)
-                      Assert.True(Kuro(pb.Image, 60, 600) > 50, b)
-                      Assert.True(Ctl(c, "Button12").Visible, b)
-                      Using gr = Graphics.FromImage(pb.Image)
-                          gr.Clear(Color.White)
-                      End Using
-                      Osu(c, "Button12")
-                      Assert.True(Kuro(pb.Image, 60, 600) > 50, b & " 答表示")
-                  Next
-              End Sub)
+        Try
+            _3年小テスト.My.MyProject.Forms.Form1.Show()
+            Osu(_3年小テスト.My.MyProject.Forms.Form1, "Button" & n)
+            Dim c = Sentaku(n)
+            Assert.True(c.Visible)
+            Dim pb = CType(Ctl(c, "PictureBox1"), PictureBox)
+            For Each b In setto
+                CType(Ctl(c, "RadioButton6"), RadioButton).Checked = True
+                Osu(c, b)
+                Assert.True(Kuro(pb.Image, 60, 600) > 50, b)
+                Assert.True(Ctl(c, "Button12").Visible, b)
+                Using gr = Graphics.FromImage(pb.Image)
+                    gr.Clear(Color.White)
+                End Using
+                Osu(c, "Button12")
+                Assert.True(Kuro(pb.Image, 60, 600) > 50, b & " 答表示")
+            Next
+        Finally
+            Tojiru()
+        End Try
     End Sub
 
     '方程式（モード３）と連立方程式（モード５）のシート５種：問題と解答の両方が書かれる
@@ -79,22 +74,24 @@ Public Class Units11to14
     <InlineData(14, "Button6")>
     <InlineData(14, "Button15")>
     Public Sub Sheet_MondaiToKaitou(n As Integer, b As String)
-        Kigen(Sub()
-                  Dim c = Sentaku(n)
-                  c.Show()
-                  Osu(c, b)
-                  For t = 3 To 8
-                      Ctl(c, "TextBox" & t).Text = (t + 1).ToString()
-                  Next
-                  For Each s In {"Button10:2", "Button20:3", "Button21:4", "Button13:6", "Button14:7"}
-                      Osu(c, s.Split(":"c)(0))
-                      Dim f = Sentaku(n, s.Split(":"c)(1))
-                      Dim img = CType(Ctl(f, "PictureBox1"), PictureBox).Image
-                      Assert.True(Kuro(img, 120, 1000) > 100, s)
-                      Assert.True(Kuro(img, 1160, 1940) > Kuro(img, 120, 1000), s)
-                      f.Close()
-                  Next
-              End Sub)
+        Try
+            Dim c = Sentaku(n)
+            c.Show()
+            Osu(c, b)
+            For t = 3 To 8
+                Ctl(c, "TextBox" & t).Text = (t + 1).ToString()
+            Next
+            For Each s In {"Button10:2", "Button20:3", "Button21:4", "Button13:6", "Button14:7"}
+                Osu(c, s.Split(":"c)(0))
+                Dim f = Sentaku(n, s.Split(":"c)(1))
+                Dim img = CType(Ctl(f, "PictureBox1"), PictureBox).Image
+                Assert.True(Kuro(img, 120, 1000) > 100, s)
+                Assert.True(Kuro(img, 1160, 1940) > Kuro(img, 120, 1000), s)
+                f.Close()
+            Next
+        Finally
+            Tojiru()
+        End Try
     End Sub
 
     <Theory>
@@ -103,17 +100,19 @@ Public Class Units11to14
     <InlineData(13)>
     <InlineData(14)>
     Public Sub Tile_SettoWoYomu(n As Integer)
-        Kigen(Sub()
-                  Dim c = Sentaku(n)
-                  c.Show()
-                  Osu(c, "Button24")
-                  Dim t = Application.OpenForms("Form" & n & "5")
-                  Kurikku(Ctl(t, "PictureBox10"))
-                  c = Sentaku(n)
-                  Assert.True(c.Visible)
-                  Assert.False(String.IsNullOrEmpty(CallByName(c, "monst", CallType.Get)(10)))
-                  Assert.True(Kuro(CType(Ctl(c, "PictureBox1"), PictureBox).Image, 60, 600) > 50)
-              End Sub)
+        Try
+            Dim c = Sentaku(n)
+            c.Show()
+            Osu(c, "Button24")
+            Dim t = Application.OpenForms("Form" & n & "5")
+            Kurikku(Ctl(t, "PictureBox10"))
+            c = Sentaku(n)
+            Assert.True(c.Visible)
+            Assert.False(String.IsNullOrEmpty(CallByName(c, "monst", CallType.Get)(10)))
+            Assert.True(Kuro(CType(Ctl(c, "PictureBox1"), PictureBox).Image, 60, 600) > 50)
+        Finally
+            Tojiru()
+        End Try
     End Sub
 
     '解の公式（Form131 Mon9, Mon10）：判別式が 0 のもの（√0）は出さない
@@ -121,18 +120,20 @@ Public Class Units11to14
     <InlineData("Button9")>
     <InlineData("Button11")>
     Public Sub Form131_KaiNoKoushiki_Root0Nashi(b As String)
-        Kigen(Sub()
-                  Dim c = Sentaku(13)
-                  c.Show()
-                  For k = 1 To 40
-                      Osu(c, b)
-                      For i = 1 To 10
-                          Dim s As String = CallByName(c, "mkota", CallType.Get)(i)
-                          Assert.DoesNotContain("&0&", s)
-                          Assert.DoesNotContain("√0", s)
-                      Next
-                  Next
-              End Sub)
+        Try
+            Dim c = Sentaku(13)
+            c.Show()
+            For k = 1 To 40
+                Osu(c, b)
+                For i = 1 To 10
+                    Dim s As String = CallByName(c, "mkota", CallType.Get)(i)
+                    Assert.DoesNotContain("&0&", s)
+                    Assert.DoesNotContain("√0", s)
+                Next
+            Next
+        Finally
+            Tojiru()
+        End Try
     End Sub
 
     '係数（"", "+", "-" は 1, 1, -1）
@@ -144,18 +145,17 @@ Public Class Units11to14
 
     '(s+a)(s+b)=cs+d の途中式は s^+Bs+C=0 と (s+p)(s+q)=0（B=a+b-c, C=ab-d）。Mon12 は止まらない
     <Theory>
-    <InlineData("Button11")>
-    <InlineData("Button15")>
-    <InlineData("Button16")>
-    Public Sub Form111_TochuushikiWaJibunNoShiki(b As String)
+    <InlineData("Mon10")>
+    <InlineData("Mon11")>
+    <InlineData("Mon12")>
+    Public Sub Form111_TochuushikiWaJibunNoShiki(m As String)
         Kigen(Sub()
                   Dim c = Sentaku(11)
-                  c.Show()
                   Dim r1 As New Regex("^\(([a-z])([+-]\d+)\)\([a-z]([+-]\d+)\)=(?:([+-]?\d*)[a-z])?([+-]?\d+)?$")
                   Dim r2 As New Regex("^([a-z])\^(?:([+-]\d*)[a-z])?([+-]\d+)?=0$")
                   Dim r3 As New Regex("^\(([a-z])([+-]\d+)\)\([a-z]([+-]\d+)\)=0$")
                   For k = 1 To 200
-                      Osu(c, b)
+                      CallByName(c, m, CallType.Method)
                       For i = 1 To 10
                           Dim m1 = r1.Match(CallByName(c, "monst", CallType.Get)(i))
                           Dim m2 = r2.Match(CallByName(c, "stkota", CallType.Get)(i + 10))
