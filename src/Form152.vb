@@ -15,10 +15,10 @@ Public Class Form152
 
     Protected Overrides Sub Form82_Load(sender As Object, e As EventArgs)
         Dim x, y As Integer
-        fonttype1 = New Font("ＭＳ 明朝", 20, FontStyle.Bold)
-        fonttype2 = New Font("ＭＳ Ｐゴシック", 12, FontStyle.Bold)
-        fonttype3 = New Font("Times New Roman", 22, FontStyle.Bold Or FontStyle.Italic)
-        fonttype4 = New Font("ＭＳ 明朝", 40, FontStyle.Bold)
+        fonttype1 = fntb
+        fonttype2 = fnttb
+        fonttype3 = fntccb
+        fonttype4 = fntTaitol2
         '195、196 は２つの式を「\」でつなぐ
         For i = 1 To kazu()
             mondai(i) = Form151.mondai(i).Replace("\", ",  ")

@@ -10,10 +10,10 @@ Public Class Form153
         Dim ban As String
         Dim siki() As String
         Dim midasi() As String = {"", "次の計算をしなさい。", "次の式を展開しなさい。", "次の式を因数分解しなさい。", "次の2次方程式を解きなさい。", "次の方程式を解きなさい。"}
-        fonttype1 = New Font("ＭＳ 明朝", 20, FontStyle.Bold)
-        fonttype2 = New Font("ＭＳ Ｐゴシック", 12, FontStyle.Bold)
-        fonttype3 = New Font("Times New Roman", 22, FontStyle.Bold Or FontStyle.Italic)
-        fonttype4 = New Font("ＭＳ 明朝", 40, FontStyle.Bold)
+        fonttype1 = fntb
+        fonttype2 = fnttb
+        fonttype3 = fntccb
+        fonttype4 = fntTaitol2
         '途中式は Form26 と同じく monstkota(i)、(i + 10)、…、(i + 80) に
         For i = 1 To 6
             mondai(i) = Form151.mondai(i)
