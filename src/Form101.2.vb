@@ -256,8 +256,8 @@ Partial Public Class Form101
                     szz = 0
                     For k = 0 To st1.Length - 1
                         If st1.Substring(k, 1) = "√" Then
-                            g3.DrawString("√", fnt, Brushes.Black, w2, yy - 12)
-                            htt = w2 + 15 + 5
+                            g3.DrawString("√", fnt, Brushes.Black, w2 + sta, yy - 12)
+                            htt = w2 + sta + 15 + 5
                             w2 = w2 + 15 + 2
                             kai = 6
                             hon2 = 2
@@ -280,11 +280,19 @@ Partial Public Class Form101
 
                         If kai = 6 Then 'ひげ線の描く
                             If st1.Substring(k, 1) = "+" Or st1.Substring(k, 1) = "-" Then
-                                szz = w2 + 5 - 14
+                                szz = w2 + sta + 5 - 14
                             End If
                         End If
 
                     Next k
+                    If kai = 6 Then
+                        hon = w2 + sta + 5
+                        If hon > szz And szz > 0 Then
+                            g3.DrawLine(pen1b, htt, yy - 11, szz, yy - 11)
+                        Else
+                            g3.DrawLine(pen1b, htt, yy - 11, hon, yy - 11)
+                        End If
+                    End If
 
                     For k = 0 To st2.Length - 1
 
@@ -446,6 +454,8 @@ Partial Public Class Form101
 
         Next
 
+        g2.Dispose()
+        Bmp2.Dispose()
     End Sub
     '最小公倍数を求めるファンクション
     Function Smallbai(ByVal aa As Integer, ByVal bb As Integer) As Integer
