@@ -153,6 +153,9 @@ Partial Public Class Form101
                                 Else
                                     Soinsubunkai = (A(i) * A(i) * A(i)).ToString + "^"
                                 End If
+                            Case Else
+                                Soinsubunkai = CLng(A(i) ^ (joukai(i) \ 2)).ToString + "^"
+                                If joukai(i) Mod 2 = 1 Then Soinsubunkai = Soinsubunkai + "×" & A(i)
 
                         End Select
 
@@ -191,6 +194,9 @@ Partial Public Class Form101
                                 Else
                                     Soinsubunkai = Soinsubunkai + "×" + (A(i) * A(i) * A(i)).ToString + "^"
                                 End If
+                            Case Else
+                                Soinsubunkai = Soinsubunkai + "×" + CLng(A(i) ^ (joukai(i) \ 2)).ToString + "^"
+                                If joukai(i) Mod 2 = 1 Then Soinsubunkai = Soinsubunkai + "×" & A(i)
 
                         End Select
 
