@@ -343,7 +343,7 @@ Partial Public Class Form101
                     Gyou2(90, 110 * (i - 1) + 55 + 30, monst1, 15)
                     g.DrawLine(pen1b, 50, 110 * (i - 1) + 55 + 72, 230, 110 * (i - 1) + 55 + 72)
 
-                    If RadioButton5.Checked Then Gyou2(90, 110 * (i - 1) + 55 + 60, mkota(i), 15)
+                    Gyou2(90, 110 * (i - 1) + 55 + 60, mkota(i), 15)
                 Next
 
                 ' The second column is shifted 300 right, and its rows restart at the top.
@@ -368,7 +368,7 @@ Partial Public Class Form101
                     Gyou2(50 + mz2 + 40, 110 * (i - 6) + 55 + 30, monst1, 15)
                     g.DrawLine(pen1b, 50 + mz2, 110 * (i - 6) + 55 + 72, 50 + mz2 + 180, 110 * (i - 6) + 55 + 72)
 
-                    If RadioButton5.Checked Then Gyou2(50 + mz2 + 40, 110 * (i - 6) + 55 + 60, mkota(i), 15)
+                    Gyou2(50 + mz2 + 40, 110 * (i - 6) + 55 + 60, mkota(i), 15)
 
                 Next
 
@@ -422,7 +422,7 @@ Partial Public Class Form101
 
 
         If TextBox3.Text <> "" Then
-            If Integer.Parse(TextBox3.Text) < 1 Or Integer.Parse(TextBox3.Text) > 10 Then
+            If Not InRange(TextBox3.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -431,7 +431,7 @@ Partial Public Class Form101
         End If
 
         If TextBox4.Text <> "" Then
-            If Integer.Parse(TextBox4.Text) < 1 Or Integer.Parse(TextBox4.Text) > 10 Then
+            If Not InRange(TextBox4.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -440,7 +440,7 @@ Partial Public Class Form101
         End If
 
         If TextBox5.Text <> "" Then
-            If Integer.Parse(TextBox5.Text) < 1 Or Integer.Parse(TextBox5.Text) > 10 Then
+            If Not InRange(TextBox5.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -449,7 +449,7 @@ Partial Public Class Form101
         End If
 
         If TextBox6.Text <> "" Then
-            If Integer.Parse(TextBox6.Text) < 1 Or Integer.Parse(TextBox6.Text) > 10 Then
+            If Not InRange(TextBox6.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
@@ -458,7 +458,7 @@ Partial Public Class Form101
         End If
 
         If TextBox7.Text <> "" Then
-            If Integer.Parse(TextBox7.Text) < 1 Or Integer.Parse(TextBox7.Text) > 10 Then
+            If Not InRange(TextBox7.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox7.Text = ""
                 TextBox7.Focus()
@@ -467,7 +467,7 @@ Partial Public Class Form101
         End If
 
         If TextBox8.Text <> "" Then
-            If Integer.Parse(TextBox8.Text) < 1 Or Integer.Parse(TextBox8.Text) > 10 Then
+            If Not InRange(TextBox8.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox8.Text = ""
                 TextBox8.Focus()
@@ -504,7 +504,7 @@ Partial Public Class Form101
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
 
         If TextBox3.Text <> "" Then
-            If Integer.Parse(TextBox3.Text) < 1 Or Integer.Parse(TextBox3.Text) > 10 Then
+            If Not InRange(TextBox3.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -513,7 +513,7 @@ Partial Public Class Form101
         End If
 
         If TextBox4.Text <> "" Then
-            If Integer.Parse(TextBox4.Text) < 1 Or Integer.Parse(TextBox4.Text) > 10 Then
+            If Not InRange(TextBox4.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -522,7 +522,7 @@ Partial Public Class Form101
         End If
 
         If TextBox5.Text <> "" Then
-            If Integer.Parse(TextBox5.Text) < 1 Or Integer.Parse(TextBox5.Text) > 10 Then
+            If Not InRange(TextBox5.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -531,7 +531,7 @@ Partial Public Class Form101
         End If
 
         If TextBox6.Text <> "" Then
-            If Integer.Parse(TextBox6.Text) < 1 Or Integer.Parse(TextBox6.Text) > 10 Then
+            If Not InRange(TextBox6.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
@@ -560,4 +560,9 @@ Partial Public Class Form101
     Private Sub Button16_Click(sender As Object, e As EventArgs) Handles Button16.Click
         Mon12()
     End Sub
+
+    Private Function InRange(s As String) As Boolean
+        Dim n As Integer
+        Return Integer.TryParse(s, n) AndAlso n >= 1 AndAlso n <= 10
+    End Function
 End Class
