@@ -30,7 +30,11 @@ Partial Public Class Form101
         Dim nagayB As Integer
         Dim nagayR As Integer
         ' An empty st draws nothing.
-        If st = "" Then Exit Sub
+        If st = "" Then
+            g2.Dispose()
+            bmp2.Dispose()
+            Exit Sub
+        End If
         flg = False
         hu = False
         nagasaR = False
@@ -270,6 +274,7 @@ Partial Public Class Form101
                         a += 15
                         b += 1
                     ElseIf o = "1" Then
+                        ichi = xx + a
                         For j = 0 To n.Length - 1
                             If n.Substring(j, 1) = "√" Then
                                 r = SRight(n, n.Length - n.IndexOf("√") - 1)
@@ -656,6 +661,8 @@ Partial Public Class Form101
             ' into place for the following pass.
             st = st.Remove(0, 1)
         Next me3
+        g2.Dispose()
+        bmp2.Dispose()
 
     End Sub
 End Class
