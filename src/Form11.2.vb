@@ -445,6 +445,8 @@ Partial Public Class Form11
             End If
             st = st.Remove(0, 1)
         Next
+        g2.Dispose()
+        bmp.Dispose()
     End Sub
     ''' <summary>
     ''' Least common multiple via the largest common divisor found in 1 to 400. For 12 and 18, sb =
