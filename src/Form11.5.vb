@@ -29,9 +29,9 @@ Partial Public Class Form11
                 If Not (.Image Is Nothing) Then
                     ' Passing True keeps the image on the clipboard after the program exits.
                     Clipboard.SetDataObject(.Image, True)
+                    MessageBox.Show("クリックボードにコピーしました。")
                 End If
             End With
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
 
@@ -242,22 +242,22 @@ Partial Public Class Form11
     Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
         ' AndAlso skips parsing an empty box, so a blank box passes. The first box out of range is
         ' cleared and focused, and the handler stops before anything is copied or opened.
-        If TextBox3.Text <> "" AndAlso (Int32.Parse(TextBox3.Text) < 1 Or Int32.Parse(TextBox3.Text) > 10) Then
+        If TextBox3.Text <> "" AndAlso (ToBoxNumber(TextBox3.Text) < 1 Or ToBoxNumber(TextBox3.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox3.Text = "" : TextBox3.Focus() : Exit Sub
             End If
-        If TextBox4.Text <> "" AndAlso (Int32.Parse(TextBox4.Text) < 1 Or Int32.Parse(TextBox4.Text) > 10) Then
+        If TextBox4.Text <> "" AndAlso (ToBoxNumber(TextBox4.Text) < 1 Or ToBoxNumber(TextBox4.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox4.Text = "" : TextBox4.Focus() : Exit Sub
             End If
-        If TextBox5.Text <> "" AndAlso (Int32.Parse(TextBox5.Text) < 1 Or Int32.Parse(TextBox5.Text) > 10) Then
+        If TextBox5.Text <> "" AndAlso (ToBoxNumber(TextBox5.Text) < 1 Or ToBoxNumber(TextBox5.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox5.Text = "" : TextBox5.Focus() : Exit Sub
             End If
-        If TextBox6.Text <> "" AndAlso (Int32.Parse(TextBox6.Text) < 1 Or Int32.Parse(TextBox6.Text) > 10) Then
+        If TextBox6.Text <> "" AndAlso (ToBoxNumber(TextBox6.Text) < 1 Or ToBoxNumber(TextBox6.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox6.Text = "" : TextBox6.Focus() : Exit Sub
             End If
-        If TextBox7.Text <> "" AndAlso (Int32.Parse(TextBox7.Text) < 1 Or Int32.Parse(TextBox7.Text) > 10) Then
+        If TextBox7.Text <> "" AndAlso (ToBoxNumber(TextBox7.Text) < 1 Or ToBoxNumber(TextBox7.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox7.Text = "" : TextBox7.Focus() : Exit Sub
             End If
-        If TextBox8.Text <> "" AndAlso (Int32.Parse(TextBox8.Text) < 1 Or Int32.Parse(TextBox8.Text) > 10) Then
+        If TextBox8.Text <> "" AndAlso (ToBoxNumber(TextBox8.Text) < 1 Or ToBoxNumber(TextBox8.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox8.Text = "" : TextBox8.Focus() : Exit Sub
             End If
 
@@ -275,7 +275,7 @@ Partial Public Class Form11
     End Sub
 
     Private Sub TextBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox3.KeyPress, TextBox4.KeyPress, TextBox5.KeyPress, TextBox6.KeyPress, TextBox7.KeyPress, TextBox8.KeyPress
-        ' Only digits and Backspace can be typed, so Int32.Parse sees just digit strings from
+        ' Only digits and Backspace can be typed, so the range checks see just digit strings from
         ' typing.
         If (e.KeyChar < "0"c OrElse "9"c < e.KeyChar) AndAlso e.KeyChar <> ControlChars.Back Then
             e.Handled = True
@@ -285,16 +285,16 @@ Partial Public Class Form11
     Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         ' Only TextBox3 to TextBox6 are checked before Form17 opens. TextBox7 and TextBox8 are not
         ' checked here.
-        If TextBox3.Text <> "" AndAlso (Int32.Parse(TextBox3.Text) < 1 Or Int32.Parse(TextBox3.Text) > 10) Then
+        If TextBox3.Text <> "" AndAlso (ToBoxNumber(TextBox3.Text) < 1 Or ToBoxNumber(TextBox3.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox3.Text = "" : TextBox3.Focus() : Exit Sub
             End If
-        If TextBox4.Text <> "" AndAlso (Int32.Parse(TextBox4.Text) < 1 Or Int32.Parse(TextBox4.Text) > 10) Then
+        If TextBox4.Text <> "" AndAlso (ToBoxNumber(TextBox4.Text) < 1 Or ToBoxNumber(TextBox4.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox4.Text = "" : TextBox4.Focus() : Exit Sub
             End If
-        If TextBox5.Text <> "" AndAlso (Int32.Parse(TextBox5.Text) < 1 Or Int32.Parse(TextBox5.Text) > 10) Then
+        If TextBox5.Text <> "" AndAlso (ToBoxNumber(TextBox5.Text) < 1 Or ToBoxNumber(TextBox5.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox5.Text = "" : TextBox5.Focus() : Exit Sub
             End If
-        If TextBox6.Text <> "" AndAlso (Int32.Parse(TextBox6.Text) < 1 Or Int32.Parse(TextBox6.Text) > 10) Then
+        If TextBox6.Text <> "" AndAlso (ToBoxNumber(TextBox6.Text) < 1 Or ToBoxNumber(TextBox6.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox6.Text = "" : TextBox6.Focus() : Exit Sub
             End If
         For n = 0 To 10
@@ -316,5 +316,12 @@ Partial Public Class Form11
     Private Sub Button16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button16.Click
         Mon12()
     End Sub
+
+    ' Text that is not a 32-bit number gives 0, which the range checks reject.
+    Private Function ToBoxNumber(ByVal s As String) As Integer
+        Dim v As Integer
+        If Not Int32.TryParse(s, v) Then Return 0
+        Return v
+    End Function
 
 End Class
