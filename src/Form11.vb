@@ -25,7 +25,11 @@ Partial Public Class Form11
         Dim p1 As Graphics = Graphics.FromImage(s)
 
         ' An empty string draws nothing.
-        If st = "" Then Exit Sub
+        If st = "" Then
+            p1.Dispose()
+            s.Dispose()
+            Exit Sub
+        End If
         Dim KH_Flag As Boolean = False
         Dim Flag_ao As Boolean = False
         Dim Flag_Sk As Boolean = False
@@ -282,6 +286,7 @@ Partial Public Class Form11
                         Scounter = Scounter + 1
 
                     ElseIf Name2 = "1" Then
+                        offsetx1 = xx + offsetx2
                         For i3 = 0 To Name1.Length - 1
                             If Name1.Substring(i3, 1) = "√" Then
                                 Name3b = SRight(Name1, Name1.Length - Name1.IndexOf("√") - 1)
@@ -695,6 +700,8 @@ Partial Public Class Form11
 
         Next
 
+        p1.Dispose()
+        s.Dispose()
 
     End Sub
 
