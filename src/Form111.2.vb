@@ -32,7 +32,11 @@ Partial Public Class Form111
         Dim bmpp1 As New Bitmap(50, 100)
         Dim gr1 As Graphics = Graphics.FromImage(bmpp1)
 
-        If st = "" Then Exit Sub
+        If st = "" Then
+            gr1.Dispose()
+            bmpp1.Dispose()
+            Exit Sub
+        End If
 
         Dim kakushi As Boolean = False
         Dim uekomi As Boolean = False
@@ -309,6 +313,7 @@ Partial Public Class Form111
                         t = t + 15
                         u = u + 1
                     ElseIf sx = "1" Then
+                        h = xx + t
                         For ik = 0 To ss.Length - 1
                             ' A "√" inside the numerator overlines everything after it up to the
                             ' end of ss. The line is drawn once the loop ends, flagged by simae3.
@@ -462,9 +467,9 @@ Partial Public Class Form111
                             ElseIf sx.Substring(ik, 1) >= "a" And sx.Substring(ik, 1) <= "z" Then
                                 g.DrawString(sx.Substring(ik, 1), fntcc, Brushes.Black, h, 23 + yy - 12 - 5 + 2)
                                 If sx.Substring(ik, 1) = "m" Or sx.Substring(ik, 1) = "w" Then
-                                    t = t + 22
+                                    h = h + 22
                                 Else
-                                    t = t + 15
+                                    h = h + 15
                                 End If
                             Else
                                 If sx.Substring(ik, 1) = "^" Then
@@ -560,9 +565,9 @@ Partial Public Class Form111
                                 g.DrawString(ss.Substring(ik, 1), fntcc, Brushes.Black, h, yy - 12 - 5)
 
                                 If ss.Substring(ik, 1) = "m" Or ss.Substring(ik, 1) = "w" Then
-                                    t = t + 22
+                                    h = h + 22
                                 Else
-                                    t = t + 15
+                                    h = h + 15
                                 End If
                             Else
                                 g.DrawString(ss.Substring(ik, 1), fnt, Brushes.Black, h, yy - 12)
@@ -607,9 +612,9 @@ Partial Public Class Form111
                             ElseIf sx.Substring(ik, 1) >= "a" And sx.Substring(ik, 1) <= "z" Then
                                 g.DrawString(sx.Substring(ik, 1), fntcc, Brushes.Black, h + mn, 23 + yy - 12 - 5 + 2)
                                 If sx.Substring(ik, 1) = "m" Or sx.Substring(ik, 1) = "w" Then
-                                    t = t + 22
+                                    h = h + 22
                                 Else
-                                    t = t + 15
+                                    h = h + 15
                                 End If
                             Else
                                 If sx.Substring(ik, 1) = "^" Then
@@ -705,6 +710,9 @@ Partial Public Class Form111
             ' passes then draw those spaces as blanks.
             st = st.Remove(0, 1)
         Next
+
+        gr1.Dispose()
+        bmpp1.Dispose()
 
     End Sub
 
