@@ -425,7 +425,7 @@ Partial Public Class Form111
             ' With su = 20, a line breaks after 40 half-width units or once A passes 540 px.
             If B >= (su * 2) Or A > (27 * su) Then
                 '「、」も「。」は行の先頭に出してはいけない。
-                If Microsoft.VisualBasic.Mid(st, 2, 1) = "。" Or Microsoft.VisualBasic.Mid(st, 2, 1) = "，" Or Microsoft.VisualBasic.Mid(st, 2, 1) = "," Or Microsoft.VisualBasic.Mid(st, 2, 1) = "｡" Then
+                If Microsoft.VisualBasic.Mid(st, 2, 1) = "。" Or Microsoft.VisualBasic.Mid(st, 2, 1) = "、" Or Microsoft.VisualBasic.Mid(st, 2, 1) = "，" Or Microsoft.VisualBasic.Mid(st, 2, 1) = "," Or Microsoft.VisualBasic.Mid(st, 2, 1) = "｡" Then
                     ' The current character is only removed at the bottom of the loop, so the next
                     ' one is still at index 1. Punctuation found there is drawn at the end of this
                     ' line and then skipped. The added space keeps later passes from running past
@@ -441,6 +441,8 @@ Partial Public Class Form111
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose()
+        Bitmap5.Dispose()
     End Sub
 
     ''' <summary>
@@ -449,10 +451,10 @@ Partial Public Class Form111
     ''' </summary>
     Function Smallbai(aa As Integer, bb As Integer) As Integer
         Dim A As Integer
-        ' Only divisors up to 400 are tried and the last match wins, so A is the largest common
-        ' divisor not above 400. j = 1 always matches, so A is never 0. With a zero argument every
+        ' Divisors up to the larger absolute value are tried and the last match wins, so A is the
+        ' greatest common divisor. j = 1 always matches, so A is never 0. With a zero argument every
         ' j divides it, so Smallbai(0, 12) returns 0.
-        For j As Integer = 1 To 400
+        For j As Integer = 1 To Math.Max(Math.Max(Math.Abs(aa), Math.Abs(bb)), 1)
             If aa Mod j = 0 And bb Mod j = 0 Then
                 A = j
             End If
