@@ -154,6 +154,11 @@ Partial Public Class Form111
                                 Else
                                     ans2 = (sosu(haji) * sosu(haji) * sosu(haji)).ToString & "^"
                                 End If
+                            Case Else
+                                ans2 = CLng(sosu(haji) ^ (exp(haji) \ 2)).ToString & "^"
+                                If exp(haji) Mod 2 = 1 Then
+                                    ans2 &= "×" & sosu(haji).ToString
+                                End If
                         End Select
 
                     End If
@@ -191,6 +196,11 @@ Partial Public Class Form111
                                     ans2 &= "×27^"
                                 Else
                                     ans2 &= "×" & (sosu(haji) * sosu(haji) * sosu(haji)).ToString & "^"
+                                End If
+                            Case Else
+                                ans2 &= "×" & CLng(sosu(haji) ^ (exp(haji) \ 2)).ToString & "^"
+                                If exp(haji) Mod 2 = 1 Then
+                                    ans2 &= "×" & sosu(haji).ToString
                                 End If
                         End Select
                     End If
