@@ -786,9 +786,9 @@ Partial Public Class Form111
                 If Not .Image Is Nothing Then
                     ' Passing True keeps the image on the clipboard after the application exits.
                     Clipboard.SetDataObject(.Image, True)
+                    MessageBox.Show("クリックボードにコピーしました。")
                 End If
             End With
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
 
@@ -980,7 +980,7 @@ Partial Public Class Form111
     ''' </summary>
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
         If TextBox3.Text <> "" Then
-            If Integer.Parse(TextBox3.Text) < 1 Or Integer.Parse(TextBox3.Text) > 10 Then
+            If OutOfRange(TextBox3.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -988,7 +988,7 @@ Partial Public Class Form111
             End If
         End If
         If TextBox4.Text <> "" Then
-            If Integer.Parse(TextBox4.Text) < 1 Or Integer.Parse(TextBox4.Text) > 10 Then
+            If OutOfRange(TextBox4.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -996,7 +996,7 @@ Partial Public Class Form111
             End If
         End If
         If TextBox5.Text <> "" Then
-            If Integer.Parse(TextBox5.Text) < 1 Or Integer.Parse(TextBox5.Text) > 10 Then
+            If OutOfRange(TextBox5.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -1004,7 +1004,7 @@ Partial Public Class Form111
             End If
         End If
         If TextBox6.Text <> "" Then
-            If Integer.Parse(TextBox6.Text) < 1 Or Integer.Parse(TextBox6.Text) > 10 Then
+            If OutOfRange(TextBox6.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
@@ -1012,7 +1012,7 @@ Partial Public Class Form111
             End If
         End If
         If TextBox7.Text <> "" Then
-            If Integer.Parse(TextBox7.Text) < 1 Or Integer.Parse(TextBox7.Text) > 10 Then
+            If OutOfRange(TextBox7.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox7.Text = ""
                 TextBox7.Focus()
@@ -1020,7 +1020,7 @@ Partial Public Class Form111
             End If
         End If
         If TextBox8.Text <> "" Then
-            If Integer.Parse(TextBox8.Text) < 1 Or Integer.Parse(TextBox8.Text) > 10 Then
+            If OutOfRange(TextBox8.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox8.Text = ""
                 TextBox8.Focus()
@@ -1039,6 +1039,14 @@ Partial Public Class Form111
         Form116.Close()
         Form116.Show()
     End Sub
+
+    Private Function OutOfRange(s As String) As Boolean
+        Dim n As Integer
+        If Not Integer.TryParse(s, n) Then
+            Return True
+        End If
+        Return n < 1 Or n > 10
+    End Function
 
     Private Sub TextBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox8.KeyPress, TextBox7.KeyPress, TextBox6.KeyPress, TextBox5.KeyPress, TextBox4.KeyPress, TextBox3.KeyPress
         '0～9以外の値と
