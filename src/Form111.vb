@@ -87,6 +87,8 @@ Partial Public Class Form111
         ' The 30x60 image is stretched to height bai and placed 10 left and 13 above (xx, yy).
         ' fntc and g3 must be set before this is called.
         g3.DrawImage(b, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        b.Dispose()
     End Sub
     Sub Gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
         Dim b As New Bitmap(30, 60)
@@ -95,5 +97,7 @@ Partial Public Class Form111
         g4.DrawString("{", fntc, Brushes.Black, 0.0F, 0.0F)
         ' Same as Kakko, but it draws onto g instead of g3.
         g.DrawImage(b, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        b.Dispose()
     End Sub
 End Class
