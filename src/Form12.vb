@@ -159,6 +159,8 @@ Public Class Form12
         g4.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img4, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Works like kakko but draws onto the page through g.
@@ -169,6 +171,8 @@ Public Class Form12
         g4.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img4, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     ''' <summary>
@@ -516,7 +520,7 @@ Public Class Form12
                                                                                                             End If
                                                                                                         Next
 
-                                                                                                        If s1.IndexOf("√") > 0 Then
+                                                                                                        If s1.IndexOf("√") >= 0 Then
                                                                                                             g.DrawLine(pen1b, (zz) + (d), (yy - 11), (zz + 15 * mm - 7 + d), (yy - 11))
                                                                                                         End If
 
@@ -731,10 +735,12 @@ Public Class Form12
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
 
     End Sub
     ''' <summary>
-    ''' Uses the same markup and wrapping as gyou2 for most marks, drawing mostly through g3 onto
+    ''' Uses the same markup and wrapping as gyou2 for most marks, drawing through g3 onto
     ''' img3 (300 x 600), so anything past that size is clipped. Þ, Ý, ß and á are plain characters
     ''' here.
     ''' </summary>
@@ -771,17 +777,17 @@ Public Class Form12
                         s2 = s2 & " "
                     Next
                     st = st.Remove(0, d) + s2
-                    g.DrawString(s1, fnti, Brushes.Black, xx + xa + 3, yy)
+                    g3.DrawString(s1, fnti, Brushes.Black, xx + xa + 3, yy)
                     xa = xa + s1.Length * 32
                     ya = ya + s1.Length
                 Else
                     If Strings.Left(st, 1) = "Ò" Then   '2
-                        g.DrawString("2", fonttype2, Brushes.Black, xx + xa + 3, yy - 12)
+                        g3.DrawString("2", fonttype2, Brushes.Black, xx + xa + 3, yy - 12)
                         xa = xa + 12
                         ya = ya + 1
                     Else
                         If Strings.Left(st, 1) = "Ó" Then   '3
-                            g.DrawString("3", fonttype2, Brushes.Black, xx + xa + 3, yy - 12)
+                            g3.DrawString("3", fonttype2, Brushes.Black, xx + xa + 3, yy - 12)
                             xa = xa + 12
                             ya = ya + 1
                         Else
@@ -959,7 +965,7 @@ Public Class Form12
                                                                                                 k3 = 0
                                                                                                 For i3 = 0 To s1.Length - 1
                                                                                                     If s1.Substring(i3, 1) = "√" Then
-                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, i2, yy - 12)
+                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, i2 + d, yy - 12)
                                                                                                         k1 = i2 + 15 + 5
                                                                                                         i2 = i2 + 15 + 2
                                                                                                         k = 6
