@@ -50,6 +50,8 @@ Partial Public Class Form121
         ' so bai 120 draws the brace twice as tall. The white background is drawn too and covers
         ' what lies beneath.
         g3.DrawImage(bmp3, xx - 10, yy - 13, 30, bai)
+        gb3.Dispose()
+        bmp3.Dispose()
     End Sub
 
     Public Sub Gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
@@ -59,6 +61,8 @@ Partial Public Class Form121
         gb3.DrawString("{", fntc, Brushes.Black, 0, 0)
         ' Same as Kakko, but draws onto g instead of g3.
         g.DrawImage(bmp3, xx - 10, yy - 13, 30, bai)
+        gb3.Dispose()
+        bmp3.Dispose()
     End Sub
 
 #End Region
