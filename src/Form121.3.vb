@@ -48,7 +48,11 @@ Partial Public Class Form121
         Dim rootxd As Integer
 
         ' An empty string draws nothing.
-        If st = "" Then Exit Sub
+        If st = "" Then
+            PG.Dispose()
+            Pene.Dispose()
+            Exit Sub
+        End If
 
         ennsanflag = False
         ennsanflag3 = False
@@ -281,6 +285,7 @@ Partial Public Class Form121
                         i = i + 15
                         j = j + 1
                     ElseIf s2 = "1" Then
+                        nuryokuh = xx + i
                         For i2 = 0 To s1.Length - 1
                             If s1.Substring(i2, 1) = "√" Then
                                 s3 = SRight(s1, s1.Length - s1.IndexOf("√") - 1)
@@ -650,6 +655,9 @@ Partial Public Class Form121
             ' why every group branch appends padding.
             st = st.Remove(0, 1)
         Next s
+
+        PG.Dispose()
+        Pene.Dispose()
 
     End Sub
 
