@@ -223,8 +223,8 @@ Partial Public Class Form121
                     nn = 0
                     For mmm As Integer = 0 To ss1.Length - 1
                         If ss1.Substring(mmm, 1) = "√" Then
-                            g3.DrawString("√", fnt, Brushes.Black, lll, yy - 12)
-                            rrr = lll + 15 + 5
+                            g3.DrawString("√", fnt, Brushes.Black, lll + yosa, yy - 12)
+                            rrr = lll + yosa + 15 + 5
                             lll = lll + 15 + 2
 
                             ' A root in the numerator lengthens the fraction bar by mm = 6 and
@@ -254,10 +254,18 @@ Partial Public Class Form121
                                 ' This records where a "+" or "-" after the root starts, so the
                                 ' root's overline can stop there instead of covering the whole
                                 ' numerator.
-                                mm1 = lll + 5 - 14
+                                mm1 = lll + yosa + 5 - 14
                             End If
                         End If
                     Next
+                    If mm = 6 Then
+                        nn = lll + yosa + 5
+                        If nn > mm1 And mm1 > 0 Then
+                            g3.DrawLine(pen1b, rrr, yy - 11, mm1, yy - 11)
+                        Else
+                            g3.DrawLine(pen1b, rrr, yy - 11, nn, yy - 11)
+                        End If
+                    End If
 
                     For ddd As Integer = 0 To ss2.Length - 1
                         If ss2.Substring(ddd, 1) >= "a" And ss2.Substring(ddd, 1) <= "z" Then
@@ -425,6 +433,8 @@ Partial Public Class Form121
             End If
             st = st.Remove(0, 1)
         Next
+        g2.Dispose()
+        bf.Dispose()
 
     End Sub
     ''' <summary>
@@ -434,9 +444,10 @@ Partial Public Class Form121
     Public Function Smallbai(ByVal aa As Integer, ByVal bb As Integer) As Integer
         Dim xxx As Integer
         Dim yyy As Integer
-        ' Only divisors 1 to 400 are tried, so xxx is the greatest common divisor only when it is
-        ' at most 400. If one argument is 0, every trial divides it and the result is 0.
-        For yyy = 1 To 400
+        ' Divisors from 1 to the smaller magnitude, or to 400 if that is larger, are tried, so xxx
+        ' is the greatest common divisor. If one argument is 0, every trial divides it and the
+        ' result is 0.
+        For yyy = 1 To Math.Max(400, Math.Min(Math.Abs(aa), Math.Abs(bb)))
             If aa Mod yyy = 0 And bb Mod yyy = 0 Then
                 xxx = yyy
             End If
