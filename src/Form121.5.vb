@@ -65,8 +65,7 @@ Partial Public Class Form121
         Next
         jyousu = 0
         For i = 2 To 30
-            ' hikaku is the highest power tried for each prime. Select Case takes the first
-            ' matching branch, so i = 26 gets 4 from the 12 To 26 range, not 3.
+            ' hikaku is the highest power tried for each prime.
             Select Case i
                 Case 2
                     hikaku = 20
@@ -79,9 +78,9 @@ Partial Public Class Form121
                 Case 6 To 11
                     hikaku = 6
                 Case 12 To 26
-                    hikaku = 4
+                    hikaku = 6
                 Case 26 To 30
-                    hikaku = 3
+                    hikaku = 6
             End Select
             jyousu = 0
             ' Every power up to hikaku is tested and the last one that divides is kept. Since a
@@ -141,6 +140,9 @@ Partial Public Class Form121
                                 Else
                                     soin = (kazu(i) * kazu(i) * kazu(i)).ToString + "^"
                                 End If
+                            Case Else
+                                soin = CLng(kazu(i) ^ (jyou(i) \ 2)).ToString + "^"
+                                If jyou(i) Mod 2 = 1 Then soin = soin + "×" & kazu(i)
                         End Select
                     End If
                 Else
@@ -176,6 +178,9 @@ Partial Public Class Form121
                                 Else
                                     soin = soin + "×" + (kazu(i) * kazu(i) * kazu(i)).ToString + "^"
                                 End If
+                            Case Else
+                                soin = soin + "×" + CLng(kazu(i) ^ (jyou(i) \ 2)).ToString + "^"
+                                If jyou(i) Mod 2 = 1 Then soin = soin + "×" & kazu(i)
                         End Select
                     End If
                 End If
