@@ -475,7 +475,7 @@ Public Class Form13
                             End If
 
                         Next
-                        If jo.IndexOf("√") > 0 Then
+                        If jo.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, bagou3 + ht, yy - 11, bagou3 + ht + (15 * bagou2) - 7, yy - 11)
                         End If
                         For i4 = 0 To ueji.Length - 1
@@ -669,9 +669,11 @@ Public Class Form13
             End If
             st = st.Remove(0, 1)
         Next
+        pg.Dispose()
+        img1.Dispose()
     End Sub
     ''' <summary>
-    ''' Same markup and wrapping rules as gyou2, but this one draws mostly on g3, the 300x600 img3.
+    ''' Same markup and wrapping rules as gyou2, but this one draws on g3, the 300x600 img3.
     ''' Marker handling differs in places. It has no Þ or Ý handling, and the bottom of a fraction
     ''' only handles letters and plain characters.
     ''' </summary>
@@ -729,19 +731,19 @@ Public Class Form13
                 Next
                 st = st.Remove(0, bagou2) + resst   '1番前のﾄﾞｯｷﾘﾝと1までのstringを消す
 
-                g.DrawString(jo, fnti, Brushes.Black, xx + la + 3, yy)
+                g3.DrawString(jo, fnti, Brushes.Black, xx + la + 3, yy)
 
                 la = la + jo.Length * 32
                 count2 = count2 + jo.Length
 
 
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + la + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + la + 3, yy - 12)
                 la = la + 12
                 count2 = count2 + 1
 
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + la + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + la + 3, yy - 12)
                 la = la + 12
                 count2 = count2 + 1
 
