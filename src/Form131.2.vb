@@ -36,6 +36,8 @@ Partial Public Class Form131
         ' Empty text draws nothing. In VB, Nothing compares equal to "", so Nothing also exits
         ' here.
         If st = "" Then
+            fcao2.Dispose()
+            kao2.Dispose()
             Exit Sub
         End If
         ' l is the line pitch used when wrapping.
@@ -267,6 +269,7 @@ Partial Public Class Form131
                         i += 15
                         b += 1
                     ElseIf xx2 = "1" Then
+                        Ruitobasex = xx + i
                         For ssl = 0 To xx1.Length - 1
                             If xx1.Substring(ssl, 1) = "√" Then
                                 m = SRight(xx1, CInt(xx1.Length - xx1.IndexOf("√") - 1))
@@ -676,6 +679,8 @@ Partial Public Class Form131
             st = st.Remove(0, 1)
         Next
 
+        fcao2.Dispose()
+        kao2.Dispose()
     End Sub
 
 End Class
