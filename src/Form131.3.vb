@@ -339,10 +339,10 @@ Partial Public Class Form131
 
 
                                                                                                             If sstr.Substring(kk, 1) = "√" Then
-                                                                                                                g3.DrawString("√", fnt, Brushes.Black, L1, yy - 12)
-                                                                                                                ' L2 is where a root's overline would start. sqr = 6
+                                                                                                                g3.DrawString("√", fnt, Brushes.Black, L1 + DF, yy - 12)
+                                                                                                                ' L2 is where a root's overline starts. sqr = 6
                                                                                                                 ' records that the numerator holds a root.
-                                                                                                                L2 = L1 + 15 + 5
+                                                                                                                L2 = L1 + DF + 15 + 5
                                                                                                                 L1 = L1 + 15 + 2
                                                                                                                 sqr = 6
                                                                                                                 L4 = 2
@@ -380,10 +380,18 @@ Partial Public Class Form131
                                                                                                             ' wins.
                                                                                                             If sqr = 6 Then
                                                                                                                 If sstr.Substring(kk, 1) = "+" Or sstr.Substring(kk, 1) = "-" Then
-                                                                                                                    minusnameline = L1 + 5 - 14
+                                                                                                                    minusnameline = L1 + DF + 5 - 14
                                                                                                                 End If
                                                                                                             End If
                                                                                                         Next
+                                                                                                        If sqr = 6 Then
+                                                                                                            L3 = L1 + DF + 5
+                                                                                                            If L3 > minusnameline And minusnameline > 0 Then
+                                                                                                                g3.DrawLine(pen1b, L2, yy - 11, minusnameline, yy - 11)
+                                                                                                            Else
+                                                                                                                g3.DrawLine(pen1b, L2, yy - 11, L3, yy - 11)
+                                                                                                            End If
+                                                                                                        End If
 
                                                                                                         For r As Integer = 0 To sstr2.Length - 1
 
@@ -633,10 +641,13 @@ Partial Public Class Form131
             End If
             st = st.Remove(0, 1)
         Next
+        gg.Dispose()
+        bmp.Dispose()
     End Sub
 
     ''' <summary>
-    ''' Least common multiple. ans ends as the largest k from 1 to 400 that divides both numbers, so
+    ''' Least common multiple. ans ends as the largest k that divides both numbers, with k running
+    ''' from 1 up to the smaller magnitude or 400, whichever is larger, so
     ''' it is at least 1 and the divisions below are exact. Example: 12 and 18 give ans = 6, then 2
     ''' * 3 * 6 = 36. If aa is 0, every k divides it, ans depends on bb alone, and the result is 0.
     ''' </summary>
@@ -644,7 +655,7 @@ Partial Public Class Form131
         Dim ans As Integer
 
         '最小公倍数を求める
-        For k As Integer = 1 To 400
+        For k As Integer = 1 To Math.Max(400, Math.Min(Math.Abs(aa), Math.Abs(bb)))
             If (aa Mod k = 0 And bb Mod k = 0) Then
                 ans = k
 
