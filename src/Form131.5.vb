@@ -334,7 +334,7 @@ Partial Public Class Form131
                     ' = 3 give yz = 24 → 6, yw = 2 and bs1 = 3, so √(8/3) = 2√6/3.
                     yz = y * yy
                     bs = 1
-                    For i = 1 To 25
+                    For i = 1 To 55
                         If yz Mod (i * i) = 0 Then
                             bs = i
                         End If
