@@ -552,7 +552,7 @@ sika:
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
         '対象
         If TextBox3.Text = "" = False Then
-            If Int32.Parse(TextBox3.Text) < 1 Or Int32.Parse(TextBox3.Text) > 10 Then
+            If OutOfRange(TextBox3.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -560,7 +560,7 @@ sika:
             End If
         End If
         If TextBox4.Text = "" = False Then
-            If Int32.Parse(TextBox4.Text) < 1 Or Int32.Parse(TextBox4.Text) > 10 Then
+            If OutOfRange(TextBox4.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -568,7 +568,7 @@ sika:
             End If
         End If
         If TextBox5.Text = "" = False Then
-            If Int32.Parse(TextBox5.Text) < 1 Or Int32.Parse(TextBox5.Text) > 10 Then
+            If OutOfRange(TextBox5.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -576,7 +576,7 @@ sika:
             End If
         End If
         If TextBox6.Text = "" = False Then
-            If Int32.Parse(TextBox6.Text) < 1 Or Int32.Parse(TextBox6.Text) > 10 Then
+            If OutOfRange(TextBox6.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
@@ -584,7 +584,7 @@ sika:
             End If
         End If
         If TextBox7.Text = "" = False Then
-            If Int32.Parse(TextBox7.Text) < 1 Or Int32.Parse(TextBox7.Text) > 10 Then
+            If OutOfRange(TextBox7.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox7.Text = ""
                 TextBox7.Focus()
@@ -592,7 +592,7 @@ sika:
             End If
         End If
         If TextBox8.Text = "" = False Then
-            If Int32.Parse(TextBox8.Text) < 1 Or Int32.Parse(TextBox8.Text) > 10 Then
+            If OutOfRange(TextBox8.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox8.Text = ""
                 TextBox8.Focus()
@@ -628,7 +628,7 @@ TextBox4.KeyPress, TextBox5.KeyPress, TextBox6.KeyPress, TextBox7.KeyPress, Text
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
         '対象
         If TextBox3.Text = "" = False Then
-            If Int32.Parse(TextBox3.Text) < 1 Or Int32.Parse(TextBox3.Text) > 10 Then
+            If OutOfRange(TextBox3.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -636,7 +636,7 @@ TextBox4.KeyPress, TextBox5.KeyPress, TextBox6.KeyPress, TextBox7.KeyPress, Text
             End If
         End If
         If TextBox4.Text = "" = False Then
-            If Int32.Parse(TextBox4.Text) < 1 Or Int32.Parse(TextBox4.Text) > 10 Then
+            If OutOfRange(TextBox4.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -644,7 +644,7 @@ TextBox4.KeyPress, TextBox5.KeyPress, TextBox6.KeyPress, TextBox7.KeyPress, Text
             End If
         End If
         If TextBox5.Text = "" = False Then
-            If Int32.Parse(TextBox5.Text) < 1 Or Int32.Parse(TextBox5.Text) > 10 Then
+            If OutOfRange(TextBox5.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -652,7 +652,7 @@ TextBox4.KeyPress, TextBox5.KeyPress, TextBox6.KeyPress, TextBox7.KeyPress, Text
             End If
         End If
         If TextBox6.Text = "" = False Then
-            If Int32.Parse(TextBox6.Text) < 1 Or Int32.Parse(TextBox6.Text) > 10 Then
+            If OutOfRange(TextBox6.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
@@ -680,5 +680,10 @@ TextBox4.KeyPress, TextBox5.KeyPress, TextBox6.KeyPress, TextBox7.KeyPress, Text
     Private Sub Button16_Click(sender As Object, e As EventArgs) Handles Button16.Click
         Mon12()
     End Sub
+
+    Private Function OutOfRange(s As String) As Boolean
+        Dim v As Integer
+        Return Not Int32.TryParse(s, v) OrElse v < 1 OrElse v > 10
+    End Function
 
 End Class
