@@ -158,6 +158,8 @@ Public Class Form14
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
 
     End Sub
     ''' <summary>
@@ -170,6 +172,8 @@ Public Class Form14
         g1.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g1.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img1, xx - 10, yy - 13, 30, bai)
+        g1.Dispose()
+        img1.Dispose()
 
     End Sub
     ''' <summary>
@@ -457,8 +461,8 @@ Public Class Form14
                             Next
                             ' The overbar is 15 px per character in nokori, less 7, measured from
                             ' the radicand. "2√3" gives nokori = 2 and a 23 px bar. It is drawn
-                            ' only when "√" is not the first character.
-                            If stdata1.IndexOf("√") > 0 Then
+                            ' whenever the numerator has a "√".
+                            If stdata1.IndexOf("√") >= 0 Then
                                 g.DrawLine(pen1b, mymai + mai, yy - 11, mymai + mai + 15 * nokori - 7, yy - 11)
                             End If
                             For col = 0 To stdata2.Length - 1
@@ -626,9 +630,11 @@ Public Class Form14
             ' Consumes the character handled in this pass.
             st = st.Remove(0, 1)
         Next
+        g1.Dispose()
+        img1.Dispose()
     End Sub
     ''' <summary>
-    ''' Draws the same markup as gyou2, mainly onto g3 (img3). There is no "Þ"/"Ý" switch, and
+    ''' Draws the same markup as gyou2, onto g3 (img3). There is no "Þ"/"Ý" switch, and
     ''' fraction denominators draw only letters and plain characters.
     ''' </summary>
     Public Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
@@ -643,7 +649,7 @@ Public Class Form14
         line = 0
         sa = 0
         For i = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + sa, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     sa += 22
@@ -664,15 +670,15 @@ Public Class Form14
                 Next
                 st = st.Remove(0, sp)
                 st += stblank
-                g.DrawString(stdata, fnti, Brushes.Black, xx + sa + 3, yy)
+                g3.DrawString(stdata, fnti, Brushes.Black, xx + sa + 3, yy)
                 sa += stdata.Length * 32
                 line += stdata.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then '-2
-                g.DrawString("2", fonttype2, Brushes.Black, xx + sa + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + sa + 3, yy - 12)
                 sa += 12
                 line += 1
             ElseIf Strings.Left(st, 1) = "Ó" Then '-3
-                g.DrawString("3", fonttype2, Brushes.Black, xx + sa + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + sa + 3, yy - 12)
                 sa += 12
                 line += 1
             ElseIf Strings.Left(st, 1) = "~" Then '3
@@ -851,7 +857,7 @@ Public Class Form14
                         For ya = 0 To stdata1.Length - 1
 
                             If stdata1.Substring(ya, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, wa1, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, wa1 + mai, yy - 12)
                                 wa2 = wa1 + 15 + 5
                                 wa1 += 15 + 2
                                 hinab = 6
