@@ -30,7 +30,7 @@ Partial Public Class Form141
 
         ' In Visual Basic, st = "" is also true for Nothing, so an empty or missing string draws
         ' nothing.
-        If st = "" Then Exit Sub
+        If st = "" Then grb.Dispose() : blab.Dispose() : Exit Sub
         Dim gyou As Boolean = False         'gyouは行の折り返し
         sep1 = False
         Dim bbyo2 As Boolean = False       '根号の線を一括して引く
@@ -689,6 +689,8 @@ Partial Public Class Form141
             ' leave their closing marker at the front so that this removal consumes it.
             st = st.Remove(0, 1)    '１文字消す
         Next
+        grb.Dispose()
+        blab.Dispose()
     End Sub
 
 
