@@ -262,8 +262,8 @@ Partial Public Class Form141
                                     m = 0
                                     For i2 As Integer = 0 To p.Length - 1
                                         If p.Substring(i2, 1) = "√" Then
-                                            g3.DrawString("√", fnt, Brushes.Black, i, yy - 12)
-                                            k = i + 15 + 5
+                                            g3.DrawString("√", fnt, Brushes.Black, i + f, yy - 12)
+                                            k = i + f + 15 + 5
                                             i = i + 15 + 2
                                             j = 6
                                             n = 2
@@ -283,10 +283,18 @@ Partial Public Class Form141
                                         End If
                                         If j = 6 Then
                                             If p.Substring(i2, 1) = "+" Or p.Substring(i2, 1) = "-" Then
-                                                m = i + 5 - 14
+                                                m = i + f + 5 - 14
                                             End If
                                         End If
                                     Next 
+                                    If j = 6 Then
+                                        l = i + f + 5
+                                        If l > m And m > 0 Then
+                                            g3.DrawLine(pen1b, k, yy - 11, m, yy - 11)
+                                        Else
+                                            g3.DrawLine(pen1b, k, yy - 11, l, yy - 11)
+                                        End If
+                                    End If
                                     For j2 As Integer = 0 To q.Length - 1
                                         If q.Substring(j2, 1) >= "a" And q.Substring(j2, 1) <= "z" Then
                                             g3.DrawString(q.Substring(j2, 1), fntcc, Brushes.Black, xx + a + 5 + 15 * j2, 23 + yy - 12 - 5 + 2)
@@ -447,6 +455,8 @@ Partial Public Class Form141
         Next 
         
 		
+		g4.Dispose()
+		bm.Dispose()
 	End Sub
 	
 	''' <summary>
@@ -456,10 +466,10 @@ Partial Public Class Form141
 	Function Smallbai(ByVal aa As Integer, ByVal bb As Integer) As Integer
 		Dim cc As Integer
 		Dim i As Integer
-        ' Only divisors up to 400 are tried, so the result is the least common multiple only when
-        ' the greatest common divisor is at most 400. i = 1 always divides, so cc is never 0. With
-        ' a 0 argument every i divides it, so cc comes from the other number and the result is 0.
-        For i = 1 To 400 Step 1
+        ' Divisors up to the smaller magnitude, or up to 400 if that is larger, are tried. i = 1
+        ' always divides, so cc is never 0. With a 0 argument every i divides it, so cc comes from
+        ' the other number and the result is 0.
+        For i = 1 To Math.Max(400, Math.Min(Math.Abs(aa), Math.Abs(bb))) Step 1
             If aa Mod i = 0 And bb Mod i = 0 Then
                 cc = i
             End If
