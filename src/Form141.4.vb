@@ -59,9 +59,9 @@ Partial Class Form141
             indecs(j) = 0
         Next
         n = 0
-        ' k caps the exponent tried for each prime, so the tested power stays within a few
-        ' million, e.g. 2^20 = 1048576, 3^13 = 1594323, 7^8 = 5764801. j = 26 matches Case 12 To
-        ' 26 first, so it gets k = 4.
+        ' k caps the exponent tried for each prime, so the tested power stays exact in Double,
+        ' e.g. 2^20 = 1048576, 3^13 = 1594323, 7^8 = 5764801. j = 26 matches Case 12 To
+        ' 26 first, so it gets k = 6.
         For j = 2 To 30
             Select Case j
                 Case 2
@@ -75,9 +75,9 @@ Partial Class Form141
                 Case 6 To 11
                     k = 6
                 Case 12 To 26
-                    k = 4
+                    k = 6
                 Case 26 To 30
-                    k = 3
+                    k = 6
             End Select
             n = 0
             ' Powers of one prime divide num in an unbroken run, so n ends as the highest exponent
@@ -141,6 +141,9 @@ Partial Class Form141
                                 Else
                                     s = (sosu(j) * sosu(j) * sosu(j)).ToString & "^"
                                 End If
+                            Case Else
+                                s = CLng(sosu(j) ^ (indecs(j) \ 2)).ToString & "^"
+                                If indecs(j) Mod 2 = 1 Then s = s & "×" & CStr(sosu(j))
                         End Select
                     End If
                 Else
@@ -176,6 +179,9 @@ Partial Class Form141
                                 Else
                                     s = s & "×" & (sosu(j) * sosu(j) * sosu(j)).ToString & "^"
                                 End If
+                            Case Else
+                                s = s & "×" & CLng(sosu(j) ^ (indecs(j) \ 2)).ToString & "^"
+                                If indecs(j) Mod 2 = 1 Then s = s & "×" & CStr(sosu(j))
                         End Select
                     End If
                 End If
