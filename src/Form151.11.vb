@@ -590,8 +590,8 @@ Partial Public Class Form151
 
         mk = k1 & m & "(" & m & k0 & ")(" & m & m1 & ")"
         ' When a = b the two brackets would be equal, so the bracket is written once, followed by
-        ' "~".
-        If a = b Then mk = k1 & m & "(" & m & k0 & ")~"
+        ' "^".
+        If a = b Then mk = k1 & m & "(" & m & k0 & ")^"
         monst0 = k
         mkota0 = mk
         stkota0 = k1 & m & "(" & m & "^" & m0 & m3 & ")"
@@ -1046,7 +1046,7 @@ Partial Public Class Form151
         syoki()
         miti(1) = 2
         mkind0 = 3
-        monst(0) = "次の式を展開しなさい。"
+        monst(0) = "次の式を因数分解しなさい。"
 
         Dim a, b, c, d, e As Integer
         Dim m0, k0, m1, k1, m2, m3, ms, mk As String

@@ -195,4 +195,20 @@ Public Class Unit15
         f.Dispose()
     End Sub
 
+    '何度作っても、答え（mkota0）や途中式に崩れた形が出ない
+    <Theory>
+    <InlineData(56, "mkota0", "~")>
+    Public Sub SikiAtai_Katachi(bangou As Integer, namae As String, dame As String)
+        Dim f = New Form151()
+        Try
+            For r = 1 To 3000
+                f.SikiAtai(bangou)
+                Dim st = CStr(GetType(Form151).GetField(namae).GetValue(f))
+                Assert.False(Regex.IsMatch(st, dame), bangou & " " & namae & ": " & st)
+            Next
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
 End Class
