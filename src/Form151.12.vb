@@ -16,7 +16,7 @@ Partial Public Class Form151
         mkind0 = 3
 
 
-        monst(0) = "次の式を展開しなさい。"
+        monst(0) = "次の式を因数分解しなさい。"
 
         Dim a, b, c, e As Integer
         Dim bunbo1, bunsi1, aaa, bbb, buf, st0, st1, st2, st3, bunbo2 As String
@@ -133,7 +133,7 @@ Partial Public Class Form151
         mkind0 = 3
 
 
-        monst(0) = "次の式を展開しなさい。"
+        monst(0) = "次の式を因数分解しなさい。"
 
         Dim a, b, c, d, e As Integer
         Dim bunbo1, bunsi1, aaa, bbb, buf, st0, st1, st2, st3, bunbo2 As String
@@ -1176,7 +1176,7 @@ Partial Public Class Form151
         monst0 = st5
         mkota0 = st4
 
-        stkota0 = "(" & bunbo1 & buf1 & ")^" & buf5 & "(" & bunbo1 & buf1 & ")" & buf0
+        stkota0 = "(" & bunbo1 & buf1 & ")^" & If(buf5 = "", "", buf5 & "(" & bunbo1 & buf1 & ")") & buf0
         stkota1 = st4
         stkota2 = ""
 

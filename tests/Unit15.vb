@@ -198,6 +198,7 @@ Public Class Unit15
     '何度作っても、答え（mkota0）や途中式に崩れた形が出ない
     <Theory>
     <InlineData(56, "mkota0", "~")>
+    <InlineData(69, "stkota0", "\)\^\(")>
     Public Sub SikiAtai_Katachi(bangou As Integer, namae As String, dame As String)
         Dim f = New Form151()
         Try
