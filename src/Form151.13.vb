@@ -511,15 +511,15 @@ Partial Public Class Form151
 
         Select Case b + d
             Case Is < -1
-                o2 = (b + d).ToString & "(" & mota & sx & ")" & o1
+                o2 = (b + d).ToString & "(" & mota & sx & ")"
             Case -1
-                o2 = "-" & "(" & mota & sx & ")" & o1
+                o2 = "-" & "(" & mota & sx & ")"
             Case 0
                 o2 = ""
             Case 1
-                o2 = "+" & "(" & mota & sx & ")" & o1
+                o2 = "+" & "(" & mota & sx & ")"
             Case Is > 1
-                o2 = "+" & (b + d).ToString & "(" & mota & sx & ")" & o1
+                o2 = "+" & (b + d).ToString & "(" & mota & sx & ")"
         End Select
 
         Select Case d * b
@@ -618,7 +618,7 @@ Partial Public Class Form151
     End Sub
 
     ''' <summary>
-    ''' ta/so is divided by the largest i up to 20 that divides both. For example 4/6 becomes 2/3,
+    ''' ta/so is divided by the largest i up to 30 that divides both. For example 4/6 becomes 2/3,
     ''' so the question shows 4/9 and the answer is 2/3.
     ''' </summary>
     Public Sub Mojis3()       '分数の2乗 完成
@@ -642,7 +642,7 @@ Partial Public Class Form151
             xso = so
             bun = 1
 
-            For i = 1 To 20
+            For i = 1 To 30
                 If xta Mod i = 0 And xso Mod i = 0 Then bun = i Else Continue For
             Next
             xta = xta / bun
@@ -724,7 +724,7 @@ Partial Public Class Form151
             xso = so
             bun = 1
 
-            For i = 1 To 20
+            For i = 1 To 30
                 If xta Mod i = 0 And xso Mod i = 0 Then bun = i Else Continue For
             Next
             xta = xta / bun

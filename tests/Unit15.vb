@@ -199,6 +199,8 @@ Public Class Unit15
     <Theory>
     <InlineData(56, "mkota0", "~")>
     <InlineData(69, "stkota0", "\)\^\(")>
+    <InlineData(72, "stkota1", "\)[a-z]")>
+    <InlineData(103, "mkota0", "#(\d+)/\1#")>
     Public Sub SikiAtai_Katachi(bangou As Integer, namae As String, dame As String)
         Dim f = New Form151()
         Try
