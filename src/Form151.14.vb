@@ -917,7 +917,7 @@ Partial Public Class Form151
         End If
 
         d = 1
-        For y = 1 To 10
+        For y = 1 To 20
             If f Mod (y * y) = 0 Then
                 d = y
             End If
