@@ -136,7 +136,7 @@ Partial Public Class Form151
         motokazu2 = kazu2 * kazu3
 
         muti = 1
-        For i As Integer = 1 To 20
+        For i As Integer = 1 To 100
             If motokazu1 Mod i = 0 And motokazu2 Mod i = 0 Then
                 muti = i
             End If
