@@ -449,6 +449,7 @@ Partial Public Class Form151
 					w10 = w10 & "+" & n5.ToString & "&" & n2.ToString & "&"
 
 			End Select
+			If w10.StartsWith("+") Then w10 = w10.Substring(1)
 
 		End If
 
@@ -678,11 +679,11 @@ Partial Public Class Form151
 					w13 = w4 & w7 & w2 & w1
 					stkota0 = w9 & w19 & w14 & w8
 				Case 4
-					w13 = w4 & w7 & w1 & w2
-					stkota0 = w9 & w19 & w8 & w14
+					w13 = w4 & w2 & w1 & w7
+					stkota0 = w9 & w14 & w8 & w19
 				Case 5
-					w13 = w4 & w7 & w2 & w1
-					stkota0 = w9 & w19 & w14 & w8
+					w13 = w4 & w2 & w7 & w1
+					stkota0 = w9 & w14 & w19 & w8
 			End Select
 		Else
 
@@ -1244,6 +1245,8 @@ Partial Public Class Form151
 		' with plus gives √6 + 2√6 = 3√6.
 		If h1 = h2 Then
 			w7 = (inb + inc * n3).ToString & "&" & h1.ToString & "&"
+			If inb + inc * n3 = 1 Then w7 = "&" & h1.ToString & "&"
+			If inb + inc * n3 = -1 Then w7 = "-" & "&" & h1.ToString & "&"
 		End If
 
 		' This must follow the h1 = h2 check. When both roots vanish, the integer sum replaces the

@@ -201,6 +201,7 @@ Public Class Unit15
     <InlineData(69, "stkota0", "\)\^\(")>
     <InlineData(72, "stkota1", "\)[a-z]")>
     <InlineData(103, "mkota0", "#(\d+)/\1#")>
+    <InlineData(128, "mkota0", "^\+")>
     Public Sub SikiAtai_Katachi(bangou As Integer, namae As String, dame As String)
         Dim f = New Form151()
         Try
