@@ -37,13 +37,14 @@ Partial Public Class Form151
         k = 0
         j = 0
         Dim ku As Boolean
+        Dim ku0 As Boolean
 
         ' st.Length is read only once here. Each pass drops one character at the end of the loop,
         ' and the branches that consume a delimited run pad st with spaces, so st never empties
         ' before the loop ends. The extra passes draw only spaces.
         For i = 1 To st.Length
-            ' Þ and Ý draw nothing and take no width. They only switch ku, which is never reset
-            ' elsewhere within this call.
+            ' Þ and Ý draw nothing and take no width. They only switch ku; a ß or á sets it only
+            ' up to the end of its own denominator.
             If Strings.Left(st, 1) = "Þ" Then
                 ku = True
             ElseIf Strings.Left(st, 1) = "Ý" Then
@@ -279,6 +280,15 @@ Partial Public Class Form151
                             If st1.Substring(ii, 1) = "+" Or st1.Substring(ii, 1) = "-" Then ju2 = kn + 5 - 14 '5　のときは？？？？??? 15　のときは　破線が短い。
                         End If
                     Next
+                    If hha = 6 Then
+                        kl = kn + kk + 5
+                        If kl > ju2 + kk And ju2 > 0 Then
+                            g3.DrawLine(pen1b, ju, yy - 11, ju2 + kk, yy - 11)
+                        Else
+                            g3.DrawLine(pen1b, ju, yy - 11, kl, yy - 11)
+                        End If
+                    End If
+                    ku0 = ku
 
                     For ii = 0 To st2.Length - 1
                         If st2.Substring(ii, 1) >= "a" And st2.Substring(ii, 1) <= "z" Then
@@ -288,9 +298,9 @@ Partial Public Class Form151
                         ElseIf st2.Substring(ii, 1) = "ß" Then
                             '下段にルート○
                             g3.DrawString("√", fnt, Brushes.Black, xx + k + 5 + 15 * ii, 23 + yy - 8)
-                            ' From here on, plain denominator characters drop 4 px (yy-8 instead
-                            ' of yy-12) to clear the root bar. ß draws a 10 px bar and á a 25 px
-                            ' bar.
+                            ' From here to the end of this denominator, plain characters drop 4 px
+                            ' (yy-8 instead of yy-12) to clear the root bar. ß draws a 10 px bar
+                            ' and á a 25 px bar.
                             ku = 1
                             g3.DrawLine(pen1b, xx + k + 15 + 15 * (ii + 1), 25 + yy - 9, xx + k + 15 + 15 * (ii + 1) + 10, 25 + yy - 9)
                         ElseIf st2.Substring(ii, 1) = "á" Then
@@ -307,6 +317,7 @@ Partial Public Class Form151
                             End If
                         End If
                     Next ii
+                    ku = ku0
                     kn = st2.ToString.Length * 13 + 5
                     ' For a two-character denominator, kn = 31, so the bar runs from +5 to +44 px.
                     g3.DrawLine(pen1b, xx + k + 5, 25 + yy - 12, xx + k + kn + 13, 25 + yy - 12)
@@ -366,6 +377,7 @@ Partial Public Class Form151
                             g3.DrawLine(pen1b, ju, yy - 11, kl, yy - 11)
                         End If
                     End If
+                    ku0 = ku
                     For ii = 0 To st2.Length - 1
                         If st2.Substring(ii, 1) >= "a" And st2.Substring(ii, 1) <= "z" Then
                             g3.DrawString(st2.Substring(ii, 1), fntcc, Brushes.Black, xx + k + 5 + kk + jj + 15 * ii, 23 + yy - 12 - 5 + 2)
@@ -389,6 +401,7 @@ Partial Public Class Form151
                             End If
                         End If
                     Next
+                    ku = ku0
                     kn = st1.ToString.Length * 14 + 5
                     ' For example, a three-character numerator without √ gives kn = 47 and a bar
                     ' from +5 to +54 px.
@@ -430,6 +443,8 @@ Partial Public Class Form151
             End If
             st = st.Remove(0, 1)
         Next i
+        g2.Dispose()
+        bit.Dispose()
     End Sub
 
 
