@@ -1086,7 +1086,7 @@ Partial Public Class Form151
         End If
         monst0 = mondai
         mkota0 = kotae3
-        stkota1 = nyu2 + nyu1 + "=&" + kaz2.ToString() + "&"
+        stkota1 = nyu2 + nyu1 + "=Æ&" + kaz2.ToString() + "&"
         ' This routine fills all four steps, and stkota3 repeats the answer.
         stkota2 = nyu2 + "=" + kotae4 + "Æ" + kaz3.ToString()
         stkota3 = kotae3
