@@ -409,7 +409,7 @@ Partial Public Class Form151
                 e = c * d
 
                 g = 1
-                For i = 1 To 25
+                For i = 1 To 54
                     If e Mod (i * i) = 0 Then g = i
                 Next
 
@@ -696,6 +696,10 @@ Partial Public Class Form151
 
             ii = k / g / g
             j = g
+            If k = 0 Then
+                ii = 1
+                j = 0
+            End If
 
         Loop Until ii < 100
 
@@ -715,7 +719,7 @@ Partial Public Class Form151
 
         If ii = 1 Then
             ' When ii = 1 the roots (e − d)/f and (e + d)/f are rational and each is reduced on
-            ' its own. d is positive, so the smaller root comes first. Example: x² − 5x + 6 = 0
+            ' its own. d is not negative, so the smaller root comes first. Example: x² − 5x + 6 = 0
             ' gives 2 and 3.
             k = e - d
             l = f
@@ -764,6 +768,7 @@ Partial Public Class Form151
             End If
 
             kotaex = kotaex1 & kotaex2
+            If d = 0 Then kotaex = kotaex2
 
         Else
             If f = 1 Then
@@ -904,6 +909,10 @@ Partial Public Class Form151
 
             ii = k / g / g
             j = g
+            If k = 0 Then
+                ii = 1
+                j = 0
+            End If
 
         Loop Until ii < 100
 
@@ -924,6 +933,7 @@ Partial Public Class Form151
         If f = 1 Then
             If ii = 1 Then
                 kotaex = cx & "=" & (e - d).ToString & "," & " " & cx & "=" & (e + d).ToString
+                If d = 0 Then kotaex = cx & "=" & e.ToString
 
             Else
                 If d = 1 Or d = -1 Then

@@ -203,6 +203,7 @@ Public Class Unit15
     <InlineData(103, "mkota0", "#(\d+)/\1#")>
     <InlineData(128, "mkota0", "^\+")>
     <InlineData(177, "stkota1", "=&")>
+    <InlineData(182, "mkota0", "&0&")>
     Public Sub SikiAtai_Katachi(bangou As Integer, namae As String, dame As String)
         Dim f = New Form151()
         Try
