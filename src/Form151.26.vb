@@ -139,7 +139,7 @@ Partial Public Class Form151
         monst0 = mon
         mkota0 = kts
 
-        stkota1 = mot + "=" + (b * b).ToString + "+" + a.ToString
+        stkota1 = mot + "^=" + (b * b).ToString + "+" + a.ToString
         stkota2 = mot + "^=" + f.ToString
         stkota3 = kts
 

@@ -204,6 +204,7 @@ Public Class Unit15
     <InlineData(128, "mkota0", "^\+")>
     <InlineData(177, "stkota1", "=&")>
     <InlineData(182, "mkota0", "&0&")>
+    <InlineData(193, "stkota1", "^[a-z]=")>
     Public Sub SikiAtai_Katachi(bangou As Integer, namae As String, dame As String)
         Dim f = New Form151()
         Try
