@@ -884,7 +884,7 @@ Partial Public Class Form151
         ' Close then Show opens the form again each time the button is pressed.
         Form152.Close() : Form152.Show()
         Dim j As Integer
-        For j = 1 To 97
+        For j = 1 To 96
             Call SikiAtai(j + 100)
             mondai(j) = monst0 : moniti(j) = miti(1) : monstkota0(j) = stkota0 : monstkota1(j) = stkota1 : monstkota2(j) = stkota2 : monkotas(j) = mkota0
         Next

@@ -1,4 +1,4 @@
-'問題一覧の文字式 101～196（Form151 の Button1 の後半）。97 番目は 96 番目のくり返しなので書かない
+'問題一覧の文字式 101～196（Form151 の Button1 の後半）
 Public Class Form154
     Inherits Form152
 
