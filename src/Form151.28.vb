@@ -212,7 +212,8 @@ Partial Public Class Form151
         Dim tm As String
         Dim a As Integer, b As Integer, c As Integer, d As Integer, e2 As Integer
         Dim str1 As String, str2 As String, str3 As String, str4 As String
-        ' y holds the expanded list from index 1, with room for 300 entries per box.
+        ' y holds the expanded list from index 1; it starts with room for 300 entries and grows
+        ' when a box needs more.
         Dim y(300) As Integer
         Dim z As Integer, zz As Integer, xx As Integer
         Dim ri(6) As Integer
@@ -225,12 +226,18 @@ Partial Public Class Form151
         ' 8-5=3, so zz=5 and the list holds 6 entries.
         zz = tm.Length - str2.Length
         xx = 0
+        ReDim Preserve y(Math.Max(UBound(y), ListSize(tm)))
         Do
             str2 = tm
             str2 = str2.Replace(",", "")
             d = tm.Length - str2.Length   'カンマの数
             a = tm.Length     '文字列の長さ
             b = tm.IndexOf(",")  'カンマの「,」の位置
+            ' An empty segment adds no entry, so it is skipped and taken off the count.
+            If b = 0 Then
+                zz = zz - 1
+                tm = tm.Substring(1)
+            End If
             If b >= 1 Then
                 str1 = tm.Substring(0, b)
                 ' A range needs its start number before the "^"; requiring IndexOf to be 1 or more
@@ -283,7 +290,7 @@ Partial Public Class Form151
                 End If
             End If
 
-        Loop While b > 0
+        Loop While b >= 0
 
         ' Random.Next excludes its upper bound, so e2 runs from 1 to zz+1, one chance per entry in
         ' y(1) to y(zz+1); y(0) is never drawn.
@@ -301,12 +308,17 @@ Partial Public Class Form151
         str2 = str2.Replace(",", "")
         zz = tm.Length - str2.Length
         xx = 0
+        ReDim Preserve y(Math.Max(UBound(y), ListSize(tm)))
         Do
             str2 = tm
             str2 = str2.Replace(",", "")
             d = tm.Length - str2.Length   'カンマの数
             a = tm.Length     '文字列の長さ
             b = tm.IndexOf(",")  'カンマの「,」の位置
+            If b = 0 Then
+                zz = zz - 1
+                tm = tm.Substring(1)
+            End If
             If b >= 1 Then
                 str1 = tm.Substring(0, b)
                 If str1.IndexOf("^") >= 1 Then
@@ -349,7 +361,7 @@ Partial Public Class Form151
                 End If
             End If
 
-        Loop While b > 0
+        Loop While b >= 0
 
         e2 = rnd.Next(1, zz + 2)
         ri(2) = y(e2)
@@ -363,12 +375,17 @@ Partial Public Class Form151
         str2 = str2.Replace(",", "")
         zz = tm.Length - str2.Length
         xx = 0
+        ReDim Preserve y(Math.Max(UBound(y), ListSize(tm)))
         Do
             str2 = tm
             str2 = str2.Replace(",", "")
             d = tm.Length - str2.Length   'カンマの数
             a = tm.Length     '文字列の長さ
             b = tm.IndexOf(",")  'カンマの「,」の位置
+            If b = 0 Then
+                zz = zz - 1
+                tm = tm.Substring(1)
+            End If
             If b >= 1 Then
                 str1 = tm.Substring(0, b)
                 If str1.IndexOf("^") >= 1 Then
@@ -411,7 +428,7 @@ Partial Public Class Form151
                 End If
             End If
 
-        Loop While b > 0
+        Loop While b >= 0
 
         e2 = rnd.Next(1, zz + 2)
         ri(3) = y(e2)
@@ -425,12 +442,17 @@ Partial Public Class Form151
         str2 = str2.Replace(",", "")
         zz = tm.Length - str2.Length
         xx = 0
+        ReDim Preserve y(Math.Max(UBound(y), ListSize(tm)))
         Do
             str2 = tm
             str2 = str2.Replace(",", "")
             d = tm.Length - str2.Length   'カンマの数
             a = tm.Length     '文字列の長さ
             b = tm.IndexOf(",")  'カンマの「,」の位置
+            If b = 0 Then
+                zz = zz - 1
+                tm = tm.Substring(1)
+            End If
             If b >= 1 Then
                 str1 = tm.Substring(0, b)
                 If str1.IndexOf("^") >= 1 Then
@@ -473,7 +495,7 @@ Partial Public Class Form151
                 End If
             End If
 
-        Loop While b > 0
+        Loop While b >= 0
 
         e2 = rnd.Next(1, zz + 2)
         ri(4) = y(e2)
@@ -487,12 +509,17 @@ Partial Public Class Form151
         str2 = str2.Replace(",", "")
         zz = tm.Length - str2.Length
         xx = 0
+        ReDim Preserve y(Math.Max(UBound(y), ListSize(tm)))
         Do
             str2 = tm
             str2 = str2.Replace(",", "")
             d = tm.Length - str2.Length   'カンマの数
             a = tm.Length     '文字列の長さ
             b = tm.IndexOf(",")  'カンマの「,」の位置
+            If b = 0 Then
+                zz = zz - 1
+                tm = tm.Substring(1)
+            End If
             If b >= 1 Then
                 str1 = tm.Substring(0, b)
                 If str1.IndexOf("^") >= 1 Then
@@ -535,7 +562,7 @@ Partial Public Class Form151
                 End If
             End If
 
-        Loop While b > 0
+        Loop While b >= 0
 
         e2 = rnd.Next(1, zz + 2)
         ri(5) = y(e2)
@@ -548,12 +575,17 @@ Partial Public Class Form151
         str2 = str2.Replace(",", "")
         zz = tm.Length - str2.Length
         xx = 0
+        ReDim Preserve y(Math.Max(UBound(y), ListSize(tm)))
         Do
             str2 = tm
             str2 = str2.Replace(",", "")
             d = tm.Length - str2.Length   'カンマの数
             a = tm.Length     '文字列の長さ
             b = tm.IndexOf(",")  'カンマの「,」の位置
+            If b = 0 Then
+                zz = zz - 1
+                tm = tm.Substring(1)
+            End If
             If b >= 1 Then
                 str1 = tm.Substring(0, b)
                 If str1.IndexOf("^") >= 1 Then
@@ -596,7 +628,7 @@ Partial Public Class Form151
                 End If
             End If
 
-        Loop While b > 0
+        Loop While b >= 0
 
         e2 = rnd.Next(1, zz + 2)
         ri(6) = y(e2)
@@ -648,6 +680,23 @@ Partial Public Class Form151
         Form153.Show()
 
     End Sub
+
+    ''' <summary>
+    ''' Upper bound on the entries a list expands to: each range "a^b" counts b-a+1 (at least 1),
+    ''' every other segment counts 1.
+    ''' </summary>
+    Private Function ListSize(list As String) As Integer
+        Dim n As Integer = 0
+        For Each s As String In list.Split(","c)
+            Dim c As Integer = s.IndexOf("^")
+            If c >= 1 Then
+                n = n + Math.Max(1, CInt(CDbl(s.Substring(c + 1)) - CDbl(s.Substring(0, c)) + 1))
+            Else
+                n = n + 1
+            End If
+        Next
+        Return n
+    End Function
 
     ''' <summary>
     ''' Fixed problem numbers accept digits and Backspace only.

@@ -93,6 +93,21 @@ Public Class Unit15
         End Try
     End Sub
 
+    'ランダム：空の区切り（先頭の「,」）は飛ばし、300 をこえる数になるリストも読む
+    <Theory>
+    <InlineData(",7", 7, 7)>
+    <InlineData("101^196,101^196,101^196,101^196", 101, 196)>
+    Public Sub Random_Risuto(risuto As String, mi As Integer, ma As Integer)
+        Try
+            Dim f = hiraku()
+            f.TextBox9.Text = risuto
+            f.Button7.PerformClick()
+            Assert.InRange(CInt(f.Label16.Text), mi, ma)
+        Finally
+            Tojiru()
+        End Try
+    End Sub
+
     '保存して消して呼び込むと元に戻る（data\3Kmon、data\3KRmon）
     <Fact>
     Public Sub Hozon_Yobikomi()
