@@ -618,6 +618,10 @@ Partial Public Class Form151
 
         End Select
         Select Case a * b
+            Case -1
+                mkota0 = mkota0 & "-" & xstr
+            Case 1
+                mkota0 = mkota0 & "+" & xstr
             Case Is < 0
                 mkota0 = mkota0 & (a * b).ToString & xstr
 
@@ -785,6 +789,10 @@ Partial Public Class Form151
 
         End Select
         Select Case a * b
+            Case -1
+                mkota0 = mkota0 & "-" & xstr
+            Case 1
+                mkota0 = mkota0 & "+" & xstr
             Case Is < 0
                 mkota0 = mkota0 & (a * b).ToString & xstr
 
