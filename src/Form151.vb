@@ -56,6 +56,8 @@ Partial Public Class Form151
         Dim g2 As Graphics = Graphics.FromImage(bmpBuff)
         ' A Nothing st also compares equal to "" in VB, so it returns here as well.
         If st = "" Then
+            g2.Dispose()
+            bmpBuff.Dispose()
             Exit Sub
         End If
         Dim Tugihajimari, Tugihajimari3, sore, Hajimari3, Sonoato As Boolean
@@ -411,6 +413,7 @@ Partial Public Class Form151
                                                                                                     LineMozikosuu = LineMozikosuu + 1
                                                                                                 ElseIf sub_ = "1" Then
                                                                                                     '小見出し項目。以下の部分がルートの場合
+                                                                                                    GyouhabadoT = xx + Mozikosuu
                                                                                                     For pagokari = 0 To main.Length - 1
                                                                                                         ' With a denominator of exactly "1", main is drawn
                                                                                                         ' on the line itself, at the line's own height, with
@@ -950,5 +953,7 @@ Partial Public Class Form151
             st = st.Remove(0, 1)
 
         Next
+        g2.Dispose()
+        bmpBuff.Dispose()
     End Sub
 End Class
