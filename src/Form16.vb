@@ -164,6 +164,8 @@ Public Class Form16
         gc.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gc.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        gc.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but draws on img.
@@ -174,6 +176,8 @@ Public Class Form16
         gc.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gc.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        gc.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Draws one marked-up string onto img, starting at (xx, yy) and wrapping when a row gets long.
@@ -467,7 +471,7 @@ Public Class Form16
 
                         Next
 
-                        If st2.IndexOf("√") > 0 Then
+                        If st2.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, x13 + xx12, yy - 11, x13 + xx12 + 15 * x14 - 7, yy - 11)
                         End If
 
@@ -642,6 +646,8 @@ Public Class Form16
             End If
             st = st.Remove(0, 1)
         Next
+        gc3.Dispose()
+        bimg.Dispose()
 
     End Sub
     ''' <summary>
@@ -691,15 +697,15 @@ Public Class Form16
                     sur = sur + " "
                 Next
                 st = st.Remove(0, ln0) + sur
-                g.DrawString(st2, fnti, Brushes.Black, xx + xx1 + 3, yy)
+                g3.DrawString(st2, fnti, Brushes.Black, xx + xx1 + 3, yy)
                 xx1 = xx1 + (st2.Length * 32) '
                 ln = ln + st2.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + xx1 + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + xx1 + 3, yy - 12)
                 xx1 = xx1 + 12 '
                 ln = ln + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + xx1 + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + xx1 + 3, yy - 12)
                 xx1 = xx1 + 12 '
                 ln = ln + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -865,7 +871,7 @@ Public Class Form16
                         For k = 0 To st2.Length - 1
 
                             If st2.Substring(k, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, xi, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, xi + xx12, yy - 12)
                                 xi1 = xi + 15 + 5
                                 xi = xi + 15 + 2
                                 xt1 = 6
@@ -893,6 +899,14 @@ Public Class Form16
                                 End If
                             End If
                         Next
+
+                        If xt1 = 6 Then
+                            If xi + 5 > xt2 And xt2 > 0 Then
+                                g3.DrawLine(pen1b, xi1 + xx12, yy - 11, xt2 + xx12, yy - 11)
+                            Else
+                                g3.DrawLine(pen1b, xi1 + xx12, yy - 11, xi + 5 + xx12, yy - 11)
+                            End If
+                        End If
 
                         For k = 0 To st3.Length - 1
                             If st3.Substring(k, 1) >= "a" And st3.Substring(k, 1) <= "z" Then
@@ -1009,6 +1023,8 @@ Public Class Form16
             End If
             st = st.Remove(0, 1)
         Next
+        gc3.Dispose()
+        bimg.Dispose()
     End Sub
 
 
