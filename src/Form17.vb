@@ -167,6 +167,8 @@ Public Class Form17
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
 
     End Sub
 
@@ -180,6 +182,8 @@ Public Class Form17
         g1.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g1.Dispose()
+        img.Dispose()
 
     End Sub
     ''' <summary>
@@ -475,7 +479,7 @@ Public Class Form17
                                         End If
                                     End If
                                 Next
-                                If num1.IndexOf("√") > 0 Then
+                                If num1.IndexOf("√") >= 0 Then
                                     g.DrawLine(pen1b, xxx + zenkaku, yy - 11, xxx + zenkaku + 15 * yyy - 7, yy - 11)
                                 End If
                                 For i = 0 To num2.Length - 1
@@ -620,10 +624,12 @@ Public Class Form17
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     ''' <summary>
-    ''' Same markup and wrap rules as gyou2, but most glyphs go to g3/img3 rather than the sheet.
+    ''' Same markup and wrap rules as gyou2, but the glyphs go to g3/img3 rather than the sheet.
     ''' Anything past img3's 300×600 px is clipped. There is no "Þ"/"Ý" toggle, and the bracket
     ''' tiles are white over their full 50×100 before being stretched to 50×200.
     ''' </summary>
@@ -651,7 +657,7 @@ Public Class Form17
         ddd = 0
 
         For zz = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, zz) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
 
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + ccc, (yy - 6) + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
@@ -670,15 +676,15 @@ Public Class Form17
                         numh = numh & " "
                     Next
                     st = st.Remove(0, eee) + numh
-                    g.DrawString(sss, fnti, Brushes.Black, xx + ccc + 3, yy)
+                    g3.DrawString(sss, fnti, Brushes.Black, xx + ccc + 3, yy)
                     ccc = ccc + sss.Length * 32
                     ddd = ddd + sss.Length
                 ElseIf Strings.Left(st, 1) = "Ò" Then
-                    g.DrawString("2", fonttype2, Brushes.Black, xx + ccc + 3, yy - 12)
+                    g3.DrawString("2", fonttype2, Brushes.Black, xx + ccc + 3, yy - 12)
                     ccc = ccc + 12
                     ddd = ddd + 1
                 ElseIf Strings.Left(st, 1) = "Ó" Then
-                    g.DrawString("3", fonttype2, Brushes.Black, xx + ccc + 3, yy - 12)
+                    g3.DrawString("3", fonttype2, Brushes.Black, xx + ccc + 3, yy - 12)
                     ccc = ccc + 12
                     ddd = ddd + 1
                 ElseIf Strings.Left(st, 1) = "~" Then
@@ -831,7 +837,7 @@ Public Class Form17
                                 b = 0
                                 For i = 0 To num1.Length - 1
                                     If num1.Substring(i, 1) = "√" Then
-                                        g3.DrawString("√", fonttype1, Brushes.Black, bb, yy - 12)
+                                        g3.DrawString("√", fonttype1, Brushes.Black, bb + zenkaku, yy - 12)
                                         bbb = bb + 15 + 5
                                         bb = bb + 15 + 2
                                         suu = 6
@@ -857,6 +863,14 @@ Public Class Form17
                                         End If
                                     End If
                                 Next
+                                If suu = 6 Then
+                                    bbbb = bb + 5
+                                    If bbbb > go And go > 0 Then
+                                        g3.DrawLine(pen1b, bbb + zenkaku, yy - 11, go + zenkaku, yy - 11)
+                                    Else
+                                        g3.DrawLine(pen1b, bbb + zenkaku, yy - 11, bbbb + zenkaku, yy - 11)
+                                    End If
+                                End If
 
                                 For i = 0 To num2.Length - 1
 
@@ -959,6 +973,8 @@ Public Class Form17
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     ''' <summary>
