@@ -51,6 +51,8 @@ Partial Class Form21
 
         ' The 30x60 image is stretched to height bai, offset so the brace lines up with xx, yy.
         g3.DrawImage(bmp, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        bmp.Dispose()
     End Sub
 
     ''' <summary>
@@ -65,5 +67,7 @@ Partial Class Form21
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g.DrawImage(bmp, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        bmp.Dispose()
     End Sub
 End Class
