@@ -35,7 +35,11 @@ Partial Public Class Form21
         Dim g1 As Graphics = Graphics.FromImage(bmp1)
 
         ' Also returns for Nothing, because VB compares Nothing as equal to "".
-        If st = "" Then Exit Sub
+        If st = "" Then
+            g1.Dispose()
+            bmp1.Dispose()
+            Exit Sub
+        End If
         hen1 = False             '全角
         ' Line height in pixels, added to yy at each wrap.
         t = 40                 '行
@@ -329,7 +333,7 @@ Partial Public Class Form21
                                 End If
                             End If
                         Next mm
-                        If ty1.IndexOf("√") > 0 Then
+                        If ty1.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, axx + hasu, yy - 11, axx + hasu + 15 * tem1ru - 7, yy - 11)
                         End If
 
@@ -434,6 +438,8 @@ Partial Public Class Form21
 
                             ElseIf msi.Substring(n, 1) = "^" Then
                                 g.DrawString("2", fntt, Brushes.Black, xx + i + 5 + hasu + m + (15 * n), 23 + yy - 12 + 2)
+                            ElseIf msi.Substring(n, 1) = "~" Then
+                                g.DrawString("3", fntt, Brushes.Black, xx + i + 5 + hasu + m + (15 * n), 23 + yy - 12 + 2)
                             ElseIf msi.Substring(n, 1) = "ß" Then
                                 g.DrawString("√", fnt, Brushes.Black, xx + i + 5 + hasu + m + (15 * n), 23 + yy - 8)
                                 hen1 = True
@@ -496,6 +502,8 @@ Partial Public Class Form21
             st = st.Remove(0, 1)
         Next z
 
+        g1.Dispose()
+        bmp1.Dispose()
     End Sub
 
 
