@@ -295,7 +295,7 @@ Partial Public Class Form21
 					
 					For c = 0 To pst.Length - 1
 						If pst.Substring(c, 1) = "√" Then
-							g3.DrawString("√", fnt, Brushes.Black, x1, yy - 12)
+							g3.DrawString("√", fnt, Brushes.Black, x1 + s3, yy - 12)
 							y1 = x1 + 15 + 5
 							x1 = x1 + 15 + 2
 							' x2 = 6 marks a root in the numerator and widens the fraction bar by
@@ -331,6 +331,16 @@ Partial Public Class Form21
 						
 					Next 
 					
+					If x2 = 6 Then
+						
+						y2 = x1 + 5
+						If y2 > n1 And n1 > 0 Then
+							g3.DrawLine(pen1b, y1 + s3, yy - 11, n1 + s3, yy - 11)
+						Else
+							g3.DrawLine(pen1b, y1 + s3, yy - 11, y2 + s3, yy - 11)
+						End If
+					End If
+					
 					For d = 0 To ast.Length - 1
 						If ast.Substring(d, 1) >= "a" And ast.Substring(d, 1) <= "z" Then
 							' Denominator characters sit 23 pixels below the numerator, with a
@@ -365,9 +375,9 @@ Partial Public Class Form21
 					iLen = ast.ToString.Length * 13 + 5
 					' The fraction bar sits at yy + 13, between the numerator at yy - 12 and the
 					' denominator at yy + 11.
-					g3.DrawLine(pen1b, xx + a + 5, 25 + yy - 12, xx + a + iLen + 13, 25 + yy - 12)
+					g3.DrawLine(pen1b, xx + a + 5, 25 + yy - 12, xx + a + iLen + 13 + x2, 25 + yy - 12)
 					
-					a = a + iLen + 7 + 5
+					a = a + iLen + 7 + 5 + x2
 					b = b + ast.ToString.Length + 1
 					
 				Else
@@ -502,6 +512,8 @@ suzuki:
 			
 			st = st.Remove(0, 1)
 		Next
+		g1.Dispose()
+		bmp.Dispose()
 	End Sub
 	
 	''' <summary>
@@ -512,8 +524,9 @@ suzuki:
 		
 		Dim i, a, b As Integer
 		
-		' Only divisors 1 to 400 are tried. Because 1 always divides, a is never zero.
-		For i = 1 To 400
+		' Divisors from 1 up to the smaller magnitude, and at least up to 400, are tried. Because 1
+		' always divides, a is never zero.
+		For i = 1 To Math.Max(400, Math.Min(Math.Abs(aa), Math.Abs(bb)))
 			
 			If aa Mod i = 0 And bb Mod i = 0 Then
 				a = i
