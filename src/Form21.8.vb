@@ -2,11 +2,12 @@ Partial Public Class Form21
     Inherits System.Windows.Forms.Form
 
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
-        ' Empty boxes are skipped; any other text must be a whole number or Int32.Parse throws.
+        ' Empty boxes are skipped; any other text that is not a whole number is treated as out of range.
         ' Boxes are checked in order 3 to 6, and the first out-of-range one is cleared and
         ' focused, so nothing is copied unless all pass.
+        Dim n As Integer
         If TextBox3.Text <> "" Then
-            If Int32.Parse(TextBox3.Text) < 1 Or Int32.Parse(TextBox3.Text) > 10 Then
+            If Not Int32.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -14,7 +15,7 @@ Partial Public Class Form21
             End If
         End If
         If TextBox4.Text <> "" Then
-            If Int32.Parse(TextBox4.Text) < 1 Or Int32.Parse(TextBox4.Text) > 10 Then
+            If Not Int32.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -23,7 +24,7 @@ Partial Public Class Form21
         End If
         If TextBox5.Text <> "" Then
 
-            If Int32.Parse(TextBox5.Text) < 1 Or Int32.Parse(TextBox5.Text) > 10 Then
+            If Not Int32.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -31,7 +32,7 @@ Partial Public Class Form21
             End If
         End If
         If TextBox6.Text <> "" Then
-            If Int32.Parse(TextBox6.Text) < 1 Or Int32.Parse(TextBox6.Text) > 10 Then
+            If Not Int32.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
