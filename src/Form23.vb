@@ -530,9 +530,9 @@ Public Class Form23
                                                                                                         ' Here the root's bar length comes from the
                                                                                                         ' character count: 15 px for each character from √
                                                                                                         ' to the end, less 7. For "2√3", x1 = 2 and the bar
-                                                                                                        ' is 23 px long. The bar is drawn only when √ is not
-                                                                                                        ' the first numerator character.
-                                                                                                        If bun.IndexOf("√") > 0 Then
+                                                                                                        ' is 23 px long. The bar is drawn whenever the
+                                                                                                        ' numerator holds a √.
+                                                                                                        If bun.IndexOf("√") >= 0 Then
                                                                                                             g.DrawLine(pen1b, y2 + ta, yy - 11, y2 + ta + 15 * x1 - 7, yy - 11)
                                                                                                         End If
                                                                                                         ' Denominator characters sit on a 15 px grid, 23 px
@@ -762,6 +762,8 @@ Public Class Form23
             st = st.Remove(0, 1)
 
         Next
+        g3.Dispose()
+        img3.Dispose()
     End Sub
 
     ''' <summary>
@@ -991,7 +993,7 @@ Public Class Form23
 
                                                                                                 For stt = 0 To bun.Length - 1
                                                                                                     If bun.Substring(stt, 1) = "√" Then
-                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, tokens, yy - 12)
+                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, tokens + ta, yy - 12)
                                                                                                         tokenp = tokens + 15 + 5
                                                                                                         tokens = tokens + 15 + 2
                                                                                                         token = 6
