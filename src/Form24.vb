@@ -435,8 +435,8 @@ Public Class Form24
                         End If
                     Next
                     ' The overline runs 15 px per character from the √ to the end of bunsuub, less
-                    ' 7. It is drawn only when √ is not the first character.
-                    If bunsuub.IndexOf("√") > 0 Then
+                    ' 7. It is drawn whenever bunsuub holds a √.
+                    If bunsuub.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, memori + bunsuupdm, yy - 11, memori + bunsuupdm + 15 * bunsuux - 7, yy - 11)
                     End If
 
@@ -588,11 +588,13 @@ Public Class Form24
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     ''' <summary>
-    ''' Same markup and wrapping as gyou2, but drawn mostly into img3 through g3. The "$", "Ò" and
-    ''' "Ó" branches still draw on the page through g. Below the bar, fractions here handle only
+    ''' Same markup and wrapping as gyou2, but drawn into img3 through g3. The "$", "Ò" and
+    ''' "Ó" branches draw there too. Below the bar, fractions here handle only
     ''' letters and plain characters.
     ''' </summary>
     Public Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
@@ -627,7 +629,7 @@ Public Class Form24
         ssu = 0
 
         For j = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, j) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + ssu, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     ssu = ssu + 22
@@ -645,16 +647,16 @@ Public Class Form24
                     popo = popo + " "
                 Next
                 st = st.Remove(0, ch) + popo  'ヒットした一文字目から消す 
-                g.DrawString(syugotyanneb, fnti, Brushes.Black, xx + ssu + 3, yy)
+                g3.DrawString(syugotyanneb, fnti, Brushes.Black, xx + ssu + 3, yy)
                 ssu = ssu + syugotyanneb.Length * 32
                 spu = spu + syugotyanneb.Length
 
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + ssu + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + ssu + 3, yy - 12)
                 ssu = ssu + 12
                 spu = spu + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + ssu + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + ssu + 3, yy - 12)
                 ssu = ssu + 12
                 spu = spu + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -806,11 +808,13 @@ Public Class Form24
                     memori2 = 0 '二つあったらlを足さない
                     For ch = 0 To bunsuub.Length - 1
                         If bunsuub.Substring(ch, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, bunsuupm, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, bunsuupm + bunsuupdm, yy - 12)
                             bunsuupmon = bunsuupm + 15 + 5  '下線の始点をきめる
                             bunsuupm = bunsuupm + 15 + 2
                             bunsuupp = 6
                             memori2 = 2
+                            memori = bunsuupm
+                            bunsuux = bunsuub.Length - bunsuub.IndexOf("√")
                         ElseIf bunsuub.Substring(ch, 1) = "Æ" Then
                             g3.DrawString("+", fonttype1, Brushes.Black, bunsuupm + bunsuupdm, yy - 14)
                             g3.DrawString("-", fonttype1, Brushes.Black, bunsuupm + bunsuupdm, yy - 4)
@@ -831,6 +835,9 @@ Public Class Form24
                             End If
                         End If
                     Next
+                    If bunsuub.IndexOf("√") >= 0 Then
+                        g3.DrawLine(pen1b, memori + bunsuupdm, yy - 11, memori + bunsuupdm + 15 * bunsuux - 7, yy - 11)
+                    End If
 
                     For ch = 0 To bunsuus.Length - 1
                         If bunsuus.Substring(ch, 1) >= "a" And bunsuus.Substring(ch, 1) <= "z" Then
@@ -1173,7 +1180,7 @@ Public Class Form24
         bai7 = 0
 
         If moniti(1) = 4 Then
-            gyou2(0, 90, mondai(0), 20)
+            gyou2(0, 90 + y7, mondai(0), 20)
             For i = 1 To 4
 
 
