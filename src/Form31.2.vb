@@ -43,6 +43,8 @@ Partial Public Class Form31
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(canvas, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        canvas.Dispose()
     End Sub
 
     ''' <summary>
@@ -54,5 +56,7 @@ Partial Public Class Form31
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(canvas, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        canvas.Dispose()
     End Sub
 End Class
