@@ -15,12 +15,12 @@ Partial Public Class Form31
 
         Dim kt, kt2 As String
         Dim kt3 As Integer
+        ' Empty text draws nothing.
+        If st = "" Then Exit Sub
         ' bmp and g2 are scratch space shared by all four enlarged-bracket markers. Each use
         ' repaints only the top 35 rows.
         Dim bmp As New Bitmap(50, 100)
         Dim g2 As Graphics = Graphics.FromImage(bmp)
-        ' Empty text draws nothing.
-        If st = "" Then Exit Sub
         Dim r3 As Boolean = False
         zz = 40
         ' Main text is drawn 12 px below the given yy. Fraction numerators and raised exponents
@@ -330,9 +330,9 @@ Partial Public Class Form31
                                                                                                                 End If
                                                                                                             End If
                                                                                                         Next
-                                                                                                        ' IndexOf > 0 leaves out both a numerator with no
-                                                                                                        ' "√" (-1) and one that begins with "√" (0).
-                                                                                                        If kt.IndexOf("√") > 0 Then
+                                                                                                        ' IndexOf >= 0 leaves out only a numerator with no
+                                                                                                        ' "√" (-1).
+                                                                                                        If kt.IndexOf("√") >= 0 Then
                                                                                                             g.DrawLine(pen1b, kxx + treamhanbun, yy - 11, kxx + treamhanbun + (15 * index - 7), yy - 11)
                                                                                                         End If
                                                                                                         ' The denominator row sits 23 px below the numerator
@@ -365,7 +365,6 @@ Partial Public Class Form31
                                                                                                                                 g.DrawLine(pen1b, xx + x + 15 + 15 * (a + 1), 25 + yy - 9, xx + x + 15 + 15 * (a + 1) + 25, 25 + yy - 9)
                                                                                                                             Else
                                                                                                                                 If r3 = False Then
-                                                                                                                                    g.DrawString(kt2.Substring(a, 1), fnt, Brushes.Black, xx + x + 5 + 15 * a, 23 + yy - 12)
                                                                                                                                     g.DrawString(kt2.Substring(a, 1), fnt, Brushes.Black, xx + x + 5 + 15 * a, 23 + yy - 12)
                                                                                                                                 Else
                                                                                                                                     g.DrawString(kt2.Substring(a, 1), fnt, Brushes.Black, xx + x + 5 + 15 * a, 23 + yy - 8)
@@ -462,6 +461,8 @@ Partial Public Class Form31
                                                                                                             Else
                                                                                                                 If kt2.Substring(a, 1) = "^" Then
                                                                                                                     g.DrawString("2", fntt, Brushes.Black, xx + x + 5 + treamhanbun + kcx + 15 * a, 23 + yy - 12 + 2)
+                                                                                                                ElseIf kt2.Substring(a, 1) = "~" Then
+                                                                                                                    g.DrawString("3", fntt, Brushes.Black, xx + x + 5 + treamhanbun + kcx + 15 * a, 23 + yy - 12 + 2)
                                                                                                                 Else
                                                                                                                     If kt2.Substring(a, 1) = "ß" Then
                                                                                                                         g.DrawString("√", fnt, Brushes.Black, xx + x + 5 + treamhanbun + kcx + 15 * a, 23 + yy - 8)
@@ -557,6 +558,8 @@ Partial Public Class Form31
 
             st = st.Remove(0, 1)
         Next
+        g2.Dispose()
+        bmp.Dispose()
 
     End Sub
 End Class
