@@ -50,15 +50,15 @@ Partial Public Class Form31
                     t = t + " "
                 Next
                 st = st.Remove(0, xx2) + t
-                g.DrawString(s, fnti, Brushes.Black, xx + x + 3, yy)
+                g3.DrawString(s, fnti, Brushes.Black, xx + x + 3, yy)
                 x = x + s.Length * 32
                 uu = uu + s.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fntt, Brushes.Black, xx + x + 3, yy - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + x + 3, yy - 12)
                 x = x + 12
                 uu = uu + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fntt, Brushes.Black, xx + x + 3, yy - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + x + 3, yy - 12)
                 x = x + 12
                 uu = uu + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -218,7 +218,7 @@ Partial Public Class Form31
                     owari = 0
                     For jj = 0 To bunsi.Length - 1 '分子のルートや＋－を表示
                         If bunsi.Substring(jj, 1) = "√" Then
-                            g3.DrawString("√", fnt, Brushes.Black, xx3, yy - 12)
+                            g3.DrawString("√", fnt, Brushes.Black, xx3 + hosei, yy - 12)
                             motoxx = xx3 + 15 + 5
                             xx3 = xx3 + 15 + 2
                             yy2 = 6
@@ -244,6 +244,14 @@ Partial Public Class Form31
                             End If
                         End If
                     Next
+                    If yy2 = 6 Then
+                        sagex = xx3 + 5 + hosei
+                        If sagex > owari + hosei And owari > 0 Then
+                            g3.DrawLine(pen1b, motoxx + hosei, yy - 11, owari + hosei, yy - 11)
+                        Else
+                            g3.DrawLine(pen1b, motoxx + hosei, yy - 11, sagex, yy - 11)
+                        End If
+                    End If
                     For jj = 0 To bunbo.Length - 1 '分母を表示
                         If bunbo.Substring(jj, 1) >= "a" And bunbo.Substring(jj, 1) <= "z" Then
                             g3.DrawString(bunbo.Substring(jj, 1), fntcc, Brushes.Black, xx + x + 5 + 15 * jj, 23 + yy - 12 - 5 + 2)
@@ -261,7 +269,6 @@ Partial Public Class Form31
                             ' zukei is local, so it starts False on each call. Only "Þ", "Ý" and
                             ' the denominator roots set it.
                             If zukei = 0 Then
-                                g3.DrawString(bunbo.Substring(jj, 1), fnt, Brushes.Black, xx + x + 5 + 15 * jj, 23 + yy - 12)
                                 g3.DrawString(bunbo.Substring(jj, 1), fnt, Brushes.Black, xx + x + 5 + 15 * jj, 23 + yy - 12)
                             Else
                                 g3.DrawString(bunbo.Substring(jj, 1), fnt, Brushes.Black, xx + x + 5 + 15 * jj, 23 + yy - 8)
@@ -386,6 +393,8 @@ Partial Public Class Form31
             End If
             st = st.Remove(0, 1)
         Next i
+        g1.Dispose()
+        b1.Dispose()
     End Sub
     ''' <summary>
     ''' Least common multiple, using cc as the largest common divisor among 1 to 400. Since 1 always
