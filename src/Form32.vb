@@ -133,6 +133,7 @@ Public Class Form32
         ' Assigning Document makes dlg2.PageSettings the document's default page settings, so the
         ' margins set below reach pd. This assignment must come before them.
         dlg2.Document = pd
+        dlg2.EnableMetric = True
         '上下左右の余白をデフォルトにする 
         dlg2.PageSettings.Margins.Top = 150
         dlg2.PageSettings.Margins.Bottom = 150
@@ -168,6 +169,8 @@ Public Class Form32
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
     End Sub
     Sub gkakko(xx As Integer, yy As Integer, bai As Integer)
         Dim img As New Bitmap(30, 60)
@@ -177,6 +180,8 @@ Public Class Form32
         ' Me.g is needed because the local g above hides the field. Without it the brace would
         ' land on the scratch bitmap.
         Me.g.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
 
     End Sub
     ''' <summary>
@@ -510,11 +515,11 @@ Public Class Form32
                                                                                                                 End If
                                                                                                             End If
                                                                                                         Next
-                                                                                                        ' This overline is drawn only when √ is not the
-                                                                                                        ' first character of the numerator. lll and llr are
+                                                                                                        ' This overline is drawn whenever the numerator
+                                                                                                        ' holds a √. lll and llr are
                                                                                                         ' set in the √ step above. The bar spans 15 px per
                                                                                                         ' character from the √ to the end, less 7 px.
-                                                                                                        If tmp1.IndexOf("√") > 0 Then
+                                                                                                        If tmp1.IndexOf("√") >= 0 Then
                                                                                                             g.DrawLine(pen1b, lll + hhh, yy - 11, lll + hhh + 15 * llr - 7, yy - 11)
                                                                                                         End If
 
@@ -549,7 +554,6 @@ Public Class Form32
                                                                                                                             ' 23 + yy - 12. With minus True it sits 4 px lower,
                                                                                                                             ' at 23 + yy - 8.
                                                                                                                             If minus = False Then
-                                                                                                                                g.DrawString(tmp2.Substring(j, 1), fonttype1, Brushes.Black, xx + niti + 5 + 15 * j, 23 + yy - 12)
                                                                                                                                 g.DrawString(tmp2.Substring(j, 1), fonttype1, Brushes.Black, xx + niti + 5 + 15 * j, 23 + yy - 12)
                                                                                                                             Else
                                                                                                                                 g.DrawString(tmp2.Substring(j, 1), fonttype1, Brushes.Black, xx + niti + 5 + 15 * j, 23 + yy - 8)
@@ -730,9 +734,11 @@ Public Class Form32
             End If
             st = st.Remove(0, 1)
         Next
+        gg.Dispose()
+        gy.Dispose()
     End Sub
     ''' <summary>
-    ''' Same markup reader as gyou2, but most strokes go to g3 (img3, 300 by 600). There is no minus
+    ''' Same markup reader as gyou2, but its strokes go to g3 (img3, 300 by 600). There is no minus
     ''' flag and no ß or á handling, so denominators always sit at the upper position.
     ''' </summary>
     Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
@@ -750,7 +756,7 @@ Public Class Form32
         Dim hhh, maxhhh As Integer
         Dim start2, kaijo, kaisuu, shita, hibikisuu As Integer
         For i As Integer = 1 To st.Length
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + niti, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     niti = niti + 22
@@ -768,17 +774,17 @@ Public Class Form32
                         gyoubun = gyoubun + " "
                     Next
                     st = st.Remove(0, start) & gyoubun
-                    g.DrawString(gyousya, fnti, Brushes.Black, xx + niti + 3, yy)
+                    g3.DrawString(gyousya, fnti, Brushes.Black, xx + niti + 3, yy)
                     niti = niti + gyousya.Length * 32
                     suu = suu + gyousya.Length
                 Else
                     If Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
-                        g.DrawString("2", fonttype2, Brushes.Black, xx + niti + 3, yy - 12)
+                        g3.DrawString("2", fonttype2, Brushes.Black, xx + niti + 3, yy - 12)
                         niti = niti + 12
                         suu = suu + 1
                     Else
                         If Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
-                            g.DrawString("3", fonttype2, Brushes.Black, xx + niti + 3, yy - 12)
+                            g3.DrawString("3", fonttype2, Brushes.Black, xx + niti + 3, yy - 12)
                             niti = niti + 12
                             suu = suu + 1
                         Else
@@ -953,7 +959,7 @@ Public Class Form32
                                                                                                 shita = 0
                                                                                                 For j As Integer = 0 To tmp1.Length - 1
                                                                                                     If tmp1.Substring(j, 1) = "√" Then
-                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, iti, yy - 12)
+                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, iti + hhh, yy - 12)
                                                                                                         kaijo = iti + 15 + 5
                                                                                                         iti = iti + 15 + 2
                                                                                                         start2 = 6
@@ -981,6 +987,14 @@ Public Class Form32
                                                                                                         End If
                                                                                                     End If
                                                                                                 Next
+                                                                                                If start2 = 6 Then
+                                                                                                    kaisuu = iti + 5 + hhh
+                                                                                                    If kaisuu > shita + hhh And shita > 0 Then
+                                                                                                        g3.DrawLine(pen1b, kaijo + hhh, yy - 11, shita + hhh, yy - 11)
+                                                                                                    Else
+                                                                                                        g3.DrawLine(pen1b, kaijo + hhh, yy - 11, kaisuu, yy - 11)
+                                                                                                    End If
+                                                                                                End If
                                                                                                 ' Denominators in this branch are never centred.
                                                                                                 ' They start at the left end of the bar.
                                                                                                 For j As Integer = 0 To tmp2.Length - 1
@@ -1103,6 +1117,8 @@ Public Class Form32
             End If
             st = st.Remove(0, 1)
         Next
+        gg.Dispose()
+        gy.Dispose()
     End Sub
 
     ''' <summary>
