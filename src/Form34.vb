@@ -110,6 +110,7 @@ Public Class Form34
 
         Dim psd As PageSetupDialog = New PageSetupDialog() '用紙設定ダイアログ 
         psd.Document = pd
+        psd.EnableMetric = True
 
         ' Once Document is set, psd.PageSettings is pd's default page settings. These margins, 150
         ' hundredths of an inch (1.5 in) on each side, therefore appear as the dialog defaults and
@@ -145,6 +146,8 @@ PrintPageEventArgs)
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img2, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        img2.Dispose()
     End Sub
 
     ''' <summary>
@@ -156,6 +159,8 @@ PrintPageEventArgs)
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img2, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        img2.Dispose()
     End Sub
 
     ''' <summary>
@@ -691,7 +696,7 @@ PrintPageEventArgs)
 
                             Next
 
-                            If keta1a.IndexOf("√") > 0 Then g.DrawLine(pen1b, x5 + l, yy - 11, x5 + l + 15 * x6 - 7, yy - 11)
+                            If keta1a.IndexOf("√") >= 0 Then g.DrawLine(pen1b, x5 + l, yy - 11, x5 + l + 15 * x6 - 7, yy - 11)
 
                             For uq = 0 To keta2a.Length - 1
 
@@ -713,7 +718,6 @@ PrintPageEventArgs)
                                     g.DrawLine(pen1b, xx + x + 15 + 15 * (uq + 1), 25 + yy - 9, xx + x + 15 + 15 * (uq + 1) + 25, 25 + yy - 9)
                                 Else
                                     If xyz = False Then
-                                        g.DrawString(keta2a.Substring(uq, 1), fonttype1, Brushes.Black, xx + x + 5 + 15 * uq, 23 + yy - 12)
                                         g.DrawString(keta2a.Substring(uq, 1), fonttype1, Brushes.Black, xx + x + 5 + 15 * uq, 23 + yy - 12)
                                     Else
                                         g.DrawString(keta2a.Substring(uq, 1), fonttype1, Brushes.Black, xx + x + 5 + 15 * uq, 23 + yy - 8)
@@ -871,6 +875,8 @@ PrintPageEventArgs)
 
         Next
 
+        g5.Dispose()
+        img5.Dispose()
     End Sub
 
     ''' <summary>
@@ -905,15 +911,15 @@ PrintPageEventArgs)
                     key2 = key2 & " "
                 Next
                 st = st.Remove(0, y2) & key2
-                g.DrawString(key1a, fnti, Brushes.Black, xx + x + 3, yy)
+                g3.DrawString(key1a, fnti, Brushes.Black, xx + x + 3, yy)
                 x = x + key1a.Length * 32
                 x2 = x2 + key1a.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x = x + 12
                 x2 = x2 + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x = x + 12
                 x2 = x2 + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -1067,7 +1073,7 @@ PrintPageEventArgs)
                             For va = 0 To keta1a.Length - 1
 
                                 If keta1a.Substring(va, 1) = "√" Then
-                                    g3.DrawString("√", fonttype1, Brushes.Black, sq, yy - 12)
+                                    g3.DrawString("√", fonttype1, Brushes.Black, sq + l, yy - 12)
                                     ruppasx = sq + 15 + 5
                                     sq = sq + 15 + 2
                                     ruppasx2 = 6
@@ -1093,7 +1099,14 @@ PrintPageEventArgs)
                                 End If
 
                             Next
-
+                            If ruppasx2 = 6 Then
+                                rupa = sq + 5 + l
+                                If rupa > rupb + l And rupb > 0 Then
+                                    g3.DrawLine(pen1b, ruppasx + l, yy - 11, rupb + l, yy - 11)
+                                Else
+                                    g3.DrawLine(pen1b, ruppasx + l, yy - 11, rupa, yy - 11)
+                                End If
+                            End If
 
                             For uq = 0 To keta2a.Length - 1
 
@@ -1205,6 +1218,8 @@ PrintPageEventArgs)
             End If
             st = st.Remove(0, 1)
         Next
+        g5.Dispose()
+        img5.Dispose()
     End Sub
 
 
