@@ -101,6 +101,8 @@ Public Class Form36
         g3.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
         Me.g3.DrawImage(img3, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but drawn on the sheet.
@@ -111,6 +113,8 @@ Public Class Form36
         g3.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img3, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     Public Sub gyou2(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
         Dim p, i, j, hh, hh1, q, h, lp, y, w, w1, w2, lx_ren, sx1, sx2, c, b As Integer
@@ -376,7 +380,7 @@ Public Class Form36
                                     End If
                                 End If
                             Next
-                            If kasu.IndexOf("√") > 0 Then
+                            If kasu.IndexOf("√") >= 0 Then
                                 g.DrawLine(pen1b, w2 + sx1, yy - 11, w2 + sx1 + 15 * w1 - 7, yy - 11)
                             End If
                             For j = 0 To kasu2.Length - 1
@@ -394,7 +398,6 @@ Public Class Form36
                                     g.DrawLine(pen1b, xx + p + 15 + 15 * (j + 1), 25 + yy - 9, xx + p + 15 + 15 * (j + 1) + 25, 25 + yy - 9)
                                 Else
                                     If fltst = False Then
-                                        g.DrawString(kasu2.Substring(j, 1), fonttype1, Brushes.Black, xx + p + 5 + 15 * j, 23 + yy - 12)
                                         g.DrawString(kasu2.Substring(j, 1), fonttype1, Brushes.Black, xx + p + 5 + 15 * j, 23 + yy - 12)
                                     Else
                                         g.DrawString(kasu2.Substring(j, 1), fonttype1, Brushes.Black, xx + p + 5 + 15 * j, 23 + yy - 8)
@@ -522,14 +525,16 @@ Public Class Form36
             End If
             st = st.Remove(0, 1)
         Next
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Same markup rules as gyou2, written as an If chain, with the local tile img4 for brackets.
-    ''' Most glyphs go to g3, the 300x600 img3 field, but $, Ò and Ó still go to the sheet.
+    ''' Its glyphs go to g3, the 300x600 img3 field.
     ''' Denominators here have no ß, á or fltst handling.
     ''' </summary>
     Public Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
-        Dim p, i, j, hh, hh1, q, h, lp, y, w, lx_ren, sx1, sx2, c, b As Integer
+        Dim p, i, j, hh, hh1, q, h, lp, y, w, w1, w2, lx_ren, sx1, sx2, c, b As Integer
         Dim kasu, kasu2, kasu5, kasu6 As String
         Dim img4 As Bitmap = New Bitmap(50, 100)
         Dim g4 As Graphics = Graphics.FromImage(img4)
@@ -538,7 +543,7 @@ Public Class Form36
         p = 0
         q = 0
         For i = 1 To st.Length
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + p, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     p = p + 22
@@ -555,15 +560,15 @@ Public Class Form36
                     kasu5 += " "
                 Next
                 st = st.Remove(0, h) + kasu5
-                g.DrawString(kasu6, fnti, Brushes.Black, xx + p + 3, yy)
+                g3.DrawString(kasu6, fnti, Brushes.Black, xx + p + 3, yy)
                 p = p + kasu6.Length * 32
                 q = q + kasu6.Length
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + p + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + p + 3, yy - 12)
                 p = p + 12
                 q = q + 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + p + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + p + 3, yy - 12)
                 p = p + 12
                 q = q + 1
 
@@ -716,11 +721,13 @@ Public Class Form36
                         w = 0
                         For j = 0 To kasu.Length - 1
                             If kasu.Substring(j, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, sx2, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, sx2 + sx1, yy - 12)
                                 lx_ren = sx2 + 15 + 5
                                 sx2 = sx2 + 15 + 2
                                 lp = 6
                                 hh1 = 2
+                                w2 = sx2
+                                w1 = kasu.Length - kasu.IndexOf("√")
                             ElseIf kasu.Substring(j, 1) = "Æ" Then
                                 g3.DrawString("+", fonttype1, Brushes.Black, sx2 + sx1, yy - 14)
                                 g3.DrawString("-", fonttype1, Brushes.Black, sx2 + sx1, yy - 4)
@@ -742,6 +749,9 @@ Public Class Form36
                                 End If
                             End If
                         Next
+                        If kasu.IndexOf("√") >= 0 Then
+                            g3.DrawLine(pen1b, w2 + sx1, yy - 11, w2 + sx1 + 15 * w1 - 7, yy - 11)
+                        End If
                         For j = 0 To kasu2.Length - 1
                             If kasu2.Substring(j, 1) >= "a" And kasu2.Substring(j, 1) <= "z" Then
                                 g3.DrawString(kasu2.Substring(j, 1), fonttype3, Brushes.Black, xx + p + 5 + 15 * j, 23 + yy - 12 - 5 + 2)
@@ -840,6 +850,8 @@ Public Class Form36
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Margins are in hundredths of an inch, so 150 is 1.5 inches per side, and they are the values
@@ -853,6 +865,7 @@ Public Class Form36
         dlg.Document = pd
         Dim dss As New PageSetupDialog
         dss.Document = pd
+        dss.EnableMetric = True
         dss.PageSettings.Margins.Top = 150
         dss.PageSettings.Margins.Bottom = 150
         dss.PageSettings.Margins.Right = 150
