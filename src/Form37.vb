@@ -101,6 +101,7 @@ Public Class Form37
 
         Dim setDia As PageSetupDialog = New PageSetupDialog
         setDia.Document = pd
+        setDia.EnableMetric = True
 
         ' Margins are in hundredths of an inch, so 150 is 1.5 inches. They are set before the page
         ' setup dialog opens, so that dialog shows them as its starting values.
@@ -138,6 +139,8 @@ Public Class Form37
         ag.FillRectangle(Brushes.White, 0, 0, 30, 60)
         ag.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(aimg, xx - 10, yy - 13, 30, bai)
+        ag.Dispose()
+        aimg.Dispose()
     End Sub
 
     ''' <summary>
@@ -149,6 +152,8 @@ Public Class Form37
         ag.FillRectangle(Brushes.White, 0, 0, 30, 60)
         ag.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(aimg, xx - 10, yy - 13, 30, bai)
+        ag.Dispose()
+        aimg.Dispose()
     End Sub
 
     ''' <summary>
@@ -442,9 +447,9 @@ Public Class Form37
                             End If
                         Next
 
-                        ' This overline is drawn only when the √ is not the first numerator
-                        ' character. It spans 15 px per character from the √ to the end, less 7.
-                        If sx.IndexOf("√") > 0 Then '	ルートがあればかける
+                        ' This overline is drawn whenever the numerator holds a √. It spans 15 px
+                        ' per character from the √ to the end, less 7.
+                        If sx.IndexOf("√") >= 0 Then '	ルートがあればかける
                             g.DrawLine(pen1b, sai1 + wa, yy - 11, sai1 + wa + (15 * sai2) - 7, yy - 11)                                  '横棒
                         End If
 
@@ -465,7 +470,6 @@ Public Class Form37
                                 g.DrawLine(pen1b, xx + xgap + 15 + 15 * (s + 1), 25 + yy - 9, xx + xgap + 15 + 15 * (s + 1) + 25, 25 + yy - 9) '横棒
                             Else
                                 If root1 = False Then
-                                    g.DrawString(sy.Substring(s, 1), fonttype1, Brushes.Black, xx + xgap + 5 + (15 * s), 23 + yy - 12)
                                     g.DrawString(sy.Substring(s, 1), fonttype1, Brushes.Black, xx + xgap + 5 + (15 * s), 23 + yy - 12)
                                 Else
                                     g.DrawString(sy.Substring(s, 1), fonttype1, Brushes.Black, xx + xgap + 5 + (15 * s), 23 + yy - 8)
@@ -605,6 +609,8 @@ Public Class Form37
             st = st.Remove(0, 1)
 
         Next
+        tg.Dispose()
+        timg.Dispose()
     End Sub
 
     ''' <summary>
@@ -643,7 +649,7 @@ Public Class Form37
 
             '-------（文字の処理ここから）-------'
 
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + xgap, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     xgap = xgap + 22
@@ -661,15 +667,15 @@ Public Class Form37
                     hojosuji = hojosuji & " "
                 Next
                 st = st.Remove(0, nm) & hojosuji
-                g.DrawString(suji, fnti, Brushes.Black, xx + xgap + 3, yy)	'1文字目
+                g3.DrawString(suji, fnti, Brushes.Black, xx + xgap + 3, yy)	'1文字目
                 xgap = xgap + (suji.Length) * 32
                 xs = xs + suji.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + xgap + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + xgap + 3, yy - 12)
                 xgap = xgap + 12
                 xs = xs + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + xgap + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + xgap + 3, yy - 12)
                 xgap = xgap + 12
                 xs = xs + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -822,7 +828,7 @@ Public Class Form37
 
                         For s As Integer = 0 To sx.Length - 1
                             If sx.Substring(s, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, wx, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, wx + wa, yy - 12)
                                 wx1 = wx + 15 + 5
                                 wx = wx + 15 + 2
                                 wc = 6
@@ -848,7 +854,14 @@ Public Class Form37
                                 End If
                             End If
                         Next
-
+                        If wc = 6 Then
+                            wx2 = wx + 5 + wa
+                            If wx2 > wy + wa And wy > 0 Then
+                                g3.DrawLine(pen1b, wx1 + wa, yy - 11, wy + wa, yy - 11)
+                            Else
+                                g3.DrawLine(pen1b, wx1 + wa, yy - 11, wx2, yy - 11)
+                            End If
+                        End If
                         For s As Integer = 0 To sy.Length - 1
                             If sy.Substring(s, 1) >= "a" And sy.Substring(s, 1) <= "z" Then
                                 g3.DrawString(sy.Substring(s, 1), fonttype3, Brushes.Black, xx + xgap + 5 + (15 * s), 23 + yy - 12 - 5 + 2)
@@ -954,6 +967,8 @@ Public Class Form37
             st = st.Remove(0, 1)
 
         Next
+        tg.Dispose()
+        timg.Dispose()
 
     End Sub
 
@@ -1191,7 +1206,7 @@ Public Class Form37
         ka = 0
 
         If moniti(1) = 4 Then '問題の場合
-            gyou2(0, 90, mondai(0), 20)
+            gyou2(0, 90 + kak, mondai(0), 20)
             For ir = 1 To 4
                 Dim mo As String = ""
                 Dim mo2 As String = ""
