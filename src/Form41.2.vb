@@ -41,7 +41,11 @@ Partial Public Class Form41
         Dim Bit As New Bitmap(50, 100)
         Dim g2 As Graphics = Graphics.FromImage(Bit)
         ' An empty string draws nothing.
-        If st = "" Then Exit Sub
+        If st = "" Then
+            g2.Dispose()
+            Bit.Dispose()
+            Exit Sub
+        End If
         IGOki = False
         ' Vertical step used for each wrapped line.
         font_height = 40
@@ -297,7 +301,7 @@ jo:
                         End If
                     End If
                 Next
-                If p.IndexOf("√") > 0 Then
+                If p.IndexOf("√") >= 0 Then
                     g.DrawLine(pen1b, Tx + mlx, yy - 11, (Tx + mlx) + 15 * last_x - 7, yy - 11)
                 End If
                 ' The denominator baseline is yy+11 and the bar is at yy+13.
@@ -319,7 +323,6 @@ jo:
                         IGOki = True
                         g.DrawLine(pen1b, xx + lx + 15 + 15 * (ms1 + 1), 25 + yy - 9, xx + lx + 15 + 15 * (ms1 + 1) + 25, 25 + yy - 9)
                     ElseIf IGOki = False Then
-                        g.DrawString(q.Substring(ms1, 1), fnt, Brushes.Black, xx + lx + 5 + 15 * ms1, 23 + yy - 12)
                         g.DrawString(q.Substring(ms1, 1), fnt, Brushes.Black, xx + lx + 5 + 15 * ms1, 23 + yy - 12)
                     Else
                         g.DrawString(q.Substring(ms1, 1), fnt, Brushes.Black, xx + lx + 5 + 15 * ms1, 23 + yy - 8)
@@ -386,6 +389,8 @@ go:
                         g.DrawString(q.Substring(ms2, 1), fntcc, Brushes.Black, xx + lx + 5 + mlx + mnum2 + 15 * ms2, 23 + yy - 12 - 5 + 2)
                     ElseIf q.Substring(ms2, 1) = "^" Then
                         g.DrawString("2", fntt, Brushes.Black, xx + lx + 5 + mlx + mnum2 + 15 * ms2, 23 + yy - 12 + 2)
+                    ElseIf q.Substring(ms2, 1) = "~" Then
+                        g.DrawString("3", fntt, Brushes.Black, xx + lx + 5 + mlx + mnum2 + 15 * ms2, 23 + yy - 12 + 2)
                     ElseIf q.Substring(ms2, 1) = "ß" Then
                         g.DrawString("√", fnt, Brushes.Black, xx + lx + 5 + mlx + mnum2 + 15 * ms2, 23 + yy - 8)
                         IGOki = True
@@ -444,5 +449,7 @@ ho1:
             ' removal.
             st = st.Remove(0, 1)
         Next
+        g2.Dispose()
+        Bit.Dispose()
     End Sub
 End Class
