@@ -63,17 +63,17 @@ Partial Public Class Form41
                     rs = rs + " "
                 Next
                 st = st.Remove(0, x1) + rs
-                g.DrawString(x2, fnti, Brushes.Black, xx + gs + 3, yy)
+                g3.DrawString(x2, fnti, Brushes.Black, xx + gs + 3, yy)
                 gs = gs + x2.Length * 32
                 xa = xa + x2.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
                 ' "Ò" and "Ó" draw a 2 or 3 raised 12 px. "^", "~" and "¡" draw theirs on the
                 ' line.
-                g.DrawString("2", fntt, Brushes.Black, xx + gs + 3, yy - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + gs + 3, yy - 12)
                 gs = gs + 12
                 xa = xa + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fntt, Brushes.Black, xx + gs + 3, yy - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + gs + 3, yy - 12)
                 gs = gs + 12
                 xa = xa + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -235,9 +235,10 @@ Partial Public Class Form41
                     s6 = 0
                     For w = 0 To p.Length - 1
                         If p.Substring(w, 1) = "√" Then
-                            g3.DrawString("√", fnt, Brushes.Black, gx, yy - 12)
+                            g3.DrawString("√", fnt, Brushes.Black, gx + s1, yy - 12)
                             s3 = gx + 15 + 5
                             gx = gx + 15 + 2
+                            g3.DrawLine(pen1b, gx + s1, yy - 11, gx + s1 + 15 * (p.Length - w) - 7, yy - 11)
                             s2 = 6
                             s5 = 2
                         ElseIf p.Substring(w, 1) = "Æ" Then
@@ -278,7 +279,6 @@ Partial Public Class Form41
                             sk = True
                             g3.DrawLine(pen1b, xx + gs + 15 + 15 * (w + 1), 25 + yy - 9, xx + gs + 15 + 15 * (w + 1) + 25, 25 + yy - 9)
                         ElseIf sk = False Then
-                            g3.DrawString(q.Substring(w, 1), fnt, Brushes.Black, xx + gs + 5 + 15 * w, 23 + yy - 12)
                             g3.DrawString(q.Substring(w, 1), fnt, Brushes.Black, xx + gs + 5 + 15 * w, 23 + yy - 12)
                         Else
                             g3.DrawString(q.Substring(w, 1), fnt, Brushes.Black, xx + gs + 5 + 15 * w, 23 + yy - 8)
@@ -403,6 +403,8 @@ Partial Public Class Form41
 
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        bm2.Dispose()
     End Sub
 
     ''' <summary>
