@@ -155,6 +155,9 @@ Partial Public Class Form41
                 Case Is > 0
                     kot0 += ("+" & u)
             End Select
+            If kot0 = "" Then
+                kot0 = "0"
+            End If
             monst(i) = kot1
             mkota(i) = kot0
             kot1 = s6 & "(" & s3 & s4 & ")" & "(" & s3 & s5 & ")" & "-(" & s1 & s2 & ")^"
@@ -699,6 +702,9 @@ Partial Public Class Form41
                     End Select
                 End If
             Loop Until ok < 100 And ok2 < 100
+            If kot8 = "" Then
+                kot8 = "0"
+            End If
             monst(i) = kot1
             mkota(i) = kot8
             'kot5
