@@ -117,6 +117,8 @@ Partial Public Class Form41
         g7.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g7.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(map, xx - 10, yy - 13, 30, bai)
+        g7.Dispose()
+        map.Dispose()
     End Sub
 
 
@@ -131,6 +133,8 @@ Partial Public Class Form41
         g7.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g7.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(map, xx - 10, yy - 13, 30, bai)
+        g7.Dispose()
+        map.Dispose()
     End Sub
 
 End Class
