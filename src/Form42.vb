@@ -150,6 +150,8 @@ Public Class Form42
         gk.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gk.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img2, xx - 10, yy - 13, 30, bai)
+        gk.Dispose()
+        img2.Dispose()
 
     End Sub
     ''' <summary>
@@ -163,6 +165,8 @@ Public Class Form42
         g3.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img2, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        img2.Dispose()
 
     End Sub
     ''' <summary>
@@ -520,10 +524,9 @@ Public Class Form42
                                                                                                             End If
                                                                                                         Next
                                                                                                         'ルートのところの線を引く
-                                                                                                        If tss.IndexOf("√") > 0 Then
-                                                                                                            ' Drawn only when the √ is not the first numerator
-                                                                                                            ' character, because IndexOf has to return more than
-                                                                                                            ' 0.
+                                                                                                        If tss.IndexOf("√") >= 0 Then
+                                                                                                            ' Drawn only when the numerator holds a √, because
+                                                                                                            ' IndexOf returns -1 when it has none.
                                                                                                             g.DrawLine(pen1b, p1 + ka, yy - 11, p1 + ka + 15 * p2 - 7, yy - 11)
                                                                                                         End If
                                                                                                         'ここまで
@@ -549,7 +552,6 @@ Public Class Form42
                                                                                                                             g.DrawLine(pen1b, xx + p + 15 + 15 * (j2 + 1), 25 + yy - 9, xx + p + 15 + 15 * (j2 + 1) + 25, 25 + yy - 9)
                                                                                                                         Else
                                                                                                                             If bmr = False Then
-                                                                                                                                g.DrawString(tos.Substring(j2, 1), fonttype1, Brushes.Black, xx + p + 5 + 15 * j2, 23 + yy - 12)
                                                                                                                                 g.DrawString(tos.Substring(j2, 1), fonttype1, Brushes.Black, xx + p + 5 + 15 * j2, 23 + yy - 12)
                                                                                                                             Else
                                                                                                                                 g.DrawString(tos.Substring(j2, 1), fonttype1, Brushes.Black, xx + p + 5 + 15 * j2, 23 + yy - 8)
@@ -731,11 +733,13 @@ Public Class Form42
             ' this Remove lands on their closing marker.
             st = st.Remove(0, 1)
         Next
+        g0.Dispose()
+        img0.Dispose()
     End Sub
 
     ''' <summary>
-    ''' Same markup and wrapping as gyou2, but most drawing goes to g3, the 300×600 img3. $ groups
-    ''' and the raised Ò and Ó digits still go to g on the page bitmap. There is no Þ/Ý handling
+    ''' Same markup and wrapping as gyou2, but all drawing goes to g3, the 300×600 img3.
+    ''' There is no Þ/Ý handling
     ''' here, and denominators have no ß/á branch.
     ''' </summary>
     Public Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer) '2行目を印刷
@@ -765,7 +769,7 @@ Public Class Form42
 
         m = 0
         For k = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, k) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + p, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     p = p + 22
@@ -784,17 +788,17 @@ Public Class Form42
                     Next iii
                     st = st.Remove(0, ai1) & tyss
 
-                    g.DrawString(tss, fnti, Brushes.Black, xx + p + 3, yy)
+                    g3.DrawString(tss, fnti, Brushes.Black, xx + p + 3, yy)
                     p = p + tss.Length * 32
                     m = m + tss.Length
                 Else
                     If Strings.Left(st, 1) = "Ò" Then        '2乗
-                        g.DrawString("2", fonttype2, Brushes.Black, xx + p + 3, yy - 12)
+                        g3.DrawString("2", fonttype2, Brushes.Black, xx + p + 3, yy - 12)
                         p = p + 12
                         m = m + 1
                     Else
                         If Strings.Left(st, 1) = "Ó" Then        '3乗
-                            g.DrawString("3", fonttype2, Brushes.Black, xx + p + 3, yy - 12)
+                            g3.DrawString("3", fonttype2, Brushes.Black, xx + p + 3, yy - 12)
                             p = p + 12
                             m = m + 1
                         Else
@@ -969,9 +973,10 @@ Public Class Form42
                                                                                                 m2 = 0
                                                                                                 For i = 0 To tss.Length - 1
                                                                                                     If tss.Substring(i, 1) = "√" Then         '0+x+1/-2x-1# 型
-                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, targetStrLeft, yy - 12)
+                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, targetStrLeft + ka, yy - 12)
                                                                                                         h = targetStrLeft + 15 + 5
                                                                                                         targetStrLeft = targetStrLeft + 15 + 2
+                                                                                                        g3.DrawLine(pen1b, targetStrLeft + ka, yy - 11, targetStrLeft + ka + 15 * (tss.Length - i) - 7, yy - 11)
                                                                                                         pp = 6
                                                                                                         ai1 = 2
                                                                                                     Else
@@ -1122,6 +1127,8 @@ Public Class Form42
             End If
             st = st.Remove(0, 1)
         Next
+        g0.Dispose()
+        img0.Dispose()
     End Sub
 
 
