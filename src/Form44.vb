@@ -142,6 +142,8 @@ Public Class Form44
         g1.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g1.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g1.Dispose()
+        img.Dispose()
 
     End Sub
     ''' <summary>
@@ -153,6 +155,8 @@ Public Class Form44
         g1.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g1.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g1.Dispose()
+        img.Dispose()
 
     End Sub
 
@@ -496,7 +500,7 @@ Public Class Form44
 
                     Next
                     'ルートの分母と分子をわけるバー*******************
-                    If stri.IndexOf("√") > 0 Then
+                    If stri.IndexOf("√") >= 0 Then
                         ' rootn counts the characters from √ to the end of the numerator, and the
                         ' bar is 15 px per character less 7.
                         g.DrawLine(pen1b, rootx + k1, yy - 11, rootx + k1 + 15 * rootn - 7, yy - 11)
@@ -523,7 +527,6 @@ Public Class Form44
                                         g.DrawLine(pen1b, xx + x1 + 15 + 15 * (j1 + 1), 25 + yy - 9, xx + x1 + 15 + 15 * (j1 + 1) + 25, 25 + yy - 9)
                                     Else
                                         If ika = False Then
-                                            g.DrawString(strw.Substring(j1, 1), fonttype1, Brushes.Black, xx + x1 + 5 + 15 * j1, 23 + yy - 12)
                                             g.DrawString(strw.Substring(j1, 1), fonttype1, Brushes.Black, xx + x1 + 5 + 15 * j1, 23 + yy - 12)
                                         Else
                                             g.DrawString(strw.Substring(j1, 1), fonttype1, Brushes.Black, xx + x1 + 5 + 15 * j1, 23 + yy - 8)
@@ -685,6 +688,8 @@ label1:
             ' closing marker, so this removal also consumes that marker.
             st = st.Remove(0, 1)
         Next
+        g1.Dispose()
+        img1.Dispose()
 
     End Sub
     ''' <summary>
@@ -707,7 +712,7 @@ label1:
         For i As Integer = 1 To st.Length  'st.length	文字列の長さを測定します
             '$$$$$$$$$$$$表示$$$$$$$$$$$$$$$$ 
 
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
 
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + x1, yy - 6 + 2)
 
@@ -730,7 +735,7 @@ label1:
 
                 st = st.Remove(0, kai) + str2  '前のほうの文字を削除した値を入力します
 
-                g.DrawString(str1, fnti, Brushes.Black, xx + x1 + 3, yy)
+                g3.DrawString(str1, fnti, Brushes.Black, xx + x1 + 3, yy)
                 x1 = x1 + str1.Length * 32
                 l = l + str1.Length
 
@@ -739,13 +744,13 @@ label1:
 
 
             If Strings.Left(st, 1) = "Ò" Then  '赤で塗られた2
-                g.DrawString("2", fonttype2, Brushes.Black, xx + x1 + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + x1 + 3, yy - 12)
                 x1 = x1 + 12
                 l = l + 1
                 GoTo label1
             End If
             If Strings.Left(st, 1) = "Ó" Then  '赤で塗られた3
-                g.DrawString("3", fonttype2, Brushes.Black, xx + x1 + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + x1 + 3, yy - 12)
                 x1 = x1 + 12
                 l = l + 1
                 GoTo label1
@@ -948,9 +953,10 @@ label1:
                     k4 = 0
                     For j1 As Integer = 0 To stri.Length - 1
                         If stri.Substring(j1, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, x2, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, x2 + k1, yy - 12)
                             k2 = x2 + 15 + 5
                             x2 = x2 + 15 + 2
+                            g3.DrawLine(pen1b, x2 + k1, yy - 11, x2 + k1 + 15 * (stri.Length - j1) - 7, yy - 11)
                             kota = 6
                             k5 = 2
                         Else
@@ -1098,6 +1104,8 @@ label1:
             End If
             st = st.Remove(0, 1)
         Next
+        g1.Dispose()
+        img1.Dispose()
 
     End Sub
     ''' <summary>
@@ -1314,7 +1322,7 @@ label1:
         p8 = 0
 
         If moniti(1) = 4 Then
-            gyou2(0, 90, mondai(0), 20)
+            gyou2(0, 90 + p7, mondai(0), 20)
             For ii = 1 To 4
                 Dim p6, p9, p10 As String
                 p6 = ""
