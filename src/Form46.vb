@@ -148,6 +148,8 @@ Public Class Form46
         gpic.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g3.DrawImage(pic3, xx - 10, yy - 13, 30, bai)
+        gpic.Dispose()
+        pic3.Dispose()
 
     End Sub
     ''' <summary>
@@ -161,6 +163,8 @@ Public Class Form46
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g.DrawImage(pic3, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        pic3.Dispose()
 
     End Sub
     ''' <summary>
@@ -431,10 +435,10 @@ Public Class Form46
                         End If
                     Next i2
 
-                    ' The overline is drawn only when √ is not the first numerator character. It
+                    ' The overline is drawn whenever the numerator holds a √. It
                     ' starts at the root and spans 15 px for each character from √ onward, minus
                     ' 7.
-                    If sp.IndexOf("√") > 0 Then
+                    If sp.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, xxx5 + lens2, yy - 11, xxx5 + lens2 + 15 * lens5 - 7, yy - 11)
 
                     End If
@@ -457,7 +461,6 @@ Public Class Form46
                             ' drops the rest of the denominator by 4 px so it sits level with the
                             ' √ glyph.
                             If flg1 = False Then
-                                g.DrawString(sp2.Substring(i2, 1), fonttype1, Brushes.Black, xx + asi + 5 + 15 * (i2), 23 + yy - 12)
                                 g.DrawString(sp2.Substring(i2, 1), fonttype1, Brushes.Black, xx + asi + 5 + 15 * (i2), 23 + yy - 12)
                             Else
                                 g.DrawString(sp2.Substring(i2, 1), fonttype1, Brushes.Black, xx + asi + 5 + 15 * (i2), 23 + yy - 8)
@@ -587,10 +590,12 @@ Public Class Form46
             ' left the closing marker here.
             st = st.Remove(0, 1)   '現在の先頭を除去
         Next i1
+        g3.Dispose()
+        pic3.Dispose()
     End Sub
     ''' <summary>
     ''' Same markup as gyou2, but drawn onto g3 (img3, 300 × 600), so coordinates must fit that
-    ''' bitmap. The "$" branch and the first "Ò"/"Ó" branches still draw onto g. Fraction
+    ''' bitmap. Fraction
     ''' denominators here skip the root and flg1 handling.
     ''' </summary>
     Public Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
@@ -606,7 +611,7 @@ Public Class Form46
         asi = 0
         lens = 0
         For i1 = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i1) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + asi, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     asi = asi + 22
@@ -625,15 +630,15 @@ Public Class Form46
                 Next i3
                 st = st.Remove(0, index) & ansp
 
-                g.DrawString(sp, fnti, Brushes.Black, xx + asi + 3, yy)
+                g3.DrawString(sp, fnti, Brushes.Black, xx + asi + 3, yy)
                 asi = asi + sp.Length * 32
                 lens = lens + sp.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + asi + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + asi + 3, yy - 12)
                 asi = asi + 12
                 lens += 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + asi + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + asi + 3, yy - 12)
                 asi = asi + 12
                 lens += 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -784,9 +789,10 @@ Public Class Form46
                     cnt2 = 0 : xxx2 = 0 : xxx4 = 0 : yyy2 = 0 : xxx3 = 0
                     For i2 = 0 To sp.Length - 1
                         If sp.Substring(i2, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, xxx, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, xxx + lens2, yy - 12)
                             xxx2 = xxx + 15 + 5
                             xxx = xxx + 15 + 2
+                            g3.DrawLine(pen1b, xxx + lens2, yy - 11, xxx + lens2 + 15 * (sp.Length - i2) - 7, yy - 11)
                             cnt2 = 6
                             yyy2 = 2
                         ElseIf sp.Substring(i2, 1) = "Æ" Then
@@ -906,6 +912,8 @@ Public Class Form46
             End If
             st = st.Remove(0, 1)   '現在の先頭を除去
         Next i1
+        gpic.Dispose()
+        pic3.Dispose()
     End Sub
     ''' <summary>
     ''' Chosen in Form46_Load; they stay Nothing until then, and DrawString rejects a Nothing font.
