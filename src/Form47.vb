@@ -123,6 +123,8 @@ Public Class Form47
         g22.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g22.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img22, xx - 10, yy - 13, 30, bai)
+        g22.Dispose()
+        img22.Dispose()
     End Sub
 
     ''' <summary>
@@ -135,6 +137,8 @@ Public Class Form47
         g22.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g22.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img22, xx - 10, yy - 13, 30, bai)
+        g22.Dispose()
+        img22.Dispose()
     End Sub
 
     ''' <summary>
@@ -436,10 +440,10 @@ Public Class Form47
                             End If
                         End If
                     Next
-                    ' The root bar in this branch is drawn only when √ is not the first character
-                    ' of the numerator. It runs 15 px per character from the root to the end, less
+                    ' The root bar in this branch is drawn whenever the numerator contains √. It
+                    ' runs 15 px per character from the root to the end, less
                     ' 7.
-                    If mstr1.IndexOf("√") > 0 Then
+                    If mstr1.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, w + nagasa1, yy - 11, w + nagasa1 + 15 * (wi) - 7, yy - 11)
 
                     End If
@@ -464,7 +468,6 @@ Public Class Form47
                             g.DrawLine(pen1b, xx + pagemax + 15 + 15 * (j + 1), 25 + yy - 9, xx + pagemax + 15 + 15 * (j + 1) + 25, 25 + yy - 9)
                         Else
                             If Not powerflg Then
-                                g.DrawString(mstr2.Substring(j, 1), fonttype1, Brushes.Black, xx + pagemax + 5 + 15 * j, 23 + yy - 12)
                                 g.DrawString(mstr2.Substring(j, 1), fonttype1, Brushes.Black, xx + pagemax + 5 + 15 * j, 23 + yy - 12)
                             Else
                                 g.DrawString(mstr2.Substring(j, 1), fonttype1, Brushes.Black, xx + pagemax + 5 + 15 * j, 23 + yy - 8)
@@ -599,10 +602,12 @@ Public Class Form47
             ' step with st.
             st = st.Remove(0, 1)
         Next i
+        gk.Dispose()
+        imgk.Dispose()
     End Sub
     ''' <summary>
-    ''' Same layout rules as gyou2, but draws mostly onto g3. The "$", "Ò" and "Ó" branches draw
-    ''' onto g. Þ, Ý, "ß" and "á" get no special handling here.
+    ''' Same layout rules as gyou2, but draws onto g3.
+    ''' Þ, Ý, "ß" and "á" get no special handling here.
     ''' </summary>
     Public Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
         Dim pagemax As Integer
@@ -631,7 +636,7 @@ Public Class Form47
 
         For i = 1 To st.Length
 
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + pagemax, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     pagemax = pagemax + 22
@@ -648,16 +653,16 @@ Public Class Form47
                     mstr2 = mstr2 & " "
                 Next
                 st = st.Remove(0, namai) & mstr2
-                g.DrawString(mstr1, fnti, Brushes.Black, xx + pagemax + 3, yy)
+                g3.DrawString(mstr1, fnti, Brushes.Black, xx + pagemax + 3, yy)
                 pagemax = pagemax + mstr1.Length * 32
                 tatemax = tatemax + mstr1.Length
 
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + pagemax + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + pagemax + 3, yy - 12)
                 pagemax = pagemax + 12
                 tatemax = tatemax + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + pagemax + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + pagemax + 3, yy - 12)
                 pagemax = pagemax + 12
                 tatemax = tatemax + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -820,9 +825,10 @@ Public Class Form47
                     hitu2 = 0
                     For j = 0 To mstr1.Length - 1
                         If mstr1.Substring(j, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, stlet, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, stlet + nagasa1, yy - 12)
                             sdot = stlet + 15 + 5
                             stlet = stlet + 15 + 2
+                            g3.DrawLine(pen1b, stlet + nagasa1, yy - 11, stlet + nagasa1 + 15 * (mstr1.Length - j) - 7, yy - 11)
                             girl = 6
                             gsu = 2
                         ElseIf mstr1.Substring(j, 1) = "Æ" Then
@@ -950,6 +956,8 @@ Public Class Form47
             End If
             st = st.Remove(0, 1)
         Next
+        gk.Dispose()
+        imgk.Dispose()
     End Sub
 
     Private Sub Form47_Load(sender As Object, e As EventArgs) Handles MyBase.Load
