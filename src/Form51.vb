@@ -120,6 +120,8 @@ Public Class Form51
         g8.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g3.DrawImage(img8, xx - 10, yy - 13, 30, bai)
+        g8.Dispose()
+        img8.Dispose()
 
     End Sub
 
@@ -135,6 +137,8 @@ Public Class Form51
         g8.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g.DrawImage(img8, xx - 10, yy - 13, 30, bai)
+        g8.Dispose()
+        img8.Dispose()
 
     End Sub
 
@@ -176,7 +180,7 @@ Public Class Form51
         Dim g8 As Graphics = Graphics.FromImage(img8)
 
         ' An empty string draws nothing.
-        If st = "" Then Exit Sub
+        If st = "" Then g8.Dispose() : img8.Dispose() : Exit Sub
 
         Dim find As Boolean = False
 
@@ -463,8 +467,8 @@ Public Class Form51
                         End If
 
                     Next
-                    If p1.IndexOf("√") > 0 Then
-                        ' When √ is not the first numerator character, the overbar runs at 15 px
+                    If p1.IndexOf("√") >= 0 Then
+                        ' When the numerator holds √, the overbar runs at 15 px
                         ' per character from just after √ to the end, less 7 px.
                         g.DrawLine(pen1b, xx22 + pp, ybai - 11, xx22 + pp + (15 * xx3) - 7, ybai - 11)
                     End If
@@ -489,7 +493,6 @@ Public Class Form51
                             g.DrawLine(pen1b, xx + x + 15 + (15 * (l + 1)), 25 + ybai - 9, xx + x + 15 + (15 * (l + 1)) + 25, 25 + ybai - 9)
                         Else
                             If find = False Then
-                                g.DrawString(p2.Substring(l, 1), fnt, Brushes.Black, xx + x + 5 + 15 * l, 23 + ybai - 12)
                                 g.DrawString(p2.Substring(l, 1), fnt, Brushes.Black, xx + x + 5 + 15 * l, 23 + ybai - 12)
                             Else
                                 g.DrawString(p2.Substring(l, 1), fnt, Brushes.Black, xx + x + 5 + 15 * l, 23 + ybai - 8)
@@ -577,6 +580,8 @@ Public Class Form51
 
                         ElseIf p2.Substring(l, 1) = "^" Then
                             g.DrawString("2", fntt, Brushes.Black, xx + x + 5 + pp + (kai2) + 15 * l, 23 + ybai - 12 + 2)
+                        ElseIf p2.Substring(l, 1) = "~" Then
+                            g.DrawString("3", fntt, Brushes.Black, xx + x + 5 + pp + (kai2) + 15 * l, 23 + ybai - 12 + 2)
 
                         ElseIf p2.Substring(l, 1) = "ß" Then
                             g.DrawString("√", fnt, Brushes.Black, xx + x + 5 + pp + (kai2) + 15 * l, 23 + ybai - 8)
@@ -647,6 +652,9 @@ Public Class Form51
             st = st.Remove(0, 1)
 
         Next
+
+        g8.Dispose()
+        img8.Dispose()
 
     End Sub
 
@@ -725,15 +733,15 @@ Public Class Form51
 
                 st = st.Remove(0, ss)
                 st = st & str3
-                g.DrawString(str, fnti, Brushes.Black, xx + x + 3, ybai)
+                g3.DrawString(str, fnti, Brushes.Black, xx + x + 3, ybai)
                 x = x + str.Length * 32
                 s2 = s2 + str.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fntt, Brushes.Black, xx + x + 3, ybai - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + x + 3, ybai - 12)
                 x = x + 12
                 s2 = s2 + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fntt, Brushes.Black, xx + x + 3, ybai - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + x + 3, ybai - 12)
                 x = x + 12
                 s2 = s2 + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -904,9 +912,10 @@ Public Class Form51
                     x4 = 0
                     For l = 0 To p1.Length - 1
                         If p1.Substring(l, 1) = "√" Then
-                            g3.DrawString("√", fnt, Brushes.Black, xx2, ybai - 12)
+                            g3.DrawString("√", fnt, Brushes.Black, xx2 + pp, ybai - 12)
                             x2 = xx2 + 15 + 5
                             xx2 = xx2 + 15 + 2
+                            g3.DrawLine(pen1b, xx2 + pp, ybai - 11, xx2 + pp + 15 * (p1.Length - l) - 7, ybai - 11)
                             x3 = 6
                             kai2 = 2
 
@@ -951,7 +960,6 @@ Public Class Form51
                             g3.DrawLine(pen1b, xx + x + 15 + (15 * (l + 1)), 25 + ybai - 9, xx + x + 15 + (15 * (l + 1)) + 25, 25 + ybai - 9)
                         Else
                             If find = False Then
-                                g3.DrawString(p2.Substring(l, 1), fnt, Brushes.Black, xx + x + 5 + 15 * l, 23 + ybai - 12)
                                 g3.DrawString(p2.Substring(l, 1), fnt, Brushes.Black, xx + x + 5 + 15 * l, 23 + ybai - 12)
                             Else
                                 g3.DrawString(p2.Substring(l, 1), fnt, Brushes.Black, xx + x + 5 + 15 * l, 23 + ybai - 8)
@@ -1086,6 +1094,8 @@ Public Class Form51
             st = st.Remove(0, 1)
 
         Next
+        g8.Dispose()
+        img8.Dispose()
 
     End Sub
 
@@ -2246,7 +2256,7 @@ Public Class Form51
             anssi = stn & stj & "(" + stj & sti + ")(" & stj + stm & ")"
 
             If a = b Then
-                anssi = stn & stj & "(" & stj & sti & ")~"
+                anssi = stn & stj & "(" & stj & sti & ")^"
 
             End If
 
@@ -3137,9 +3147,10 @@ Public Class Form51
     ''' </summary>
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
         Dim i As Integer
+        Dim n As Integer
 
         If TextBox3.Text <> "" Then
-            If Integer.Parse(TextBox3.Text) < 1 Or Integer.Parse(TextBox3.Text) > 10 Then
+            If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -3149,7 +3160,7 @@ Public Class Form51
 
 
         If TextBox4.Text <> "" Then
-            If Integer.Parse(TextBox4.Text) < 1 Or Integer.Parse(TextBox4.Text) > 10 Then
+            If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -3158,7 +3169,7 @@ Public Class Form51
         End If
 
         If TextBox5.Text <> "" Then
-            If Integer.Parse(TextBox5.Text) < 1 Or Integer.Parse(TextBox5.Text) > 10 Then
+            If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -3168,7 +3179,7 @@ Public Class Form51
 
 
         If TextBox6.Text <> "" Then
-            If Integer.Parse(TextBox6.Text) < 1 Or Integer.Parse(TextBox6.Text) > 10 Then
+            If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
@@ -3177,7 +3188,7 @@ Public Class Form51
         End If
 
         If TextBox7.Text <> "" Then
-            If Integer.Parse(TextBox7.Text) < 1 Or Integer.Parse(TextBox7.Text) > 10 Then
+            If Not Integer.TryParse(TextBox7.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox7.Text = ""
                 TextBox7.Focus()
@@ -3186,7 +3197,7 @@ Public Class Form51
         End If
 
         If TextBox8.Text <> "" Then
-            If Integer.Parse(TextBox8.Text) < 1 Or Integer.Parse(TextBox8.Text) > 10 Then
+            If Not Integer.TryParse(TextBox8.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox8.Text = ""
                 TextBox8.Focus()
@@ -3226,9 +3237,10 @@ Public Class Form51
     ''' </summary>
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
         Dim i As Integer
+        Dim n As Integer
 
         If TextBox3.Text <> "" Then
-            If Integer.Parse(TextBox3.Text) < 1 Or Integer.Parse(TextBox3.Text) > 10 Then
+            If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -3238,7 +3250,7 @@ Public Class Form51
 
 
         If TextBox4.Text <> "" Then
-            If Integer.Parse(TextBox4.Text) < 1 Or Integer.Parse(TextBox4.Text) > 10 Then
+            If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -3247,7 +3259,7 @@ Public Class Form51
         End If
 
         If TextBox5.Text <> "" Then
-            If Integer.Parse(TextBox5.Text) < 1 Or Integer.Parse(TextBox5.Text) > 10 Then
+            If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -3257,7 +3269,7 @@ Public Class Form51
 
 
         If TextBox6.Text <> "" Then
-            If Integer.Parse(TextBox6.Text) < 1 Or Integer.Parse(TextBox6.Text) > 10 Then
+            If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
