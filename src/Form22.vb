@@ -426,10 +426,10 @@ Public Class Form22
                             End If
                         Next
 
-                        ' The overline is drawn only when the root is not the numerator's first
-                        ' character. cx counts the characters from the root to the end, and the
-                        ' line spans 15 px for each of them, less 7.
-                        If s11.IndexOf("√") > 0 Then
+                        ' The overline is drawn whenever the numerator holds a root. cx counts the
+                        ' characters from the root to the end, and the line spans 15 px for each
+                        ' of them, less 7.
+                        If s11.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, bx + ee, yy - 11, bx + ee + 15 * cx - 7, yy - 11)
                         End If
                         For ii As Integer = 0 To s12.Length - 1
