@@ -425,10 +425,10 @@ Public Class Form26
                                 End If
                             End If
                         Next
-                        ' The overline is drawn only when √ is not the first numerator character.
+                        ' The overline is drawn whenever the numerator holds a √.
                         ' It runs 15 px per character from the √ to the end, less 7; e.g. "2√3"
                         ' gives su_len 2 and a 23 px line.
-                        If s1.IndexOf("√") > 0 Then
+                        If s1.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, su_mem + fracX0, yy - 11, su_mem + fracX0 + 15 * su_len - 7, yy - 11)
                         End If
                         For fracI2 = 0 To s2.Length - 1
