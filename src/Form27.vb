@@ -502,9 +502,9 @@ Public Class Form27
                                                                                                                 End If
                                                                                                             End If
                                                                                                         Next
-                                                                                                        ' The numerator overline is drawn only when the root
-                                                                                                        ' sign is not the first character of the numerator.
-                                                                                                        If s1.IndexOf("√") > 0 Then
+                                                                                                        ' The numerator overline is drawn whenever the
+                                                                                                        ' numerator holds a root sign.
+                                                                                                        If s1.IndexOf("√") >= 0 Then
                                                                                                             g.DrawLine(pen1b, zz + ppp, yy - 11, zz + ppp + 15 * pritto - 7, yy - 11)
                                                                                                         End If
                                                                                                         For c2 = 0 To s2.Length - 1
