@@ -587,6 +587,8 @@ jump:
             ' so this removal is what moves the parser forward.
             st = st.Remove(0, 1)
         Next
+        g3.Dispose()
+        img3.Dispose()
     End Sub
 
     ''' <summary>
