@@ -583,6 +583,8 @@ Public Class Form26
             ' marker at the front, so this line removes it.
             st = st.Remove(0, 1)
         Next
+        g2.Dispose()
+        img2.Dispose()
     End Sub
     ''' <summary>
     ''' Same markup and wrap rules as gyou2, without Þ/Ý or √ in denominators; most branches draw
