@@ -710,6 +710,8 @@ Public Class Form27
 
             st = st.Remove(0, 1)
         Next
+        kg.Dispose()
+        kakuimg.Dispose()
     End Sub
     ''' <summary>
     ''' Same marker rules and wrap rule as gyou2, but most glyphs go to g3, the 300×600 bitmap. The
