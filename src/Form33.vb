@@ -113,6 +113,7 @@ Public Class Form33
         PrintDialog1.Document = pd
         Dim pdp As New PageSetupDialog() '印刷ページダイアログ
         pdp.Document = pd
+        pdp.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 gives 1.5 inches on each side. They are
         ' only starting values; page setup can still change them.
         pdp.PageSettings.Margins.Top = 150  'マージン
