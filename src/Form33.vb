@@ -146,6 +146,8 @@ Public Class Form33
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose()
+        img5.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but onto the main sheet g.
@@ -156,6 +158,8 @@ Public Class Form33
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose()
+        img5.Dispose()
     End Sub
 
     Sub gyou2(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
@@ -600,6 +604,8 @@ Public Class Form33
             ' Keeps Strings.Left(st, 1) pointing at the next unread character.
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
 
     End Sub
 
@@ -923,6 +929,8 @@ Public Class Form33
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
 
     End Sub
 
