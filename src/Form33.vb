@@ -457,7 +457,6 @@ Public Class Form33
                                                 ' to sit level with a radical drawn by ß or á.
                                                 If under = False Then
                                                     g.DrawString(lnto2.Substring(i2, 1), fonttype1, Brushes.Black, xx + x + 5 + 15 * i2, 23 + yy - 12)
-                                                    g.DrawString(lnto2.Substring(i2, 1), fonttype1, Brushes.Black, xx + x + 5 + 15 * i2, 23 + yy - 12)
 
                                                 Else
                                                     g.DrawString(lnto2.Substring(i2, 1), fonttype1, Brushes.Black, xx + x + 5 + 15 * i2, 23 + yy - 8)
