@@ -430,7 +430,7 @@ Public Class Form33
                                     End If
                                 End If
                             Next
-                            If lnto1.IndexOf("√") > 0 Then
+                            If lnto1.IndexOf("√") >= 0 Then
                                 g.DrawLine(pen1b, xr + xs, yy - 11, xr + xs + 15 * rootlen - 7, yy - 11)
                             End If
                             For i2 = 0 To lnto2.Length - 1
