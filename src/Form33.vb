@@ -610,7 +610,7 @@ Public Class Form33
 
 
     ''' <summary>
-    ''' Reads the same markup as gyou2 and draws most markers onto g3 instead of g. It has no Þ/Ý
+    ''' Reads the same markup as gyou2 and draws its markers onto g3 instead of g. It has no Þ/Ý
     ''' switch and no ß/á handling in denominators, and it sets text inside a &amp; radical in fntcc
     ''' and fnt.
     ''' </summary>
@@ -644,16 +644,16 @@ Public Class Form33
                     lnto2 = lnto2 + " "
                 Next
                 st = st.Remove(0, eno) + lnto2
-                g.DrawString(lnto1, fnti, Brushes.Black, xx + x + 3, yy)
+                g3.DrawString(lnto1, fnti, Brushes.Black, xx + x + 3, yy)
                 x += lnto1.Length * 32
                 xx1 += lnto1.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then '指数2
-                g.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x += 12
 
                 xx1 += 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + x + 3, yy - 12)
                 x += 12
                 xx1 += 1
             ElseIf Strings.Left(st, 1) = "~" Then
