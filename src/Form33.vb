@@ -806,7 +806,7 @@ Public Class Form33
                             x3 = 0
                             For i2 = 0 To lnto1.Length - 1
                                 If lnto1.Substring(i2, 1) = "√" Then
-                                    g3.DrawString("√", fonttype1, Brushes.Black, x1, yy - 12)
+                                    g3.DrawString("√", fonttype1, Brushes.Black, x1 + xs, yy - 12)
                                     xn = x1 + 15 + 5
                                     x1 = x1 + 15 + 2
                                     flg = 6
@@ -831,6 +831,14 @@ Public Class Form33
                                     End If
                                 End If
                             Next
+                            If flg = 6 Then
+                                x4 = x1 + 5 + xs
+                                If x4 > x3 + xs And x3 > 0 Then
+                                    g3.DrawLine(pen1b, xn + xs, yy - 11, x3 + xs, yy - 11)
+                                Else
+                                    g3.DrawLine(pen1b, xn + xs, yy - 11, x4, yy - 11)
+                                End If
+                            End If
                             For i2 = 0 To lnto2.Length - 1
                                 If lnto2.Substring(i2, 1) >= "a" And lnto2.Substring(i2, 1) <= "z" Then
                                     g3.DrawString(lnto2.Substring(i2, 1), fonttype3, Brushes.Black, xx + x + 5 + 15 * i2, 23 + yy - 12 - 5 + 2)
