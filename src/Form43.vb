@@ -180,6 +180,8 @@ Public Class Form43
         pg.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g3.DrawImage(pic, xx - 10, yy - 13, 30, bai)
+        pg.Dispose()
+        pic.Dispose()
 
     End Sub
 
@@ -194,6 +196,8 @@ Public Class Form43
         pg.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g.DrawImage(pic, xx - 10, yy - 13, 30, bai)
+        pg.Dispose()
+        pic.Dispose()
 
     End Sub
     ''' <summary>
@@ -517,7 +521,7 @@ Public Class Form43
                             End If
                         Next
 
-                        If bunsu.IndexOf("√") > 0 Then
+                        If bunsu.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, xxx + bunsukai, yy - 11, xxx + bunsukai + 15 * rutsu - 7, yy - 11)
                         End If
                         pluskai = xx + nx + 5 + 0
@@ -536,7 +540,6 @@ Public Class Form43
                                 g.DrawLine(pen1b, xx + nx + 15 + 15 * (k + 1), 25 + yy - 9, xx + nx + 15 + 15 * (k + 1) + 25, 25 + yy - 9)
                             Else
                                 If yokomojiFlag = False Then
-                                    g.DrawString(bb.Substring(k, 1), fonttype1, Brushes.Black, pluskai + 15 * k, 23 + yy - 12)
                                     g.DrawString(bb.Substring(k, 1), fonttype1, Brushes.Black, pluskai + 15 * k, 23 + yy - 12)
                                 Else
                                     g.DrawString(bb.Substring(k, 1), fonttype1, Brushes.Black, pluskai + 15 * k, 23 + yy - 8)
@@ -686,10 +689,12 @@ Public Class Form43
             End If
             st = st.Remove(0, 1)
         Next
+        pg.Dispose()
+        pic.Dispose()
 
     End Sub
     ''' <summary>
-    ''' The same markup and wrapping as gyou2, drawn mostly onto g3. Its fractions have no "ß"/"á"
+    ''' The same markup and wrapping as gyou2, drawn onto g3. Its fractions have no "ß"/"á"
     ''' root or "^" handling in the denominator, and there is no yokomojiFlag.
     ''' </summary>
     Public Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
@@ -712,7 +717,7 @@ Public Class Form43
 
         For a As Integer = 1 To st.Length
 
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, a) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + nx, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     nx = nx + 22
@@ -734,17 +739,17 @@ Public Class Form43
                 st = st.Remove(0, jd)
                 st = st & t
 
-                g.DrawString(seisuu, fnti, Brushes.Black, xx + nx + 3, yy)
+                g3.DrawString(seisuu, fnti, Brushes.Black, xx + nx + 3, yy)
                 nx = nx + seisuu.Length * 32
                 j = j + seisuu.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
 
 
-                g.DrawString("2", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
                 nx = nx + 12
                 j = j + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + nx + 3, yy - 12)
                 nx = nx + 12
                 j = j + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -927,11 +932,12 @@ Public Class Form43
                         xxxxx = 0
                         For k As Integer = 0 To bunsu.Length - 1
                             If bunsu.Substring(k, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, pluskai, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, pluskai + bunsukai, yy - 12)
 
                                 ccs = pluskai + 15 + 5
 
                                 pluskai = pluskai + 15 + 2
+                                g3.DrawLine(pen1b, pluskai + bunsukai, yy - 11, pluskai + bunsukai + 15 * (bunsu.Length - k) - 7, yy - 11)
                                 rutnx = 6
                                 xxxx = 2
 
@@ -1082,6 +1088,8 @@ Public Class Form43
             End If
             st = st.Remove(0, 1)
         Next
+        pg.Dispose()
+        pic.Dispose()
 
     End Sub
     Private Sub Form43_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
