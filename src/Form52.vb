@@ -156,6 +156,8 @@ Public Class Form52
         gc.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g3.DrawImage(imgc, xx - 10, yy - 13, 30, bai)
+        gc.Dispose()
+        imgc.Dispose()
     End Sub
 
     'カッコ
@@ -169,6 +171,8 @@ Public Class Form52
 
         ' Same as kakko, but the brace lands on g, the page image.
         g.DrawImage(imgc, xx - 10, yy - 13, 30, bai)
+        gc.Dispose()
+        imgc.Dispose()
     End Sub
     '文字に記号をつける
     '$ 下線
@@ -473,7 +477,7 @@ Public Class Form52
                                 End If
                             End If
                         Next
-                        If date1.IndexOf("√") > 0 Then
+                        If date1.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, rootx + gan, yy - 11, rootx + gan + 15 * rootn - 7, yy - 11)
                         End If
                         For i2 As Integer = 0 To date2.Length - 1
@@ -499,7 +503,6 @@ Public Class Form52
                                     Else
 
                                         If kt = False Then
-                                            g.DrawString(date2.Substring(i2, 1), fonttype1, Brushes.Black, xx + k + 5 + 15 * (i2), 23 + yy - 12)
                                             g.DrawString(date2.Substring(i2, 1), fonttype1, Brushes.Black, xx + k + 5 + 15 * (i2), 23 + yy - 12)
                                         Else
                                             g.DrawString(date2.Substring(i2, 1), fonttype1, Brushes.Black, xx + k + 5 + 15 * (i2), 23 + yy - 8)
@@ -652,10 +655,12 @@ Public Class Form52
             st = st.Remove(0, 1)
 
         Next
+        gk.Dispose()
+        imgh.Dispose()
     End Sub
 
     ''' <summary>
-    ''' Same renderer as gyou2, but it draws mostly on g3, the 300 x 600 img3. Lowercase letters are
+    ''' Same renderer as gyou2, but it draws on g3, the 300 x 600 img3. Lowercase letters are
     ''' tested against "a" to "z". "Þ" and "Ý" are not recognised here and print as ordinary
     ''' characters.
     ''' </summary>
@@ -695,16 +700,16 @@ Public Class Form52
                     date2 = date2 & " "
                 Next
                 st = st.Remove(0, gan1) + date2
-                g.DrawString(date1, fnti, Brushes.Black, xx + k + 3, yy)
+                g3.DrawString(date1, fnti, Brushes.Black, xx + k + 3, yy)
                 k = k + date1.Length * 32
                 p = p + (date1.Length)
 
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 p = p + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 p = p + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -869,9 +874,10 @@ Public Class Form52
                         For i2 As Integer = 0 To date1.Length - 1
 
                             If date1.Substring(i2, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, yu1, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, yu1 + gan, yy - 12)
                                 ra1 = yu1 + 15 + 5
                                 yu1 = yu1 + 15 + 2
+                                g3.DrawLine(pen1b, yu1 + gan, yy - 11, yu1 + gan + 15 * (date1.Length - i2) - 7, yy - 11)
                                 yu2 = 6
                                 c1 = 2
                             ElseIf date1.Substring(i2, 1) = "Æ" Then
@@ -1009,6 +1015,8 @@ Public Class Form52
             st = st.Remove(0, 1)
 
         Next
+        gk.Dispose()
+        imgh.Dispose()
     End Sub
     '行間、高さ、幅設定
     Private Sub Form52_Load(sender As Object, e As EventArgs) Handles MyBase.Load
