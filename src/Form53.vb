@@ -140,6 +140,8 @@ Public Class Form53
         g4.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img4, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     Public Sub gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
         Dim img4 As New Bitmap(30, 60)
@@ -147,6 +149,8 @@ Public Class Form53
         g4.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img4, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' This draws one marked-up string onto the sheet bitmap img at (xx, yy), wrapping into rows of
@@ -450,7 +454,7 @@ Public Class Form53
                                 End If
                             End If
                         Next
-                        If wstr3.IndexOf("√") > 0 Then
+                        If wstr3.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, xroot + ival, yy - 11, xroot + ival + 15 * rootlen - 7, yy - 11)
                         End If
 
@@ -473,7 +477,6 @@ Public Class Form53
                                 g.DrawLine(pen1b, xx + ii + 15 + 15 * (mm + 1), 25 + yy - 9, xx + ii + 15 + 15 * (mm + 1) + 25, 25 + yy - 9)
                             Else
                                 If m_sol = False Then
-                                    g.DrawString(wstr4.Substring(mm, 1), fonttype1, Brushes.Black, xx + ii + 5 + 15 * mm, 23 + yy - 12)
                                     g.DrawString(wstr4.Substring(mm, 1), fonttype1, Brushes.Black, xx + ii + 5 + 15 * mm, 23 + yy - 12)
                                 Else
                                     g.DrawString(wstr4.Substring(mm, 1), fonttype1, Brushes.Black, xx + ii + 5 + 15 * mm, 23 + yy - 8)
@@ -609,11 +612,13 @@ Public Class Form53
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
 
 
     End Sub
     ''' <summary>
-    ''' This is the same markup engine as gyou2, drawing mostly onto g3 (img3). In this version, the
+    ''' This is the same markup engine as gyou2, drawing onto g3 (img3). In this version, the
     ''' fraction denominator only distinguishes letters from other characters.
     ''' </summary>
     Public Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
@@ -641,7 +646,7 @@ Public Class Form53
         Dim xmem1 As Integer
         Dim xmem2 As Integer
         For i = 1 To st.Length
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, i) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + ii, yy - 6 + 2)
                 If Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w" Then
                     ii = ii + 22
@@ -659,16 +664,16 @@ Public Class Form53
                     wstr1 = wstr1 & " "
                 Next
                 st = st.Remove(0, ndx) & wstr1
-                g.DrawString(wstr, fnti, Brushes.Black, xx + ii + 3, yy)
+                g3.DrawString(wstr, fnti, Brushes.Black, xx + ii + 3, yy)
                 ii = ii + wstr.Length * 32
                 jj = jj + wstr.Length
 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + ii + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + ii + 3, yy - 12)
                 ii = ii + 12
                 jj = jj + 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + ii + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + ii + 3, yy - 12)
                 ii = ii + 12
                 jj = jj + 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
@@ -821,9 +826,10 @@ Public Class Form53
 
                         For mm = 0 To wstr3.Length - 1
                             If wstr3.Substring(mm, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, xmem1, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, xmem1 + ival, yy - 12)
                                 xmem2 = xmem1 + 15 + 5
                                 xmem1 = xmem1 + 15 + 2
+                                g3.DrawLine(pen1b, xmem1 + ival, yy - 11, xmem1 + ival + 15 * (wstr3.Length - mm) - 7, yy - 11)
                                 jus = 6
                                 ival1 = 2
                             ElseIf wstr3.Substring(mm, 1) = "Æ" Then
@@ -947,6 +953,8 @@ Public Class Form53
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
 
 
     End Sub
