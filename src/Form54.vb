@@ -152,6 +152,8 @@ Public Class Form54
         tempg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         tempg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(tempimg, xx - 10, yy - 13, 30, bai)
+        tempg.Dispose()
+        tempimg.Dispose()
 
     End Sub
 
@@ -165,6 +167,8 @@ Public Class Form54
         tempg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         tempg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(tempimg, xx - 10, yy - 13, 30, bai)
+        tempg.Dispose()
+        tempimg.Dispose()
 
     End Sub
 
@@ -456,7 +460,7 @@ Public Class Form54
 
                         ' This overline spans rutosu characters, 15 px each, counted from the √ to
                         ' the end of the numerator.
-                        If usiro1.IndexOf("√") > 0 Then
+                        If usiro1.IndexOf("√") >= 0 Then
                             g.DrawLine(pen1b, rutox + wt, yy - 11, rutox + wt + 15 * rutosu - 7, yy - 11)
                         End If
 
@@ -485,7 +489,6 @@ Public Class Form54
                                             g.DrawLine(pen1b, xx + xt + 15 + 15 * (l + 1), 25 + yy - 9, xx + xt + 15 + 15 * (l + 1) + 25, 25 + yy - 9)
                                         Else
                                             If fukuso = False Then
-                                                g.DrawString(usiro2.Substring(l, 1), fonttype1, Brushes.Black, xx + xt + 5 + 15 * l, 23 + yy - 12)
                                                 g.DrawString(usiro2.Substring(l, 1), fonttype1, Brushes.Black, xx + xt + 5 + 15 * l, 23 + yy - 12)
                                             Else
                                                 g.DrawString(usiro2.Substring(l, 1), fonttype1, Brushes.Black, xx + xt + 5 + 15 * l, 23 + yy - 8)
@@ -642,11 +645,13 @@ Public Class Form54
             st = st.Remove(0, 1)
 
         Next
+        tempg.Dispose()
+        tempimg.Dispose()
 
     End Sub
 
     ''' <summary>
-    ''' Same marker layout as gyou2, drawn mainly to g3, the 300x600 img3. This version has no Þ/Ý
+    ''' Same marker layout as gyou2, drawn to g3, the 300x600 img3. This version has no Þ/Ý
     ''' switches, and its denominators handle only letters and plain characters. Root contents use
     ''' fntcc and fnt rather than the selected fonttype fonts.
     ''' </summary>
@@ -679,7 +684,7 @@ Public Class Form54
         Dim fuhyou As Integer
 
         For i = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
 
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + xt, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
@@ -698,15 +703,15 @@ Public Class Form54
                 Next
                 st = st.Remove(0, start) + temp
 
-                g.DrawString(hitotu, fnti, Brushes.Black, xx + xt + 3, yy)
+                g3.DrawString(hitotu, fnti, Brushes.Black, xx + xt + 3, yy)
                 xt = xt + hitotu.Length * 32
                 xtt = xtt + hitotu.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + xt + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + xt + 3, yy - 12)
                 xt = xt + 12
                 xtt = xtt + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + xt + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + xt + 3, yy - 12)
                 xt = xt + 12
                 xtt = xtt + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -858,9 +863,10 @@ Public Class Form54
                         gyoucheck = 0
                         For l = 0 To usiro1.Length - 1
                             If usiro1.Substring(l, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, xs, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, xs + wt, yy - 12)
                                 rutostart = xs + 15 + 5
                                 xs = xs + 15 + 2
+                                g3.DrawLine(pen1b, xs + wt, yy - 11, xs + wt + 15 * (usiro1.Length - l) - 7, yy - 11)
                                 seisuu = 6
                                 fuhyou = 2
 
@@ -994,6 +1000,8 @@ Public Class Form54
             st = st.Remove(0, 1)
 
         Next
+        tempg.Dispose()
+        tempimg.Dispose()
 
     End Sub
 
@@ -1236,7 +1244,7 @@ Public Class Form54
 
         If moniti(1) = 4 Then
 
-            gyou2(0, 90, mondai(0), 20)
+            gyou2(0, xx + 90, mondai(0), 20)
             For i = 1 To 4
                 hshu = ""
                 nshu = ""
