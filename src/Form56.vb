@@ -153,6 +153,8 @@ Public Class Form56
         gg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(imgg, xx - 10, yy - 13, 30, bai)
+        gg.Dispose()
+        imgg.Dispose()
     End Sub
     Public Sub gkakko(xx As Integer, yy As Integer, bai As Integer)
         Dim imgg As New System.Drawing.Bitmap(30, 60)
@@ -160,6 +162,8 @@ Public Class Form56
         gg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(imgg, xx - 10, yy - 13, 30, bai)
+        gg.Dispose()
+        imgg.Dispose()
     End Sub
     
     ''' <summary>
@@ -428,10 +432,10 @@ Public Class Form56
                                         End If
                                     End If
                                 Next
-                                ' The overbar is drawn only when √ comes after the first
-                                ' character. Its length is 15 px for each character from the √ to
+                                ' The overbar is drawn whenever √ is in the numerator.
+                                ' Its length is 15 px for each character from the √ to
                                 ' the end, less 7.
-                                If daa1.IndexOf("√") > 0 Then
+                                If daa1.IndexOf("√") >= 0 Then
                                     g.DrawLine(pen1b, maxstx + plu, yy - 11, maxstx + plu + 15 * daa1.Substring(daa1.IndexOf("√")).Length - 7, yy - 11)
                                 End If
                                 For n = 0 To daa2.Length - 1
@@ -449,7 +453,6 @@ Public Class Form56
                                         g.DrawLine(pen1b, xx + i1 + 15 + 15 * (n + 1), 25 + yy - 9, xx + i1 + 15 + 15 * (n + 1) + 25, 25 + yy - 9)
                                     Else
                                         If rut = False Then
-                                            g.DrawString(daa2.Substring(n, 1), fonttype1, Brushes.Black, xx + i1 + 5 + 15 * n, 23 + yy - 12)
                                             g.DrawString(daa2.Substring(n, 1), fonttype1, Brushes.Black, xx + i1 + 5 + 15 * n, 23 + yy - 12)
                                         Else
                                             g.DrawString(daa2.Substring(n, 1), fonttype1, Brushes.Black, xx + i1 + 5 + 15 * n, 23 + yy - 8)
@@ -576,9 +579,11 @@ Public Class Form56
             End If
             st = st.Remove(0, 1)
         Next
+        gg.Dispose()
+        imgg.Dispose()
     End Sub
     ''' <summary>
-    ''' Uses the same markup and wrapping rules as gyou2 and draws onto g3 for most branches. It has
+    ''' Uses the same markup and wrapping rules as gyou2 and draws onto g3. It has
     ''' no "Þ"/"Ý" switch.
     ''' </summary>
     Public Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
@@ -602,7 +607,7 @@ Public Class Form56
         i2 = 0
 
         For x = 1 To ((st.Length))
-            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, x) <= "z" Then
+            If Microsoft.VisualBasic.Left(st, 1) >= "a" And Microsoft.VisualBasic.Left(st, 1) <= "z" Then
                 g3.DrawString(Microsoft.VisualBasic.Left(st, 1), fonttype3, Brushes.Black, xx + i1, yy - 6 + 2)
                 If (Microsoft.VisualBasic.Left(st, 1) = "m" Or Microsoft.VisualBasic.Left(st, 1) = "w") Then
                     i1 += 22
@@ -619,15 +624,15 @@ Public Class Form56
                     daa2 = daa2 & " "
                 Next
                 st = st.Remove(0, keis) & daa2
-                g.DrawString(daa1, fnti, Brushes.Black, xx + i1 + 3, yy)
+                g3.DrawString(daa1, fnti, Brushes.Black, xx + i1 + 3, yy)
                 i1 += daa1.Length * 32
                 i2 += daa1.Length
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + i1 + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + i1 + 3, yy - 12)
                 i1 += 12
                 i2 += 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + i1 + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + i1 + 3, yy - 12)
                 i1 += 12
                 i2 += 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
@@ -770,9 +775,10 @@ Public Class Form56
                         i10 = 0 : ke = 0 : ke9 = 0 : nn = 0 : i9 = 0
                         For n = 0 To daa1.Length - 1
                             If daa1.Substring(n, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, i3, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, i3 + plu, yy - 12)
                                 ke = i3 + 15 + 5
                                 i3 = i3 + 15 + 2
+                                g3.DrawLine(pen1b, i3 + plu, yy - 11, i3 + plu + 15 * (daa1.Length - n) - 7, yy - 11)
                                 i10 = 6
                                 nn = 2
                             ElseIf daa1.Substring(n, 1) = "Æ" Then
@@ -888,6 +894,8 @@ Public Class Form56
             End If
             st = st.Remove(0, 1)
         Next
+        gg.Dispose()
+        imgg.Dispose()
     End Sub
     Private Sub Form56_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim mai(6) As Integer, ran As String = ""
