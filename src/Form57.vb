@@ -124,6 +124,8 @@ Public Class Form57
         g2.FillRectangle(System.Drawing.Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img2, (xx - 10), (yy - 13), 30, bai)
+        g2.Dispose()
+        img2.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but draws on g, the main sheet.
@@ -134,6 +136,8 @@ Public Class Form57
         g2.FillRectangle(System.Drawing.Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img2, (xx - 10), (yy - 13), 30, bai)
+        g2.Dispose()
+        img2.Dispose()
     End Sub
     ''' <summary>
     ''' Draws marked-up text on g, the main sheet, from (xx, yy). Markup characters switch to roots,
@@ -398,7 +402,7 @@ Public Class Form57
                             End If
                         End If
                     Next
-                    If tmp1.IndexOf("√") > 0 Then
+                    If tmp1.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, w + f, yy - 11, w + f + 15 * x - 7, yy - 11)
                     End If
                     For k3 = 0 To tmp2.Length - 1
@@ -416,7 +420,6 @@ Public Class Form57
                             g.DrawLine(pen1b, xx + a + 15 + 15 * ((k3 + 1)), 25 + yy - 9, xx + a + 15 + 15 * ((k3 + 1)) + 25, 25 + yy - 9)
                         Else
                             If Not (sq) Then
-                                g.DrawString(tmp2.Substring(k3, 1), fonttype1, Brushes.Black, (xx + a + 5 + 15 * k3), (23 + yy - 12))
                                 g.DrawString(tmp2.Substring(k3, 1), fonttype1, Brushes.Black, (xx + a + 5 + 15 * k3), (23 + yy - 12))
                             Else
                                 g.DrawString(tmp2.Substring(k3, 1), fonttype1, Brushes.Black, (xx + a + 5 + 15 * k3), (23 + yy - 8))
@@ -545,12 +548,14 @@ Public Class Form57
             st = st.Remove(0, 1)
 
         Next
+        bg.Dispose()
+        bmp.Dispose()
 
     End Sub
 
     ''' <summary>
-    ''' Takes the same markup as gyou2 and draws on img3 through g3. The "$" branch and the first
-    ''' "Ò"/"Ó" branches draw on g instead, and there is no "Þ"/"Ý" branch.
+    ''' Takes the same markup as gyou2 and draws on img3 through g3. There is no
+    ''' "Þ"/"Ý" branch.
     ''' </summary>
     Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
         Dim l As Integer
@@ -577,7 +582,7 @@ Public Class Form57
         a = 0
         b = 0
         For k1 = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, k1) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, (xx + a), (yy - 6 + 2))
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     a = a + 22
@@ -594,15 +599,15 @@ Public Class Form57
                     tmp1 = tmp1 + " "
                 Next
                 st = st.Remove(0, e) + tmp1
-                g.DrawString(s1, fnti, Brushes.Black, (xx + a + 3), (yy))
+                g3.DrawString(s1, fnti, Brushes.Black, (xx + a + 3), (yy))
                 a = a + s1.Length * 32
                 b = b + s1.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
+                g3.DrawString("2", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
                 a = a + 12
                 b = b + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
+                g3.DrawString("3", fonttype2, Brushes.Black, (xx + a + 3), (yy - 12))
                 a = a + 12
                 b = b + 1
             ElseIf Strings.Left(st, 1) = "~" Then
@@ -748,9 +753,10 @@ Public Class Form57
                     m = 0
                     For k2 = 0 To tmp1.Length - 1
                         If tmp1.Substring(k2, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, h, (yy - 12))
+                            g3.DrawString("√", fonttype1, Brushes.Black, (h + f), (yy - 12))
                             j = h + 15 + 5
                             h = h + 15 + 2
+                            g3.DrawLine(pen1b, (h + f), (yy - 11), (h + f + 15 * (tmp1.Length - k2) - 7), (yy - 11))
                             i = 6
                             n = 2
                         ElseIf tmp1.Substring(k2, 1) = "Æ" Then
@@ -872,6 +878,8 @@ Public Class Form57
             st = st.Remove(0, 1)
 
         Next
+        bg.Dispose()
+        bmp.Dispose()
 
     End Sub
 
@@ -1103,7 +1111,7 @@ Public Class Form57
         a = 1040
         b = 0
         If moniti(1) = 4 Then
-            gyou2(0, 90, mondai(0), 20)
+            gyou2(0, 90 + a, mondai(0), 20)
             k = 1
             Do
                 tmp1 = ""
