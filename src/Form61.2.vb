@@ -10,7 +10,7 @@ Partial Public Class Form61
         '計算用ビットマップ
         Dim bmp1 As New Bitmap(50, 100)
         Dim g1 As Graphics = Graphics.FromImage(bmp1)
-        If st = "" Then Exit Sub
+        If st = "" Then g1.Dispose() : bmp1.Dispose() : Exit Sub
         ru = False
         cc = 40
         ' Numerators, raised exponents and brackets draw at yy - 12, so this shift lands them on
@@ -446,5 +446,7 @@ Partial Public Class Form61
             '一文字ｽﾄﾘ消去
             st = st.Remove(0, 1)
         Next
+        g1.Dispose()
+        bmp1.Dispose()
     End Sub
 End Class
