@@ -393,6 +393,8 @@ Partial Public Class Form61
             End If
             st = st.Remove(0, 1)
         Next
+        g2.Dispose()
+        b.Dispose()
     End Sub
 
     ''' <summary>
