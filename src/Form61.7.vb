@@ -21,5 +21,7 @@ Partial Class Form61
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
 
         g.DrawImage(bmp, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        bmp.Dispose()
     End Sub
 End Class
