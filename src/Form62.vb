@@ -161,6 +161,10 @@ Public Class Form62
         g3.DrawImage(img_t, xx - 10, yy - 13, 30, bai)
 
 
+        gtable.Dispose()
+        img_t.Dispose()
+        gtable.Dispose()
+        img_t.Dispose()
     End Sub
 
 
@@ -175,6 +179,10 @@ Public Class Form62
         gtable.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gtable.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img_t, xx - 10, yy - 13, 30, bai)
+        gtable.Dispose()
+        img_t.Dispose()
+        gtable.Dispose()
+        img_t.Dispose()
     End Sub
     ''' <summary>
     ''' Draws the marked-up string st onto the sheet through g, starting at (xx, yy), one character
@@ -731,6 +739,10 @@ step101:
 
             st = st.Remove(0, 1)
         Next f
+        gtable.Dispose()
+        img_t.Dispose()
+        gtable.Dispose()
+        img_t.Dispose()
     End Sub
     ''' <summary>
     ''' Uses the same marker scheme as gyou2, without the Þ/Ý toggles and the "ß"/"á" denominator
@@ -1155,6 +1167,10 @@ step101:
 
             st = st.Remove(0, 1)
         Next f
+        gtable.Dispose()
+        img_t.Dispose()
+        gtable.Dispose()
+        img_t.Dispose()
     End Sub
 
     ''' <summary>
