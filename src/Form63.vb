@@ -140,6 +140,8 @@ Public Class Form63
         g4.FillRectangle(Brushes.White, 0, 0, 30, 60) '前の画像の消去
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img4, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but draws onto g, the sheet bitmap.
@@ -151,6 +153,8 @@ Public Class Form63
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img4, xx - 10, yy - 13, 30, bai)
 
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Draws markup string st with its top-left at (xx, yy) on g, the full sheet bitmap. su is the
@@ -625,6 +629,8 @@ re:
             End If
             st = st.Remove(0, 1)
         Next I
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Uses the same markup and wrap rules as gyou2, but most branches draw onto g3 (img3,
@@ -957,6 +963,8 @@ re:
             End If
             st = st.Remove(0, 1)
         Next I
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     Private Sub Form63_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
