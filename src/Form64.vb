@@ -160,6 +160,8 @@ Public Class Form64
         g_temp.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g_temp.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img_temp, xx - 10, yy - 13, 30, bai)
+        g_temp.Dispose()
+        img_temp.Dispose()
     End Sub
 
     ''' <summary>
@@ -172,6 +174,8 @@ Public Class Form64
         g_temp.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g_temp.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img_temp, xx - 10, yy - 13, 30, bai)
+        g_temp.Dispose()
+        img_temp.Dispose()
     End Sub
 
 
@@ -602,6 +606,8 @@ Public Class Form64
             ' Removes the character just handled. For paired tokens this is the closing delimiter.
             st = st.Remove(0, 1)
         Next
+        g_temp.Dispose()
+        img_temp.Dispose()
     End Sub
 
     ''' <summary>
@@ -930,6 +936,8 @@ Public Class Form64
             End If
             st = st.Remove(0, 1)
         Next
+        g_temp.Dispose()
+        img_temp.Dispose()
     End Sub
 
     ''' <summary>
