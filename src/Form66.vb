@@ -151,6 +151,8 @@ Public Class Form66
         g4.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img4, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but draws onto the page through g.
@@ -162,6 +164,8 @@ Public Class Form66
         g4.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img4, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     ''' <summary>
@@ -769,6 +773,8 @@ Public Class Form66
             st = st.Remove(0, 1)
         Next
 
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Uses the same mark-up as gyou2 but with no Þ/Ý switching and no ß/á denominator roots. Most
@@ -1197,6 +1203,8 @@ Public Class Form66
             st = st.Remove(0, 1)
         Next
 
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
 
