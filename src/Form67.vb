@@ -147,6 +147,8 @@ Public Class Form67
         gk.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gk.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(kakkoBmp, xx - 10, yy - 13, 30, bai)
+        gk.Dispose()
+        kakkoBmp.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko but draws onto the page image g.
@@ -157,6 +159,8 @@ Public Class Form67
         gk.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gk.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(kakko, xx - 10, yy - 13, 30, bai)
+        gk.Dispose()
+        kakko.Dispose()
     End Sub
     ''' <summary>
     ''' Draws st onto the page image g from (xx, yy), reading one character of markup at a time. kao
@@ -587,6 +591,8 @@ Public Class Form67
 
             st = st.Remove(0, 1)
         Next
+        gk.Dispose()
+        kakko2.Dispose()
     End Sub
     ''' <summary>
     ''' Reads the same markup as gyou2 but draws mostly into img3 through g3; the "$", "Ò" and "Ó"
@@ -928,6 +934,8 @@ Public Class Form67
 
             st = st.Remove(0, 1)
         Next
+        gk.Dispose()
+        kakko2.Dispose()
     End Sub
 
     ''' <summary>
