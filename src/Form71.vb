@@ -127,6 +127,8 @@ Public Class Form71
         bgc.FillRectangle(Brushes.White, 0, 0, 30, 60)
         bgc.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(bmp, xx - 10, yy - 13, 30, bai)
+        bgc.Dispose()
+        bmp.Dispose()
     End Sub
 
     Public Sub Gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
@@ -135,6 +137,8 @@ Public Class Form71
         bgc.FillRectangle(Brushes.White, 0, 0, 30, 60)
         bgc.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(bmp, xx - 10, yy - 13, 30, bai)
+        bgc.Dispose()
+        bmp.Dispose()
     End Sub
 
     ''' <summary>
@@ -149,7 +153,7 @@ Public Class Form71
         Dim bmp As New Bitmap(50, 100)
         Dim bgc As Graphics = Graphics.FromImage(bmp)
 
-        If st = "" Then Exit Sub '空白の場合論外
+        If st = "" Then bgc.Dispose() : bmp.Dispose() : Exit Sub '空白の場合論外
         Dim henka As Boolean = False '分数の変換
         Dim uevec As Boolean = False '上付きベクトルの場合
 
@@ -622,6 +626,8 @@ Public Class Form71
         Next i
 
 
+        bgc.Dispose()
+        bmp.Dispose()
     End Sub
 
     ''' <summary>
@@ -1023,6 +1029,8 @@ Public Class Form71
             st = st.Remove(0, 1)
         Next i
 
+        bgc.Dispose()
+        bmp.Dispose()
     End Sub
 
 
