@@ -156,6 +156,8 @@ Public Class Form72
         g4.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img4, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but drawn onto g, the sheet.
@@ -166,6 +168,8 @@ Public Class Form72
         g4.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img4, xx - 10, yy - 13, 30, bai)
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Draws one string of marked-up maths text onto g, the sheet, at (xx, yy), wrapping at su * 2
@@ -899,6 +903,8 @@ Public Class Form72
             ' so Remove never meets an empty string.
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Same markup as gyou2, but drawn onto g3, the 300 × 600 bitmap, so anything past that size is
@@ -1374,6 +1380,8 @@ Public Class Form72
             st = st.Remove(0, 1)
         Next
 
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Builds the whole sheet once, when the form loads: the question half from y = 0 and the
