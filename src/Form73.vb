@@ -171,6 +171,8 @@ ByVal iLength As Integer) As String
         ' The tile is painted white all over, so it blanks everything under its 30 px wide, bai
         ' high strip.
         g3.DrawImage(img6, xx - 10, yy - 13, 30, bai)
+        g6.Dispose()
+        img6.Dispose()
     End Sub
     ''' <summary>
     ''' Same brace as kakko, drawn through g onto the page image instead of g3.
@@ -181,6 +183,8 @@ ByVal iLength As Integer) As String
         g6.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g6.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img6, xx - 10, yy - 13, 30, bai)
+        g6.Dispose()
+        img6.Dispose()
     End Sub
     '改行を行う関数
     Public Sub gyou2(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
@@ -891,6 +895,8 @@ ByVal iLength As Integer) As String
             ' fixed loop count in step with the text.
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     '×タイプ
     Public Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
@@ -1324,6 +1330,8 @@ ByVal iLength As Integer) As String
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Builds the whole sheet on img: the problem half at the top, the answer half 1040 px below
