@@ -152,6 +152,8 @@ Public Class Form74
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose()
+        img5.Dispose()
     End Sub
 
     Sub gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
@@ -160,6 +162,8 @@ Public Class Form74
         g5.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g5.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img5, xx - 10, yy - 13, 30, bai)
+        g5.Dispose()
+        img5.Dispose()
     End Sub
 
 
@@ -697,6 +701,8 @@ Public Class Form74
             st = st.Remove(0, 1)
         Next
 
+        g5.Dispose()
+        img5.Dispose()
     End Sub
 
     ''' <summary>
@@ -1090,6 +1096,8 @@ Public Class Form74
 
             st = st.Remove(0, 1)
         Next
+        g5.Dispose()
+        img5.Dispose()
     End Sub
 
     Private Sub Form74_Load(sender As Object, e As EventArgs) Handles MyBase.Load
