@@ -159,6 +159,8 @@ Public Class Form76
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai) '倍
+        g.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but drawn onto the main sheet through g.
@@ -169,6 +171,8 @@ Public Class Form76
         gb.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gb.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img, xx - 10, yy - 13, 30, bai) '倍
+        gb.Dispose()
+        img.Dispose()
     End Sub
     ''' <summary>
     ''' Draws a marked-up string onto the sheet through g, starting at (xx, yy), wrapping at su
@@ -879,6 +883,8 @@ Public Class Form76
             st = st.Remove(0, 1)
         Next
 
+        gb.Dispose()
+        bmp.Dispose()
     End Sub
     ''' <summary>
     ''' Same markup and wrapping as gyou2, mostly drawn through g3 onto img3. It has no handling for
@@ -1302,6 +1308,8 @@ Public Class Form76
             st = st.Remove(0, 1)
         Next
 
+        gb.Dispose()
+        bmp.Dispose()
     End Sub
 
     Private Sub Form76_Load(sender As Object, e As EventArgs) Handles MyBase.Load
