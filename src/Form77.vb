@@ -184,6 +184,8 @@ ByVal e As Printing.PrintPageEventArgs)
         gk.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gk.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(imgk, xx - 10, yy - 13, 30, bai)
+        gk.Dispose()
+        imgk.Dispose()
     End Sub
     Sub gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
         Dim imgk As New Bitmap(30, 60)
@@ -191,6 +193,8 @@ ByVal e As Printing.PrintPageEventArgs)
         gk.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gk.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(imgk, xx - 10, yy - 13, 30, bai)
+        gk.Dispose()
+        imgk.Dispose()
     End Sub
 
     ''' <summary>
@@ -656,6 +660,8 @@ ByVal e As Printing.PrintPageEventArgs)
             ' Drops the handled character; after a segment this is its closing marker.
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Uses the same encoding as gyou2 and draws onto g3 (img3, 300x600), which has its own origin.
@@ -974,6 +980,8 @@ ByVal e As Printing.PrintPageEventArgs)
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Builds the sheet once: questions in the top half, and the same questions with answers 1040
