@@ -34,6 +34,8 @@ Partial Public Class Form81
         ' Only the height is scaled: 60 pixels stretch to bai, so bai = 120 doubles the brace's
         ' height.
         g3.DrawImage(bmp, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        bmp.Dispose()
     End Sub
     ''' <summary>
     ''' Same drawing as Kakko, but onto g.
@@ -44,5 +46,7 @@ Partial Public Class Form81
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(bmp, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        bmp.Dispose()
     End Sub
 End Class
