@@ -31,7 +31,7 @@ Partial Public Class Form81
         Dim bit As Bitmap = New Bitmap(50, 100)
         Dim bg As Graphics = Graphics.FromImage(bit)
         ' Empty text draws nothing.
-        If st = "" Then Exit Sub
+        If st = "" Then bg.Dispose() : bit.Dispose() : Exit Sub
         Dim bar1 As Boolean = False
         Dim men As Boolean = False
         Dim men2 As Boolean = False
@@ -652,6 +652,8 @@ Partial Public Class Form81
             End If
             st = st.Remove(0, 1)
         Next
+        bg.Dispose()
+        bit.Dispose()
     End Sub
 
 End Class
