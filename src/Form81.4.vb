@@ -360,6 +360,8 @@ Partial Public Class Form81
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        bm.Dispose()
     End Sub
     ''' <summary>
     ''' Returns a common multiple of aa and bb by dividing out their largest common divisor up to
