@@ -111,7 +111,7 @@ Public Class Form82
         Dim bit As Bitmap = New Bitmap(50, 100)
         Dim bg As Graphics = Graphics.FromImage(bit)
         ' Empty text draws nothing.
-        If st = "" Then Exit Sub
+        If st = "" Then bg.Dispose() : bit.Dispose() : Exit Sub
         Dim bar1 As Boolean = False
         Dim men As Boolean = False
         Dim men2 As Boolean = False
@@ -732,6 +732,8 @@ Public Class Form82
             End If
             st = st.Remove(0, 1)
         Next
+        bg.Dispose()
+        bit.Dispose()
     End Sub
 
     Protected Overridable Sub Form82_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -941,6 +943,8 @@ Public Class Form82
         gb3.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gb3.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(bmp3, xx - 10, yy - 13, 30, bai)
+        gb3.Dispose()
+        bmp3.Dispose()
     End Sub
 
     Protected Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles PictureBox1.Click
