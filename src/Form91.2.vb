@@ -29,7 +29,7 @@ Partial Public Class Form91
         Dim img As New Bitmap(50, 100) '分数を描画するための領域を作る
         Dim g2 As Graphics = Graphics.FromImage(img)
 
-        If st = "" Then Exit Sub
+        If st = "" Then g2.Dispose() : img.Dispose() : Exit Sub
 
         fourier = False
         kaihi = False
@@ -833,6 +833,8 @@ Partial Public Class Form91
             st = st.Remove(0, 1)
         Next
 
+        g2.Dispose()
+        img.Dispose()
     End Sub
 
 End Class
