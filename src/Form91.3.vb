@@ -611,6 +611,8 @@ Partial Public Class Form91
             st = st.Remove(0, 1)
 
         Next i2
+        gIm2.Dispose()
+        Im2.Dispose()
     End Sub
     ''' <summary>
     ''' Least common multiple of aa and bb: the greatest common divisor is found by trial, then (aa
