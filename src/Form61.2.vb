@@ -275,7 +275,7 @@ Partial Public Class Form61
                             End If
                         End If
                     Next
-                    If s0.IndexOf("√") > 0 Then g.DrawLine(pen1b, rx + sa, yy - 11, rx + sa + 15 * (rn) - 7, yy - 11)
+                    If s0.IndexOf("√") >= 0 Then g.DrawLine(pen1b, rx + sa, yy - 11, rx + sa + 15 * (rn) - 7, yy - 11)
 
                     For j = 0 To s2.Length - 1
                         If s2.Substring(j, 1) >= "a" And s2.Substring(j, 1) <= "z" Then
