@@ -547,7 +547,7 @@ step100:
 
                     Next f2
 
-                    If c4.IndexOf("√") > 0 Then
+                    If c4.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, root_x + h, yy - 11, root_x + h + 15 * root_kosuu - 7, yy - 11)
                     End If
 
