@@ -467,7 +467,7 @@ re2:
                             End If
                         End If
                     Next
-                    If ot.IndexOf("√") > 0 Then
+                    If ot.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, hx + oo, yy - 11, hx + oo + (15 * hn) - 7, yy - 11)
                     End If
                     For i2 As Integer = 0 To pt.Length - 1
