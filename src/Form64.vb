@@ -445,10 +445,10 @@ Public Class Form64
                             End If
                         End If
                     Next
-                    ' This numerator overline is drawn only when √ is not the first character. It
+                    ' This numerator overline is drawn whenever the numerator holds √. It
                     ' starts just after the √ and is 15 px per character from the √ to the end,
                     ' less 7. Example "2√3": 23 px.
-                    If gaisuuS.IndexOf("√") > 0 Then    'あればルート空け
+                    If gaisuuS.IndexOf("√") >= 0 Then    'あればルート空け
                         g.DrawLine(pen1b, sss1 + gasunindai, yy - 11, sss1 + gasunindai + 15 * sss2 - 7, yy - 11)
                     End If
                     For rn = 0 To gaisuuE.Length - 1
