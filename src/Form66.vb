@@ -553,10 +553,9 @@ Public Class Form66
                                                                                                                 End If
                                                                                                             End If
                                                                                                         Next
-                                                                                                        ' The overline in this branch is drawn only when √
-                                                                                                        ' is not the first character of the numerator
-                                                                                                        ' (IndexOf > 0).
-                                                                                                        If stsp1.IndexOf("√") > 0 Then
+                                                                                                        ' The overline in this branch is drawn whenever the
+                                                                                                        ' numerator holds √ (IndexOf >= 0).
+                                                                                                        If stsp1.IndexOf("√") >= 0 Then
                                                                                                             g.DrawLine(pen1b, rootpos + hosei1, yy - 11, rootpos + hosei1 + 15 * rootsu - 7, yy - 11)
                                                                                                         End If
                                                                                                         For iii = 0 To stsp2.Length - 1 Step 1
