@@ -433,9 +433,8 @@ Public Class Form67
                             End If
                         End If
                     Next
-                    ' The root overline here is drawn only when the √ is not the first numerator
-                    ' character.
-                    If no4.IndexOf("√") > 0 Then
+                    ' The root overline here is drawn whenever the numerator holds √.
+                    If no4.IndexOf("√") >= 0 Then
                         g.DrawLine(pen1b, w + mf, yy - 11, w + mf + 15 * x - 7, yy - 11) '始めの線
                     End If
 
