@@ -448,7 +448,7 @@ Public Class Form71
                                 Next tank2
                                 ' The overline covers 15 px per character from the √ to the end of
                                 ' the numerator, less 7 px.
-                                If siki1b.IndexOf("√") > 0 Then g.DrawLine(pen1b, bunsi + kousi, yy - 11, bunsi + kousi + 15 * tate - 7, yy - 11) '追加近道
+                                If siki1b.IndexOf("√") >= 0 Then g.DrawLine(pen1b, bunsi + kousi, yy - 11, bunsi + kousi + 15 * tate - 7, yy - 11) '追加近道
 
                                 For tank2 = 0 To siki2b.Length - 1
                                     If siki2b.Substring(tank2, 1) >= "a" And siki2b.Substring(tank2, 1) <= "z" Then
