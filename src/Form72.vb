@@ -596,12 +596,11 @@ Public Class Form72
                                                                                                                     End If
                                                                                                                 End If
                                                                                                             Next
-                                                                                                            If hamifx.IndexOf("√") > 0 Then
+                                                                                                            If hamifx.IndexOf("√") >= 0 Then
                                                                                                                 ' sx1 counts the characters from the '√' to the end
                                                                                                                 ' of the numerator, and the overline covers 15
                                                                                                                 ' pixels each less 7. Example '2√3': sx1 = 2, a
-                                                                                                                ' 23-pixel line. It is drawn only when '√' is not
-                                                                                                                ' the first character.
+                                                                                                                ' 23-pixel line.
                                                                                                                 g.DrawLine(pen1b, sxc + fx, yy - 11, sxc + fx + 15 * sx1 - 7, yy - 11)
                                                                                                             End If
 
@@ -672,7 +671,7 @@ Public Class Form72
 
 
 
-                                                                                                            ' As with the numerator, the denominator overline is
+                                                                                                            ' Unlike the numerator's, the denominator overline is
                                                                                                             ' drawn only when '√' is not its first character; it
                                                                                                             ' runs from hx1 to the bar's right end less 5.
                                                                                                             If hamiabzx.IndexOf("√") > 0 Then
