@@ -611,7 +611,7 @@ ByVal iLength As Integer) As String
                                                                                                                     End If
                                                                                                                 End If
                                                                                                             Next
-                                                                                                            If p.IndexOf("√") > 0 Then
+                                                                                                            If p.IndexOf("√") >= 0 Then
                                                                                                                 g.DrawLine(pen1b, s8 + s1, yy - 11, s8 + s1 + 15 * s9 - 7, yy - 11)
                                                                                                             End If
                                                                                                             ' Denominator characters sit on a 15 px grid from xx
