@@ -488,8 +488,8 @@ Public Class Form74
                                 End If
                             End If
                         Next
-                        ' The overline is drawn only when √ is not the first numerator character.
-                        If (iki.IndexOf("√") > 0) Then
+                        ' The overline is drawn whenever the numerator holds √.
+                        If (iki.IndexOf("√") >= 0) Then
                             g.DrawLine(pen1b, rut0 + fs, yy - 11, rut0 + fs + 15 * rt1 - 7, yy - 11)
                         End If
 
