@@ -590,7 +590,7 @@ Public Class Form76
                                                                                                             Next
 
 
-                                                                                                            If sts.IndexOf("√") > 0 Then g.DrawLine(pen1b, itetsux + ii, yy - 11, itetsux + ii + 15 * itetsusu - 7, yy - 11)
+                                                                                                            If sts.IndexOf("√") >= 0 Then g.DrawLine(pen1b, itetsux + ii, yy - 11, itetsux + ii + 15 * itetsusu - 7, yy - 11)
 
                                                                                                             For ik = 0 To stu.Length - 1
                                                                                                                 If stu.Substring(ik, 1) = "√" Then
