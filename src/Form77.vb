@@ -486,7 +486,7 @@ ByVal e As Printing.PrintPageEventArgs)
                                     End If
                                 End If
                             Next
-                            If ba.IndexOf("√") > 0 Then
+                            If ba.IndexOf("√") >= 0 Then
                                 g.DrawLine(pen1b, numx + ax, yy - 11, numx + ax + 15 * syx - 7, yy - 11)
                             End If
                             For s = 0 To bb.Length - 1
