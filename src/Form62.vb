@@ -766,7 +766,7 @@ step101:
         For f = 1 To st.Length
 
 
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, f) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + d, yy - 6 + 2)
 
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
