@@ -647,7 +647,7 @@ re:
         r2 = 0
         r3 = 0
         For I As Integer = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, I) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + r2, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     r2 = r2 + 22
