@@ -637,7 +637,7 @@ Public Class Form64
         xn = 0
         ln = 0
         For sn = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, sn) <= "z" Then      '変数を斜体にする
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then      '変数を斜体にする
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + xn, yy - 6 + 2)    'P=2, P=1.75
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     xn = xn + 22
