@@ -813,7 +813,7 @@ Public Class Form66
 
         For aa = 1 To st.Length
 
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, aa) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + jj, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     jj = jj + 22
