@@ -942,7 +942,7 @@ Public Class Form72
         b = 0
         stcount = st.Length
         For i = 1 To stcount
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
 
 
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + gx, yy - 6 + 2)
