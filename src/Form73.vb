@@ -939,7 +939,7 @@ ByVal iLength As Integer) As String
             Dim us As String, x As String, r As String, s As String
 
             ' Same letter rule as gyou2: a to z in fonttype3, m and w 22 px, others 15 px.
-            If (Strings.Left(st, 1)) >= "a" And (Strings.Left(st, ix)) <= "z" Then
+            If (Strings.Left(st, 1)) >= "a" And (Strings.Left(st, 1)) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + sl, yy - 6 + 2)
                 If (Strings.Left(st, 1) = "m") Or (Strings.Left(st, 1) = "w") Then
                     sl = sl + 22
