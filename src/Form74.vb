@@ -728,7 +728,7 @@ Public Class Form74
 
             ' Letters a to z are drawn in the italic Latin font, with m and w given a wider 22 px
             ' advance.
-            If (Strings.Left(st, 1) >= "a" And Strings.Left(st, i) <= "z") Then
+            If (Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z") Then
 
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + gyousa, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
