@@ -911,7 +911,7 @@ Public Class Form76
 
         For ruiji = 1 To st.Length
 
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, ruiji) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + han, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     han = han + 22
