@@ -53,15 +53,15 @@ Partial Public Class Form61
                     svx = svx & " "
                 Next
                 st = st.Remove(0, dmy) & svx
-                g.DrawString(sr, fnti, Brushes.Black, xx + spp + 3, yy)
+                g3.DrawString(sr, fnti, Brushes.Black, xx + spp + 3, yy)
                 spp = spp + sr.Length * 32
                 sp = sp + sr.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then                        '二乗
-                g.DrawString("2", fntt, Brushes.Black, xx + spp + 3, yy - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + spp + 3, yy - 12)
                 spp = spp + 12
                 sp = sp + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then                        '三乗
-                g.DrawString("3", fntt, Brushes.Black, xx + spp + 3, yy - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + spp + 3, yy - 12)
                 spp = spp + 12
                 sp = sp + 1
             ElseIf Strings.Left(st, 1) = "~" Then                        '三乗（ｙ＝）
