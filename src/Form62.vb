@@ -792,19 +792,19 @@ step101:
                 Next j
 
                 st = st.Remove(0, i) + c2
-                g.DrawString(c1, fnti, Brushes.Black, xx + d + 3, yy)
+                g3.DrawString(c1, fnti, Brushes.Black, xx + d + 3, yy)
                 d = d + c1.Length * 32
                 e = e + c1.Length
                 GoTo step101
             End If
             If Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + d + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + d + 3, yy - 12)
                 d = d + 12
                 e = e + 1
                 GoTo step101
             End If
             If Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + d + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + d + 3, yy - 12)
                 d = d + 12
                 e = e + 1
                 GoTo step101
