@@ -664,15 +664,15 @@ re:
                     tama1 = tama1 + " "
                 Next
                 st = st.Remove(0, xt) + tama1
-                g.DrawString(ot, fnti, Brushes.Black, xx + r2 + 3, yy)
+                g3.DrawString(ot, fnti, Brushes.Black, xx + r2 + 3, yy)
                 r2 = r2 + (ot.Length * 32)
                 r3 = r3 + ot.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + r2 + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + r2 + 3, yy - 12)
                 r2 = r2 + 12
                 r3 = r3 + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + r2 + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + r2 + 3, yy - 12)
                 r2 = r2 + 12
                 r3 = r3 + 1
             ElseIf Strings.Left(st, 1) = "~" Then
