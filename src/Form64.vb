@@ -655,15 +655,15 @@ Public Class Form64
                     ssn = ssn + " "
                 Next
                 st = st.Remove(0, snn) + ssn
-                g.DrawString(sss, fnti, Brushes.Black, xx + xn + 3, yy)    'P=2, P=1.75
+                g3.DrawString(sss, fnti, Brushes.Black, xx + xn + 3, yy)    'P=2, P=1.75
                 xn = xn + sss.Length * 32
                 ln = ln + sss.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + xn + 3, yy - 12)    'P=2, P=1.75
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + xn + 3, yy - 12)    'P=2, P=1.75
                 xn = xn + 12
                 ln = ln + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + xn + 3, yy - 12)    'P=2, P=1.75
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + xn + 3, yy - 12)    'P=2, P=1.75
                 xn = xn + 12
                 ln = ln + 1
             ElseIf Strings.Left(st, 1) = "~" Then
