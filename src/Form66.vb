@@ -778,7 +778,7 @@ Public Class Form66
     ''' <summary>
     ''' Uses the same mark-up as gyou2 but with no Þ/Ý switching and no ß/á denominator roots. Most
     ''' glyphs go to g3, which draws into the 300x600 img3, so anything beyond those bounds is
-    ''' clipped. The $, Ò and Ó tokens draw on g, the page, instead.
+    ''' clipped.
     ''' </summary>
     Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
         Dim jj As Integer
@@ -834,19 +834,19 @@ Public Class Form66
                     st = st.Remove(0, endst) & stsp1
                     '行内スペースの追加
 
-                    g.DrawString(sts1, fnti, Brushes.Black, xx + jj + 3, yy)
+                    g3.DrawString(sts1, fnti, Brushes.Black, xx + jj + 3, yy)
 
                     jj = jj + sts1.Length * 32
                     ii = ii + sts1.Length
 
                 Else
                     If Strings.Left(st, 1) = "Ò" Then
-                        g.DrawString("2", fonttype2, Brushes.Black, xx + jj + 3, yy - 12)
+                        g3.DrawString("2", fonttype2, Brushes.Black, xx + jj + 3, yy - 12)
                         jj = jj + 12
                         ii = ii + 1
                     Else
                         If Strings.Left(st, 1) = "Ó" Then
-                            g.DrawString("3", fonttype2, Brushes.Black, xx + jj + 3, yy - 12)
+                            g3.DrawString("3", fonttype2, Brushes.Black, xx + jj + 3, yy - 12)
                             jj = jj + 12
                             ii = ii + 1
                         Else
