@@ -594,8 +594,8 @@ Public Class Form67
         kakko2.Dispose()
     End Sub
     ''' <summary>
-    ''' Reads the same markup as gyou2 but draws mostly into img3 through g3; the "$", "Ò" and "Ó"
-    ''' branches still draw on g. It has no Þ/Ý toggles and no ß/á denominators, and matches letters
+    ''' Reads the same markup as gyou2 but draws into img3 through g3.
+    ''' It has no Þ/Ý toggles and no ß/á denominators, and matches letters
     ''' only from a to z. Parsing changes made in one walker need mirroring in the other.
     ''' </summary>
     Public Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
@@ -645,15 +645,15 @@ Public Class Form67
                     spa = spa + " "
                 Next
                 st = st.Remove(0, s1) + spa
-                g.DrawString(bun, fnti, Brushes.Black, xx + kao + 3, yy)
+                g3.DrawString(bun, fnti, Brushes.Black, xx + kao + 3, yy)
                 kao = kao + bun.Length * 32
                 no6 = no6 + bun.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + kao + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + kao + 3, yy - 12)
                 kao = kao + 12
                 no6 = no6 + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + kao + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + kao + 3, yy - 12)
                 kao = kao + 12
                 no6 = no6 + 1
             ElseIf Strings.Left(st, 1) = "~" Then
