@@ -682,15 +682,15 @@ Public Class Form71
                     gmoji = gmoji + " "
                 Next tank2
                 st = st.Remove(0, mko) + gmoji 'gmojiを追加
-                g.DrawString(moji, fnti, Brushes.Black, xx + xn + 3, yy)
+                g3.DrawString(moji, fnti, Brushes.Black, xx + xn + 3, yy)
                 xn = xn + moji.Length * 32
                 ttank = ttank + moji.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then '２乗
-                g.DrawString("2", fntt, Brushes.Black, xx + xn + 3, yy - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + xn + 3, yy - 12)
                 xn = xn + 12
                 ttank = ttank + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fntt, Brushes.Black, xx + xn + 3, yy - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + xn + 3, yy - 12)
                 xn = xn + 12
                 ttank = ttank + 1
             ElseIf Strings.Left(st, 1) = "~" Then
