@@ -907,7 +907,7 @@ Public Class Form72
     End Sub
     ''' <summary>
     ''' Same markup as gyou2, but drawn onto g3, the 300 × 600 bitmap, so anything past that size is
-    ''' cut off. '$' blocks and 'Ò' and 'Ó' powers still go to g. 'Þ', 'Ý' and '¶' have no handling
+    ''' cut off. 'Þ', 'Ý' and '¶' have no handling
     ''' here and are drawn as plain text, and fraction denominators take no root markers.
     ''' </summary>
     Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
@@ -971,19 +971,19 @@ Public Class Form72
                     st = st.Remove(0, stpos) & st4
 
 
-                    g.DrawString(st3, fnti, Brushes.Black, xx + gx + 3, yy)
+                    g3.DrawString(st3, fnti, Brushes.Black, xx + gx + 3, yy)
                     gx = gx + st3.Length * 32
                     b = b + st3.Length
                 Else
                     If Strings.Left(st, 1) = "Ò" Then
 
-                        g.DrawString("2", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
+                        g3.DrawString("2", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
                         gx = gx + 12
                         b = b + 1
                     Else
                         If Strings.Left(st, 1) = "Ó" Then
 
-                            g.DrawString("3", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
+                            g3.DrawString("3", fonttype2, Brushes.Black, xx + gx + 3, yy - 12)
                             gx = gx + 12
                             b = b + 1
                         Else
