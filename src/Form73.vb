@@ -958,19 +958,19 @@ ByVal iLength As Integer) As String
                         s = s + " "
                     Next
                     st = st.Remove(0, sy) + s
-                    g.DrawString(r, fnti, Brushes.Black, xx + sl + 3, yy)
+                    g3.DrawString(r, fnti, Brushes.Black, xx + sl + 3, yy)
                     sl = sl + r.Length * 32
                     se = se + r.Length
                 Else
                     'Ò 乗下げ＆上上付線
                     If (Strings.Left(st, 1)) = "Ò" Then
-                        g.DrawString("2", fonttype2, Brushes.Black, xx + sl + 3, yy - 12)
+                        g3.DrawString("2", fonttype2, Brushes.Black, xx + sl + 3, yy - 12)
                         sl = sl + 12
                         se = se + 1
                     Else
                         'Ó 乗下げ＆上上付線
                         If (Strings.Left(st, 1)) = "Ó" Then
-                            g.DrawString("3", fonttype2, Brushes.Black, xx + sl + 3, yy - 12)
+                            g3.DrawString("3", fonttype2, Brushes.Black, xx + sl + 3, yy - 12)
                             sl = sl + 12
                             se = se + 1
                         Else
