@@ -749,16 +749,16 @@ Public Class Form74
                     mojiS += " "
                 Next
                 st = st.Remove(0, sp) + mojiS
-                g.DrawString(iki, fnti, Brushes.Black, xx + gyousa + 3, yy)
+                g3.DrawString(iki, fnti, Brushes.Black, xx + gyousa + 3, yy)
                 gyousa = gyousa + iki.Length * 32
                 c = c + iki.Length
 
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + gyousa + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + gyousa + 3, yy - 12)
                 gyousa = gyousa + 12
                 c = c + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + gyousa + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + gyousa + 3, yy - 12)
                 gyousa = gyousa + 12
                 c = c + 1
             ElseIf Strings.Left(st, 1) = "~" Then
