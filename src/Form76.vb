@@ -932,17 +932,17 @@ Public Class Form76
                     Next
                     st = st.Remove(0, kz)
                     st = st & stu
-                    g.DrawString(sts, fnti, Brushes.Black, xx + han + 3, yy)
+                    g3.DrawString(sts, fnti, Brushes.Black, xx + han + 3, yy)
                     han = han + sts.Length * 32
                     zen = zen + sts.Length
                 Else
                     If Strings.Left(st, 1) = "Ò" Then '学年
-                        g.DrawString("2", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
+                        g3.DrawString("2", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
                         han = han + 12
                         zen = zen + 1
                     Else
                         If Strings.Left(st, 1) = "Ó" Then '学期
-                            g.DrawString("3", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
+                            g3.DrawString("3", fonttype2, Brushes.Black, xx + han + 3, yy - 12)
                             han = han + 12
                             zen = zen + 1
                         Else
