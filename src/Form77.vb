@@ -699,15 +699,15 @@ ByVal e As Printing.PrintPageEventArgs)
                     bb = bb & " "
                 Next
                 st = st.Remove(0, ex) & bb
-                g.DrawString(ba, fnti, Brushes.Black, xx + x1 + 3, yy)
+                g3.DrawString(ba, fnti, Brushes.Black, xx + x1 + 3, yy)
                 x1 += ba.Length * 32
                 x2 += ba.Length
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then '2
-                g.DrawString("2", fonttype2, Brushes.Black, xx + x1 + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + x1 + 3, yy - 12)
                 x1 += 12
                 x2 += 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then '3
-                g.DrawString("3", fonttype2, Brushes.Black, xx + x1 + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + x1 + 3, yy - 12)
                 x1 += 12
                 x2 += 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then '3
