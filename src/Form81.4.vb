@@ -43,15 +43,15 @@ Partial Public Class Form81
                     sai += " "
                 Next
                 st = st.Remove(0, rusu) + sai
-                g.DrawString(bai, fnti, Brushes.Black, xx + yoko1 + 3, yy)
+                g3.DrawString(bai, fnti, Brushes.Black, xx + yoko1 + 3, yy)
                 yoko1 += bai.Length * 32
                 yoko2 += bai.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fntt, Brushes.Black, xx + yoko1 + 3, yy - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + yoko1 + 3, yy - 12)
                 yoko1 += 12
                 yoko2 += 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fntt, Brushes.Black, xx + yoko1 + 3, yy - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + yoko1 + 3, yy - 12)
                 yoko1 += 12
                 yoko2 += 1
             ElseIf Strings.Left(st, 1) = "~" Then
