@@ -85,18 +85,18 @@ Partial Public Class Form91
                                 str14 = str14 + " "
                             Next
                             st = st.Remove(0, i0) + str14
-                            g.DrawString(str12, fnti, Brushes.Black, xx + i3 + 3, yy)
+                            g3.DrawString(str12, fnti, Brushes.Black, xx + i3 + 3, yy)
                             i3 = i3 + str12.Length * 32
                             i5 = i5 + str12.Length
                         Else
                             ' Superscript 2, raised 12 px, 12 px wide.
                             If Strings.Left(st, 1) = "Ò" Then   'gyou1
-                                g.DrawString("2", fntt, Brushes.Black, xx + i3 + 3, yy - 12)
+                                g3.DrawString("2", fntt, Brushes.Black, xx + i3 + 3, yy - 12)
                                 i3 = i3 + 12
                                 i5 = i5 + 1
                             Else
                                 If Strings.Left(st, 1) = "Ó" Then  'gyou1
-                                    g.DrawString("3", fntt, Brushes.Black, xx + i3 + 3, yy - 12)
+                                    g3.DrawString("3", fntt, Brushes.Black, xx + i3 + 3, yy - 12)
                                     i3 = i3 + 12
                                     i5 = i5 + 1
                                 Else
