@@ -221,9 +221,10 @@ Partial Public Class Form61
                     svxx = 0
                     For z = 0 To sr.Length - 1
                         If sr.Substring(z, 1) = "√" Then
-                            g3.DrawString("√", fnt, Brushes.Black, x, yy - 12)
+                            g3.DrawString("√", fnt, Brushes.Black, x + sti, yy - 12)
                             svkk = x + 15 + 5
                             x = x + 15 + 2
+                            g3.DrawLine(pen1b, x + sti, yy - 11, x + sti + 15 * (sr.Length - z) - 7, yy - 11)
                             y = 6
                             spr = 2
                         ElseIf sr.Substring(z, 1) = "Æ" Then
