@@ -1014,9 +1014,10 @@ step100:
                     m = 0
                     For f2 = 0 To c4.Length - 1
                         If c4.Substring(f2, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, j, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, j + h, yy - 12)
                             root_s = j + 15 + 5
                             j = j + 15 + 2
+                            g3.DrawLine(pen1b, j + h, yy - 11, j + h + 15 * (c4.Length - f2) - 7, yy - 11)
                             k = 6
                             n = 2
                         Else
