@@ -831,9 +831,10 @@ re:
                     A = 0
                     For i2 As Integer = 0 To ot.Length - 1
                         If ot.Substring(i2, 1) = "√" Then '√
-                            g3.DrawString("√", fonttype1, Brushes.Black, xt, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, xt + oo, yy - 12)
                             hh = xt + 15 + 5
                             xt = xt + 15 + 2
+                            g3.DrawLine(pen1b, xt + oo, yy - 11, xt + oo + 15 * (ot.Length - i2) - 7, yy - 11)
                             kaikaku = 6
                             hindex = 2
                         Else
