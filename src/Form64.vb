@@ -612,7 +612,7 @@ Public Class Form64
 
     ''' <summary>
     ''' Same token syntax and wrapping as gyou2, drawn on g3. It has no Þ/Ý switch, no ß/á
-    ''' denominator roots and no overline in the shorter-numerator fraction. Inside &amp; roots it
+    ''' denominator roots. Inside &amp; roots it
     ''' uses fixed fonts rather than the bold/regular set.
     ''' </summary>
     Public Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
@@ -813,9 +813,10 @@ Public Class Form64
                     gk = 0
                     For rn = 0 To gaisuuS.Length - 1
                         If gaisuuS.Substring(rn, 1) = "√" Then       'ルートの始まりの印
-                            g3.DrawString("√", fonttype1, Brushes.Black, gij, yy - 12)    'P=2, P=1.75
+                            g3.DrawString("√", fonttype1, Brushes.Black, gij + gasunindai, yy - 12)    'P=2, P=1.75
                             dn = gij + 15 + 5
                             gij = gij + 15 + 2
+                            g3.DrawLine(pen1b, gij + gasunindai, yy - 11, gij + gasunindai + 15 * (gaisuuS.Length - rn) - 7, yy - 11)
                             ruutoflag = 6
                             nsubyou = 2
                         ElseIf gaisuuS.Substring(rn, 1) = "Æ" Then
