@@ -1038,9 +1038,10 @@ Public Class Form66
                                                                                                 startpos3 = 0
                                                                                                 For iii = 0 To stsp1.Length - 1 Step 1
                                                                                                     If stsp1.Substring(iii, 1) = "√" Then
-                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, startpos, yy - 12)
+                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, startpos + hosei1, yy - 12)
                                                                                                         startpos2 = startpos + 15 + 5
                                                                                                         startpos = startpos + 15 + 2
+                                                                                                        g3.DrawLine(pen1b, startpos + hosei1, yy - 11, startpos + hosei1 + 15 * (stsp1.Length - iii) - 7, yy - 11)
                                                                                                         hosei2 = 6
                                                                                                         hosei3 = 2
                                                                                                     Else
