@@ -800,9 +800,10 @@ Public Class Form67
                     hnpen = 0
                     For p1 = 0 To no4.Length - 1
                         If no4.Substring(p1, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, bunp, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, bunp + mf, yy - 12)
                             sem = bunp + 15 + 5
                             bunp = bunp + 15 + 2
+                            g3.DrawLine(pen1b, bunp + mf, yy - 11, bunp + mf + 15 * (no4.Length - p1) - 7, yy - 11)
                             hani = 6
                             hnpen = 2
                         ElseIf no4.Substring(p1, 1) = "Æ" Then
