@@ -844,11 +844,12 @@ Public Class Form71
 
                             For tank2 = 0 To siki1b.Length - 1
                                 If siki1b.Substring(tank2, 1) = "√" Then
-                                    g3.DrawString("√", fnt, Brushes.Black, ecom, yy - 12)
+                                    g3.DrawString("√", fnt, Brushes.Black, ecom + kousi, yy - 12)
 
                                     kara = ecom + 15 + 5
 
                                     ecom = ecom + 15 + 2
+                                    g3.DrawLine(pen1b, ecom + kousi, yy - 11, ecom + kousi + 15 * (siki1b.Length - tank2) - 7, yy - 11)
                                     dou = 6
 
                                     ue = 2
