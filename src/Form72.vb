@@ -1205,9 +1205,10 @@ Public Class Form72
                                                                                                 For kk1 = 0 To hamifx.Length - 1
                                                                                                     If hamifx.Substring(kk1, 1) = "√" Then
 
-                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, ixx, yy - 12)
+                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, ixx + fx, yy - 12)
                                                                                                         hfx = ixx + 15 + 5
                                                                                                         ixx = ixx + 15 + 2
+                                                                                                        g3.DrawLine(pen1b, ixx + fx, yy - 11, ixx + fx + 15 * (hamifx.Length - kk1) - 7, yy - 11)
                                                                                                         nisen = 6
                                                                                                         hflag = 2
                                                                                                     Else
