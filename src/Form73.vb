@@ -1164,9 +1164,10 @@ ByVal iLength As Integer) As String
                                                                                                 For mx = 0 To p.Length - 1
                                                                                                     If p.Substring(mx, 1) = "√" Then
                                                                                                         '分子の根号
-                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, s33, yy - 12)
+                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, s33 + s1, yy - 12)
                                                                                                         s3 = s33 + 15 + 5
                                                                                                         s33 = s33 + 15 + 2
+                                                                                                        g3.DrawLine(pen1b, s33 + s1, yy - 11, s33 + s1 + 15 * (p.Length - mx) - 7, yy - 11)
                                                                                                         s2 = 6
                                                                                                         s66 = 2
                                                                                                     Else
