@@ -935,9 +935,10 @@ Public Class Form74
                     ruts = 0
                     For sara = 0 To iki.Length - 1
                         If iki.Substring(sara, 1) = "√" Then
-                            g3.DrawString("√", fonttype1, Brushes.Black, gs, yy - 12)
+                            g3.DrawString("√", fonttype1, Brushes.Black, gs + fs, yy - 12)
                             rut = gs + 15 + 5
                             gs = gs + 15 + 2
+                            g3.DrawLine(pen1b, gs + fs, yy - 11, gs + fs + 15 * (iki.Length - sara) - 7, yy - 11)
                             j = 6
                             sp = 2
 
