@@ -1132,9 +1132,10 @@ Public Class Form76
 
                                                                                                 For ik = 0 To sts.Length - 1
                                                                                                     If sts.Substring(ik, 1) = "√" Then
-                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, ii2, yy - 12)
+                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, ii2 + ii, yy - 12)
                                                                                                         itetsulen = ii2 + 15 + 5
                                                                                                         ii2 = ii2 + 15 + 2
+                                                                                                        g3.DrawLine(pen1b, ii2 + ii, yy - 11, ii2 + ii + 15 * (sts.Length - ik) - 7, yy - 11)
                                                                                                         pointyy = 6
                                                                                                         ii4 = 2
                                                                                                     Else
