@@ -854,9 +854,10 @@ ByVal e As Printing.PrintPageEventArgs)
                         mx2 = 0
                         For s = 0 To ba.Length - 1
                             If ba.Substring(s, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, hx, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, hx + ax, yy - 12)
                                 mx = hx + 15 + 5
                                 hx = hx + 15 + 2
+                                g3.DrawLine(pen1b, hx + ax, yy - 11, hx + ax + 15 * (ba.Length - s) - 7, yy - 11)
                                 hx2 = 6
                                 syf = 2
                             ElseIf ba.Substring(s, 1) = "Æ" Then
