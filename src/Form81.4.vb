@@ -210,9 +210,10 @@ Partial Public Class Form81
                         ' Baix2, which shifts the denominator 2 px. rusu7 is where the vinculum
                         ' starts, just right of the sign.
                         If w.Substring(rusu, 1) = "√" Then
-                            g3.DrawString("√", fnt, Brushes.Black, k, yy - 12)
+                            g3.DrawString("√", fnt, Brushes.Black, k + ue, yy - 12)
                             rusu7 = k + 15 + 5
                             k += 15 + 2 : Baix = 6 : Baix2 = 2
+                            g3.DrawLine(pen1b, k + ue, yy - 11, k + ue + 15 * (w.Length - rusu) - 7, yy - 11)
                         ElseIf w.Substring(rusu, 1) = "Æ" Then
                             g3.DrawString("+", fnt, Brushes.Black, k + ue, yy - 14)
                             g3.DrawString("-", fnt, Brushes.Black, k + ue, yy - 4)
