@@ -332,12 +332,13 @@ Partial Public Class Form91
                                                                                                         i16 = 0
                                                                                                         For i14 = 0 To str10.Length - 1
                                                                                                             If str10.Substring(i14, 1) = "√" Then
-                                                                                                                ' √ in the numerator is drawn without the i6
-                                                                                                                ' centring shift. It takes 17 px and adds nothing to
+                                                                                                                ' √ in the numerator is drawn with the i6 centring
+                                                                                                                ' shift and its overline. It takes 17 px and adds nothing to
                                                                                                                 ' i6.
-                                                                                                                g3.DrawString("√", fnt, Brushes.Black, i1, yy - 12)
+                                                                                                                g3.DrawString("√", fnt, Brushes.Black, i1 + i6, yy - 12)
                                                                                                                 i12 = i1 + 15 + 5
                                                                                                                 i1 = i1 + 15 + 2
+                                                                                                                g3.DrawLine(pen1b, i1 + i6, yy - 11, i1 + i6 + 15 * (str10.Length - i14) - 7, yy - 11)
                                                                                                                 i11 = 6
                                                                                                                 i21 = 2
                                                                                                             Else
