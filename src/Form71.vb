@@ -2429,9 +2429,9 @@ Public Class Form71
     ''' handed over.
     ''' </summary>
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
-
+        Dim n As Integer
         If TextBox3.Text <> "" Then
-            If (Integer.Parse(TextBox3.Text) < 1 Or Integer.Parse(TextBox3.Text) > 10) Then
+            If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -2439,7 +2439,7 @@ Public Class Form71
             End If
         End If
         If TextBox4.Text <> "" Then
-            If (Integer.Parse(TextBox4.Text) < 1 Or Integer.Parse(TextBox4.Text) > 10) Then
+            If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -2447,7 +2447,7 @@ Public Class Form71
             End If
         End If
         If TextBox5.Text <> "" Then
-            If (Integer.Parse(TextBox5.Text) < 1 Or Integer.Parse(TextBox5.Text) > 10) Then
+            If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -2455,7 +2455,7 @@ Public Class Form71
             End If
         End If
         If TextBox6.Text <> "" Then
-            If (Integer.Parse(TextBox6.Text) < 1 Or Integer.Parse(TextBox6.Text) > 10) Then
+            If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
@@ -2463,7 +2463,7 @@ Public Class Form71
             End If
         End If
         If TextBox7.Text <> "" Then
-            If (Integer.Parse(TextBox7.Text) < 1 Or Integer.Parse(TextBox7.Text) > 10) Then
+            If Not Integer.TryParse(TextBox7.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox7.Text = ""
                 TextBox7.Focus()
@@ -2471,7 +2471,7 @@ Public Class Form71
             End If
         End If
         If TextBox8.Text <> "" Then
-            If (Integer.Parse(TextBox8.Text) < 1 Or Integer.Parse(TextBox8.Text) > 10) Then
+            If Not Integer.TryParse(TextBox8.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox8.Text = ""
                 TextBox8.Focus()
@@ -2508,8 +2508,9 @@ Public Class Form71
     ''' Uses the same range check as Button13, but only TextBox3–TextBox6 are checked.
     ''' </summary>
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
+        Dim n As Integer
         If TextBox3.Text <> "" Then
-            If (Integer.Parse(TextBox3.Text) < 1 Or Integer.Parse(TextBox3.Text) > 10) Then
+            If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -2517,7 +2518,7 @@ Public Class Form71
             End If
         End If
         If TextBox4.Text <> "" Then
-            If (Integer.Parse(TextBox4.Text) < 1 Or Integer.Parse(TextBox4.Text) > 10) Then
+            If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -2525,7 +2526,7 @@ Public Class Form71
             End If
         End If
         If TextBox5.Text <> "" Then
-            If (Integer.Parse(TextBox5.Text) < 1 Or Integer.Parse(TextBox5.Text) > 10) Then
+            If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -2533,7 +2534,7 @@ Public Class Form71
             End If
         End If
         If TextBox6.Text <> "" Then
-            If (Integer.Parse(TextBox6.Text) < 1 Or Integer.Parse(TextBox6.Text) > 10) Then
+            If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
