@@ -206,11 +206,11 @@ Partial Public Class Form81
 
     End Sub
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
-        Dim i, a As Integer
+        Dim i, a, n As Integer
         ' An empty box is skipped. A number outside 1 to 10 clears its box, focuses it and stops
         ' before any data is copied or Form86 opens.
         If TextBox3.Text <> "" Then
-            If Int32.Parse(TextBox3.Text) < 1 Or Int32.Parse(TextBox3.Text) > 10 Then
+            If Not Int32.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -218,7 +218,7 @@ Partial Public Class Form81
             End If
         End If
         If TextBox4.Text <> "" Then
-            If Int32.Parse(TextBox4.Text) < 1 Or Int32.Parse(TextBox4.Text) > 10 Then
+            If Not Int32.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -226,7 +226,7 @@ Partial Public Class Form81
             End If
         End If
         If TextBox5.Text <> "" Then
-            If Int32.Parse(TextBox5.Text) < 1 Or Int32.Parse(TextBox5.Text) > 10 Then
+            If Not Int32.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -234,7 +234,7 @@ Partial Public Class Form81
             End If
         End If
         If TextBox6.Text <> "" Then
-            If Int32.Parse(TextBox6.Text) < 1 Or Int32.Parse(TextBox6.Text) > 10 Then
+            If Not Int32.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
@@ -242,7 +242,7 @@ Partial Public Class Form81
             End If
         End If
         If TextBox7.Text <> "" Then
-            If Int32.Parse(TextBox7.Text) < 1 Or Int32.Parse(TextBox7.Text) > 10 Then
+            If Not Int32.TryParse(TextBox7.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox7.Text = ""
                 TextBox7.Focus()
@@ -250,7 +250,7 @@ Partial Public Class Form81
             End If
         End If
         If TextBox8.Text <> "" Then
-            If Int32.Parse(TextBox8.Text) < 1 Or Int32.Parse(TextBox8.Text) > 10 Then
+            If Not Int32.TryParse(TextBox8.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox8.Text = ""
                 TextBox8.Focus()
@@ -280,10 +280,10 @@ Partial Public Class Form81
         End If
     End Sub
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
-        Dim i, a As Integer
+        Dim i, a, n As Integer
         ' Only TextBox3 to TextBox6 are checked before Form87 opens.
         If TextBox3.Text <> "" Then
-            If Int32.Parse(TextBox3.Text) < 1 Or Int32.Parse(TextBox3.Text) > 10 Then
+            If Not Int32.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -291,7 +291,7 @@ Partial Public Class Form81
             End If
         End If
         If TextBox4.Text <> "" Then
-            If Int32.Parse(TextBox4.Text) < 1 Or Int32.Parse(TextBox4.Text) > 10 Then
+            If Not Int32.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -299,7 +299,7 @@ Partial Public Class Form81
             End If
         End If
         If TextBox5.Text <> "" Then
-            If Int32.Parse(TextBox5.Text) < 1 Or Int32.Parse(TextBox5.Text) > 10 Then
+            If Not Int32.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -307,7 +307,7 @@ Partial Public Class Form81
             End If
         End If
         If TextBox6.Text <> "" Then
-            If Int32.Parse(TextBox6.Text) < 1 Or Int32.Parse(TextBox6.Text) > 10 Then
+            If Not Int32.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
