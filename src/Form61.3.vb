@@ -399,15 +399,14 @@ Partial Public Class Form61
     End Sub
 
     ''' <summary>
-    ''' Returns a*b divided by their largest common divisor. Only divisors up to 400 are tried, so
-    ''' the result is the least common multiple only when that divisor is at most 400. For example,
+    ''' Returns a*b divided by their largest common divisor, the least common multiple. For example,
     ''' 4 and 6 give x = 2, so 2*3*2 = 12.
     ''' </summary>
     Function Smallbai(aa As Integer, bb As Integer) As Integer                                                              '追加プラス（255）
         Dim rr, x As Integer
-        For rr = 1 To 400
+        For rr = 1 To Math.Max(Math.Max(Math.Abs(aa), Math.Abs(bb)), 1)
             ' With a 0 argument every rr divides it, so x becomes the largest divisor of the other
-            ' value up to 400 and the result is 0.
+            ' value and the result is 0.
             If aa Mod rr = 0 And bb Mod rr = 0 Then
                 x = rr
             End If
