@@ -1036,7 +1036,7 @@ Public Class Form71
 
 
     ''' <summary>
-    ''' Returns the least common multiple, found through the largest common divisor up to 400.
+    ''' Returns the least common multiple, found through the largest common divisor.
     ''' Example 4 and 6: the divisor is 2, so the result is 2 × 3 × 2 = 12. If one argument is 0,
     ''' the result is 0.
     ''' </summary>
@@ -1044,7 +1044,7 @@ Public Class Form71
 
         Dim kouvai As Integer
         Dim rei As Integer
-        For tank As Integer = 1 To 400
+        For tank As Integer = 1 To Math.Max(Math.Max(Math.Abs(aa), Math.Abs(bb)), 1)
             If aa Mod tank = 0 And bb Mod tank = 0 Then
                 kouvai = tank
             End If
