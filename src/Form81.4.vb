@@ -365,15 +365,14 @@ Partial Public Class Form81
         bm.Dispose()
     End Sub
     ''' <summary>
-    ''' Returns a common multiple of aa and bb by dividing out their largest common divisor up to
-    ''' 400. For 12 and 18, k is 6 and the result is 2 * 3 * 6 = 36. It is the least common multiple
-    ''' only when the greatest common divisor is at most 400. A zero input gives 0.
+    ''' Returns the least common multiple of aa and bb by dividing out their largest common divisor.
+    ''' For 12 and 18, k is 6 and the result is 2 * 3 * 6 = 36. A zero input gives 0.
     ''' </summary>
     Function Smallbai(ByVal aa As Integer, ByVal bb As Integer) As Integer
         Dim i, j As Integer
         Dim k As Integer
 
-        For i = 1 To 400
+        For i = 1 To Math.Max(Math.Max(Math.Abs(aa), Math.Abs(bb)), 1)
             If aa Mod i = 0 And bb Mod i = 0 Then
                 k = i
             End If
