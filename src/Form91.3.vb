@@ -627,10 +627,9 @@ Partial Public Class Form91
         Dim aa2 As Integer
         Dim bb2 As Integer
 
-        ' Only divisors up to 400 are tried, so the result is the least common multiple only when
-        ' the true gcd is at most 400. 1 always divides, so i47 is at least 1. If both inputs are
-        ' 0, i47 ends at 400.
-        For ijj = 1 To 400
+        ' Divisors up to the larger absolute value are tried, so i47 is the gcd. 1 always divides,
+        ' so i47 is at least 1.
+        For ijj = 1 To Math.Max(Math.Max(Math.Abs(aa), Math.Abs(bb)), 1)
             If aa Mod ijj = 0 And bb Mod ijj = 0 Then
                 i47 = ijj
             End If
