@@ -1187,6 +1187,9 @@ Public Class Form71
                                 Else
                                     kotae = (sosu(tank) * sosu(tank) * sosu(tank)).ToString & "^"
                                 End If
+                            Case Else
+                                kotae = CLng(sosu(tank) ^ (siji(tank) \ 2)).ToString & "^"
+                                If siji(tank) Mod 2 = 1 Then kotae = kotae & "×" & sosu(tank)
                         End Select
                     End If
                 Else
@@ -1222,6 +1225,9 @@ Public Class Form71
                                 Else
                                     kotae = kotae & "×" & (sosu(tank) * sosu(tank) * sosu(tank)).ToString & "^"
                                 End If
+                            Case Else
+                                kotae = kotae & "×" & CLng(sosu(tank) ^ (siji(tank) \ 2)).ToString & "^"
+                                If siji(tank) Mod 2 = 1 Then kotae = kotae & "×" & sosu(tank)
                         End Select
                     End If
                 End If
