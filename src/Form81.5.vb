@@ -149,6 +149,9 @@ Partial Public Class Form81
                                         st = (su(i) * su(i) * su(i)).ToString & "^"
                                     End If
                                 End If
+                            Case Else
+                                st = CLng(su(i) ^ (sho(i) \ 2)).ToString & "^"
+                                If sho(i) Mod 2 = 1 Then st = st & "×" & su(i)
                         End Select
                     End If
                 Else   ' st <>""のとき
@@ -190,6 +193,9 @@ Partial Public Class Form81
                                         st = st & "×" & (su(i) * su(i) * su(i)).ToString & "^"
                                     End If
                                 End If
+                            Case Else
+                                st = st & "×" & CLng(su(i) ^ (sho(i) \ 2)).ToString & "^"
+                                If sho(i) Mod 2 = 1 Then st = st & "×" & su(i)
                         End Select
                     End If
                 End If
