@@ -14,7 +14,7 @@ Partial Public Class Form91
     End Sub
     ''' <summary>
     ''' Builds the factorisation text of num over the primes 2 to 109, in increasing order, joined
-    ''' by "×". Factors above 109 stay in num and are left out. Only exponents 1 to 6 produce text.
+    ''' by "×". Factors above 109 stay in num and are left out. Exponents above 6 are written as squares, e.g. 2⁷ gives "8^×2".
     ''' Example: 72 = 2³×3² gives "2~×3^".
     ''' </summary>
     Public Function Soinsubunkai(ByVal num As Integer) As String
@@ -104,6 +104,9 @@ Partial Public Class Form91
                                 Else
                                     s = (SS(i) * SS(i) * SS(i)).ToString & "^"
                                 End If
+                            Case Else
+                                s = CLng(SS(i) ^ (suii(i) \ 2)).ToString & "^"
+                                If suii(i) Mod 2 = 1 Then s = s & "×" & SS(i)
                         End Select
                     End If
                 Else
@@ -141,6 +144,9 @@ Partial Public Class Form91
                                 Else
                                     s = s & "×" & (SS(i) * SS(i) * SS(i)).ToString & "^"
                                 End If
+                            Case Else
+                                s = s & "×" & CLng(SS(i) ^ (suii(i) \ 2)).ToString & "^"
+                                If suii(i) Mod 2 = 1 Then s = s & "×" & SS(i)
                         End Select
                     End If
                 End If
