@@ -301,7 +301,6 @@ Partial Public Class Form61
                         Else
                             If ru = False Then
                                 g.DrawString(s2.Substring(j, 1), fnt, Brushes.Black, xx + gs + 5 + 15 * j, 23 + yy - 12)
-                                g.DrawString(s2.Substring(j, 1), fnt, Brushes.Black, xx + gs + 5 + 15 * j, 23 + yy - 12)
                             Else
                                 g.DrawString(s2.Substring(j, 1), fnt, Brushes.Black, xx + gs + 5 + 15 * j, 23 + yy - 8)
                             End If
