@@ -269,7 +269,6 @@ Partial Public Class Form61
                         Else
                             If spl = False Then
                                 g3.DrawString(svx.Substring(z, 1), fnt, Brushes.Black, xx + spp + 5 + 15 * z, 23 + yy - 12)
-                                g3.DrawString(svx.Substring(z, 1), fnt, Brushes.Black, xx + spp + 5 + 15 * z, 23 + yy - 12)
                             Else
                                 g3.DrawString(svx.Substring(z, 1), fnt, Brushes.Black, xx + spp + 5 + 15 * z, 23 + yy - 8)
                             End If
