@@ -577,7 +577,6 @@ step100:
                                     Else
                                         If keisan_f = False Then
                                             g.DrawString(c5.Substring(f2, 1), fonttype1, Brushes.Black, xx + d + 5 + 15 * f2, 23 + yy - 12)
-                                            g.DrawString(c5.Substring(f2, 1), fonttype1, Brushes.Black, xx + d + 5 + 15 * f2, 23 + yy - 12)
                                         Else
                                             g.DrawString(c5.Substring(f2, 1), fonttype1, Brushes.Black, xx + d + 5 + 15 * f2, 23 + yy - 8)
                                         End If
