@@ -492,7 +492,6 @@ re2:
                                     Else
                                         If sw = False Then
                                             g.DrawString(pt.Substring(i2, 1), fonttype1, Brushes.Black, xx + r2 + 5 + (15 * i2), 23 + yy - 12)
-                                            g.DrawString(pt.Substring(i2, 1), fonttype1, Brushes.Black, xx + r2 + 5 + (15 * i2), 23 + yy - 12)
                                         Else
                                             g.DrawString(pt.Substring(i2, 1), fonttype1, Brushes.Black, xx + r2 + 5 + (15 * i2), 23 + yy - 8)
 
