@@ -469,7 +469,6 @@ Public Class Form64
                             g.DrawLine(pen1b, xx + xn + 15 + 15 * (rn + 1), 25 + yy - 9, xx + xn + 15 + 15 * (rn + 1) + 25, 25 + yy - 9)
                         ElseIf ruuto = False Then
                             g.DrawString(gaisuuE.Substring(rn, 1), fonttype1, Brushes.Black, xx + xn + 5 + 15 * rn, 23 + yy - 12)    'P=2, P=1.75
-                            g.DrawString(gaisuuE.Substring(rn, 1), fonttype1, Brushes.Black, xx + xn + 5 + 15 * rn, 23 + yy - 12)    'P=2, P=1.75
                         Else
                             g.DrawString(gaisuuE.Substring(rn, 1), fonttype1, Brushes.Black, xx + xn + 5 + 15 * rn, 23 + yy - 8)    'P=2, P=1.75
                         End If
