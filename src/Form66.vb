@@ -584,7 +584,6 @@ Public Class Form66
                                                                                                                             ' characters sit at the normal yy - 12 height.
                                                                                                                             If sentakkai = False Then
                                                                                                                                 g.DrawString(stsp2.Substring(iii, 1), fonttype1, Brushes.Black, xx + jj + 5 + 15 * iii, 23 + yy - 12)
-                                                                                                                                g.DrawString(stsp2.Substring(iii, 1), fonttype1, Brushes.Black, xx + jj + 5 + 15 * iii, 23 + yy - 12)
                                                                                                                             Else
                                                                                                                                 g.DrawString(stsp2.Substring(iii, 1), fonttype1, Brushes.Black, xx + jj + 5 + 15 * iii, 23 + yy - 8)
                                                                                                                             End If
