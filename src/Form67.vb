@@ -455,7 +455,6 @@ Public Class Form67
                         Else
                             If fl = False Then
                                 g.DrawString(no5.Substring(p1, 1), fonttype1, Brushes.Black, xx + kao + 5 + 15 * p1, 23 + yy - 12)
-                                g.DrawString(no5.Substring(p1, 1), fonttype1, Brushes.Black, xx + kao + 5 + 15 * p1, 23 + yy - 12)
                             Else
                                 g.DrawString(no5.Substring(p1, 1), fonttype1, Brushes.Black, xx + kao + 5 + 15 * p1, 23 + yy - 8)
                             End If
