@@ -469,7 +469,6 @@ Public Class Form71
                                     Else
                                         If henka = False Then
                                             g.DrawString(siki2b.Substring(tank2, 1), fnt, Brushes.Black, xx + xn + 5 + 15 * tank2, 23 + yy - 12)
-                                            g.DrawString(siki2b.Substring(tank2, 1), fnt, Brushes.Black, xx + xn + 5 + 15 * tank2, 23 + yy - 12)
                                         Else
                                             g.DrawString(siki2b.Substring(tank2, 1), fnt, Brushes.Black, xx + xn + 5 + 15 * tank2, 23 + yy - 8)
                                         End If
@@ -896,7 +895,6 @@ Public Class Form71
                                     g3.DrawLine(pen1b, xx + xn + 15 + 15 * (tank2 + 1), 25 + yy - 9, xx + xn + 15 + 15 * (tank2 + 1) + 25, 25 + yy - 9)
                                 Else
                                     If henka = False Then
-                                        g3.DrawString(siki2b.Substring(tank2, 1), fnt, Brushes.Black, xx + xn + 5 + 15 * tank2, 23 + yy - 12)
                                         g3.DrawString(siki2b.Substring(tank2, 1), fnt, Brushes.Black, xx + xn + 5 + 15 * tank2, 23 + yy - 12)
                                     Else
                                         g3.DrawString(siki2b.Substring(tank2, 1), fnt, Brushes.Black, xx + xn + 5 + 15 * tank2, 23 + yy - 8)
