@@ -650,7 +650,6 @@ Public Class Form72
                                                                                                                                     Else
                                                                                                                                         If sflag1 = False Then
                                                                                                                                             g.DrawString(hamiabzx.Substring(kk1, 1), fonttype1, Brushes.Black, xx + gx + 5 + 15 * kk1, 23 + yy - 12)
-                                                                                                                                            g.DrawString(hamiabzx.Substring(kk1, 1), fonttype1, Brushes.Black, xx + gx + 5 + 15 * kk1, 23 + yy - 12)
                                                                                                                                         Else
                                                                                                                                             g.DrawString(hamiabzx.Substring(kk1, 1), fonttype1, Brushes.Black, xx + gx + 5 + 15 * kk1, 23 + yy - 8)
                                                                                                                                         End If
