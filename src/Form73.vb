@@ -653,7 +653,6 @@ ByVal iLength As Integer) As String
                                                                                                                                     Else
                                                                                                                                         If f = False Then
                                                                                                                                             g.DrawString(q.Substring(mm, 1), fonttype1, Brushes.Black, xx + sl + 5 + 15 * mm, 23 + yy - 12)
-                                                                                                                                            g.DrawString(q.Substring(mm, 1), fonttype1, Brushes.Black, xx + sl + 5 + 15 * mm, 23 + yy - 12)
                                                                                                                                         Else
                                                                                                                                             g.DrawString(q.Substring(mm, 1), fonttype1, Brushes.Black, xx + sl + 5 + 15 * mm, 23 + yy - 8)
                                                                                                                                         End If
