@@ -523,7 +523,6 @@ Public Class Form74
                                 ' end of a fraction. It stays set until a Ý is read.
                                 If ru = False Then
                                     g.DrawString(iki2.Substring(sarashita, 1), fonttype1, Brushes.Black, xx + gyousa + 5 + 15 * sarashita, 23 + yy - 12)
-                                    g.DrawString(iki2.Substring(sarashita, 1), fonttype1, Brushes.Black, xx + gyousa + 5 + 15 * sarashita, 23 + yy - 12)
                                 Else
                                     g.DrawString(iki2.Substring(sarashita, 1), fonttype1, Brushes.Black, xx + gyousa + 5 + 15 * sarashita, 23 + yy - 8)
 
