@@ -630,7 +630,6 @@ Public Class Form76
                                                                                                                                     Else
                                                                                                                                         If flg = False Then
                                                                                                                                             g.DrawString(stu.Substring(ik, 1), fonttype1, Brushes.Black, xx + han + 5 + 15 * ik, 23 + yy - 12) 'パーセント表示のため
-                                                                                                                                            g.DrawString(stu.Substring(ik, 1), fonttype1, Brushes.Black, xx + han + 5 + 15 * ik, 23 + yy - 12) 'パーセント表示のため
                                                                                                                                         Else
 
 
