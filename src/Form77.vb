@@ -510,7 +510,6 @@ ByVal e As Printing.PrintPageEventArgs)
                                 Else
                                     If beki = False Then
                                         g.DrawString(bb.Substring(s, 1), fonttype1, Brushes.Black, xx + x1 + 5 + 15 * s, 23 + yy - 12)
-                                        g.DrawString(bb.Substring(s, 1), fonttype1, Brushes.Black, xx + x1 + 5 + 15 * s, 23 + yy - 12)
                                     Else
                                         g.DrawString(bb.Substring(s, 1), fonttype1, Brushes.Black, xx + x1 + 5 + 15 * s, 23 + yy - 8)
                                     End If
