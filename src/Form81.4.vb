@@ -249,7 +249,6 @@ Partial Public Class Form81
                         Else
                             If allr5 = False Then
                                 g3.DrawString(x.Substring(rusu, 1), fnt, Brushes.Black, xx + yoko1 + 5 + 15 * rusu, 23 + yy - 12)
-                                g3.DrawString(x.Substring(rusu, 1), fnt, Brushes.Black, xx + yoko1 + 5 + 15 * rusu, 23 + yy - 12)
                             Else
                                 g3.DrawString(x.Substring(rusu, 1), fnt, Brushes.Black, xx + yoko1 + 5 + 15 * rusu, 23 + yy - 8)
                             End If
