@@ -403,7 +403,6 @@ Partial Public Class Form91
                                                                                                                         Else
                                                                                                                             If ruikei = False Then
                                                                                                                                 g3.DrawString(str11.Substring(i36, 1), fnt, Brushes.Black, xx + i3 + 5 + 15 * i36, 23 + yy - 12)
-                                                                                                                                g3.DrawString(str11.Substring(i36, 1), fnt, Brushes.Black, xx + i3 + 5 + 15 * i36, 23 + yy - 12)
                                                                                                                             Else
                                                                                                                                 g3.DrawString(str11.Substring(i36, 1), fnt, Brushes.Black, xx + i3 + 5 + 15 * i36, 23 + yy - 8)
 
