@@ -228,9 +228,9 @@ Partial Public Class Form101
                 If Not (.Image Is Nothing) Then
                     ' Passing True keeps the image on the clipboard after the program exits.
                     Clipboard.SetDataObject(.Image, True)
+                    MessageBox.Show("クリックボードにコピーしました。")
                 End If
             End With
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
 
