@@ -459,11 +459,11 @@ Partial Public Class Form101
     End Sub
     '最小公倍数を求めるファンクション
     Function Smallbai(ByVal aa As Integer, ByVal bb As Integer) As Integer
-        ' bai ends as the largest common divisor of aa and bb no greater than 400, and (aa / bai)
+        ' bai ends as the greatest common divisor of aa and bb, and (aa / bai)
         ' * (bb / bai) * bai is the least common multiple. For 12 and 18, bai = 6 and the result
         ' is 2 * 3 * 6 = 36. With aa = 0 the result is 0.
         Dim bai, x As Integer
-        For x = 1 To 400
+        For x = 1 To Math.Max(Math.Max(Math.Abs(aa), Math.Abs(bb)), 1)
             If aa Mod x = 0 And bb Mod x = 0 Then
                 bai = x
             End If
