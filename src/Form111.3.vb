@@ -270,6 +270,14 @@ Partial Public Class Form111
                         End If
 
                     Next
+                    If L = 6 Then
+                        J = S + 5
+                        If J > U And U > 0 Then
+                            g3.DrawLine(pen1b, K, yy - 11, U, yy - 11)
+                        Else
+                            g3.DrawLine(pen1b, K, yy - 11, J, yy - 11)
+                        End If
+                    End If
                     For M = 0 To jyou2.Length - 1
                         If jyou2.Substring(M, 1) >= "a" And jyou2.Substring(M, 1) <= "z" Then
                             g3.DrawString(jyou2.Substring(M, 1), fntcc, Brushes.Black, xx + A + 5 + 15 * M, (23) + yy - 12 - 5 + 2)
