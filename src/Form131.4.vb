@@ -64,8 +64,7 @@ Partial Public Class Form131
 
         suu = 0
 
-        ' sskoho is the highest exponent tested for each prime. Select Case takes the first
-        ' matching branch, so index 26 falls in "12 To 26" and gets 4; only 27 to 30 get 3.
+        ' sskoho is the highest exponent tested for each prime.
         For i As Integer = 2 To 30
             Select Case i
                 Case 2 : sskoho = 20
@@ -73,8 +72,8 @@ Partial Public Class Form131
                 Case 4 : sskoho = 9
                 Case 5 : sskoho = 8
                 Case 6 To 11 : sskoho = 6
-                Case 12 To 26 : sskoho = 4
-                Case 26 To 30 : sskoho = 3
+                Case 12 To 26 : sskoho = 6
+                Case 26 To 30 : sskoho = 6
             End Select
             suu = 0
             ' The last j that divides wins, and that is the full exponent because p^j dividing num
@@ -131,6 +130,9 @@ Partial Public Class Form131
                             Else
                                 Soinsubunkai = (soin(i) * soin(i) * soin(i)).ToString & "^"
                             End If
+                        Case Else
+                            Soinsubunkai = CLng(soin(i) ^ (skoho(i) \ 2)).ToString & "^"
+                            If skoho(i) Mod 2 = 1 Then Soinsubunkai = Soinsubunkai & "×" & soin(i)
 
                     End Select
                 Else
@@ -162,6 +164,9 @@ Partial Public Class Form131
                             Else
                                 Soinsubunkai = Soinsubunkai & "×" & (soin(i) * soin(i) * soin(i)).ToString & "^"
                             End If
+                        Case Else
+                            Soinsubunkai = Soinsubunkai & "×" & CLng(soin(i) ^ (skoho(i) \ 2)).ToString & "^"
+                            If skoho(i) Mod 2 = 1 Then Soinsubunkai = Soinsubunkai & "×" & soin(i)
                     End Select
 
                 End If
