@@ -44,6 +44,8 @@ Partial Public Class Form141
         gb3.DrawString("{", fntc, Brushes.Black, 0, 0)
         ' Same as Kakko, but draws onto g instead of g3.
         g.DrawImage(bmp3, xx - 10, yy - 13, 30, bai)
+        gb3.Dispose()
+        bmp3.Dispose()
     End Sub
 
 #End Region
