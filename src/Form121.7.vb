@@ -608,7 +608,7 @@ Partial Public Class Form121
         ' Empty boxes pass. The first filled box outside 1..10 is cleared and focused, and no form
         ' is opened.
         If TextBox3.Text <> "" Then
-            If Integer.Parse(TextBox3.Text) < 1 Or Integer.Parse(TextBox3.Text) > 10 Then
+            If OutOfRange(TextBox3.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -617,7 +617,7 @@ Partial Public Class Form121
 
         End If
         If TextBox4.Text <> "" Then
-            If Integer.Parse(TextBox4.Text) < 1 Or Integer.Parse(TextBox4.Text) > 10 Then
+            If OutOfRange(TextBox4.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -626,7 +626,7 @@ Partial Public Class Form121
 
         End If
         If TextBox5.Text <> "" Then
-            If Integer.Parse(TextBox5.Text) < 1 Or Integer.Parse(TextBox5.Text) > 10 Then
+            If OutOfRange(TextBox5.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -635,7 +635,7 @@ Partial Public Class Form121
 
         End If
         If TextBox6.Text <> "" Then
-            If Integer.Parse(TextBox6.Text) < 1 Or Integer.Parse(TextBox6.Text) > 10 Then
+            If OutOfRange(TextBox6.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
@@ -644,7 +644,7 @@ Partial Public Class Form121
 
         End If
         If TextBox7.Text <> "" Then
-            If Integer.Parse(TextBox7.Text) < 1 Or Integer.Parse(TextBox7.Text) > 10 Then
+            If OutOfRange(TextBox7.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox7.Text = ""
                 TextBox7.Focus()
@@ -653,7 +653,7 @@ Partial Public Class Form121
 
         End If
         If TextBox8.Text <> "" Then
-            If Integer.Parse(TextBox8.Text) < 1 Or Integer.Parse(TextBox8.Text) > 10 Then
+            If OutOfRange(TextBox8.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox8.Text = ""
                 TextBox8.Focus()
@@ -689,7 +689,7 @@ Partial Public Class Form121
 
         ' Only TextBox3 to TextBox6 are checked before Form127 opens.
         If TextBox3.Text <> "" Then
-            If Integer.Parse(TextBox3.Text) < 1 Or Integer.Parse(TextBox3.Text) > 10 Then
+            If OutOfRange(TextBox3.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -698,7 +698,7 @@ Partial Public Class Form121
 
         End If
         If TextBox4.Text <> "" Then
-            If Integer.Parse(TextBox4.Text) < 1 Or Integer.Parse(TextBox4.Text) > 10 Then
+            If OutOfRange(TextBox4.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -707,7 +707,7 @@ Partial Public Class Form121
 
         End If
         If TextBox5.Text <> "" Then
-            If Integer.Parse(TextBox5.Text) < 1 Or Integer.Parse(TextBox5.Text) > 10 Then
+            If OutOfRange(TextBox5.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -716,7 +716,7 @@ Partial Public Class Form121
 
         End If
         If TextBox6.Text <> "" Then
-            If Integer.Parse(TextBox6.Text) < 1 Or Integer.Parse(TextBox6.Text) > 10 Then
+            If OutOfRange(TextBox6.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
@@ -743,4 +743,9 @@ Partial Public Class Form121
     Private Sub Button16_Click(sender As Object, e As EventArgs) Handles Button16.Click
         Call Mon12()
     End Sub
+
+    Private Function OutOfRange(s As String) As Boolean
+        Dim v As Integer
+        Return Not Int32.TryParse(s, v) OrElse v < 1 OrElse v > 10
+    End Function
 End Class
