@@ -929,7 +929,7 @@ Partial Public Class Form151
         Call syoki()
         miti(1) = 2 '式　回答の数
         mkind0 = 3
-        monst(0) = "次の式を展開しなさい。"
+        monst(0) = "次の式を因数分解しなさい。"
         Dim sxa, sxb, sx, sxc As String
         Dim s1, s2, s3, s4, s5, s6, s7 As String
         Dim a, b, c, d As Integer
@@ -1069,7 +1069,7 @@ Partial Public Class Form151
         Call syoki()
         miti(1) = 2 '式　回答の数
         mkind0 = 3
-        monst(0) = "次の式を展開しなさい。"
+        monst(0) = "次の式を因数分解しなさい。"
         Dim sxa, sxb, sx, sxc As String
         Dim s1, s2, s3, s4, s5, s6, s7 As String
         Dim a, b, c, d As Integer
@@ -1199,7 +1199,7 @@ Partial Public Class Form151
         Call syoki()
         miti(1) = 2 '式　回答の数
         mkind0 = 3
-        monst(0) = "次の式を展開しなさい。"
+        monst(0) = "次の式を因数分解しなさい。"
         Dim sxa, sxb As String
         Dim sx, stmp As String
         Dim s3, s4 As String
