@@ -312,7 +312,6 @@ Partial Public Class Form101
                         Else
                             If bottom = False Then
                                 g3.DrawString(st2.Substring(k, 1), fnt, Brushes.Black, xx + x + 5 + (15 * k), 23 + yy - 12)
-                                g3.DrawString(st2.Substring(k, 1), fnt, Brushes.Black, xx + x + 5 + (15 * k), 23 + yy - 12)
                             Else
                                 g3.DrawString(st2.Substring(k, 1), fnt, Brushes.Black, xx + x + 5 + (15 * k), 23 + yy - 8)
                             End If
