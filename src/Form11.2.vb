@@ -309,7 +309,6 @@ Partial Public Class Form11
                             Else
                                 If karei = False Then
                                     g3.DrawString(bun2.Substring(kk, 1), fnt, Brushes.Black, xx + a + 5 + (15 * kk), 23 + yy - 12)
-                                    g3.DrawString(bun2.Substring(kk, 1), fnt, Brushes.Black, xx + a + 5 + (15 * kk), 23 + yy - 12)
 
                                 Else
                                     g3.DrawString(bun2.Substring(kk, 1), fnt, Brushes.Black, xx + a + 5 + (15 * kk), 23 + yy - 8)
