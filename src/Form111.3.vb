@@ -298,7 +298,6 @@ Partial Public Class Form111
                         Else
                             If ruu = False Then
                                 g3.DrawString(jyou2.Substring(M, 1), fnt, Brushes.Black, xx + A + 5 + 15 * M, (23) + yy - 12)
-                                g3.DrawString(jyou2.Substring(M, 1), fnt, Brushes.Black, xx + A + 5 + 15 * M, (23) + yy - 12)
 
                             Else
                                 g3.DrawString(jyou2.Substring(M, 1), fnt, Brushes.Black, xx + A + 5 + 15 * M, (23) + yy - 8)
