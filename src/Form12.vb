@@ -549,7 +549,6 @@ Public Class Form12
                                                                                                                             If underbar = False Then
 
                                                                                                                                 g.DrawString(s2.Substring(i3, 1), fonttype1, Brushes.Black, xx + xa + 5 + 15 * i3, 23 + yy - 12)
-                                                                                                                                g.DrawString(s2.Substring(i3, 1), fonttype1, Brushes.Black, xx + xa + 5 + 15 * i3, 23 + yy - 12)
                                                                                                                             Else
                                                                                                                                 g.DrawString(s2.Substring(i3, 1), fonttype1, Brushes.Black, xx + xa + 5 + 15 * i3, 23 + yy - 8)
                                                                                                                             End If
