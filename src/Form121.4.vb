@@ -286,7 +286,6 @@ Partial Public Class Form121
                         Else
                             If flag = False Then
                                 g3.DrawString(ss2.Substring(ddd, 1), fnt, Brushes.Black, xx + aa + 5 + 15 * ddd, 23 + yy - 12)
-                                g3.DrawString(ss2.Substring(ddd, 1), fnt, Brushes.Black, xx + aa + 5 + 15 * ddd, 23 + yy - 12)
                             Else
                                 g3.DrawString(ss2.Substring(ddd, 1), fnt, Brushes.Black, xx + aa + 5 + 15 * ddd, 23 + yy - 8)
                             End If
