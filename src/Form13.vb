@@ -501,7 +501,6 @@ Public Class Form13
                                         Else
                                             If minus = False Then
                                                 g.DrawString(ueji.Substring(i4, 1), fonttype1, Brushes.Black, xx + la + 5 + (15 * i4), 23 + yy - 12)
-                                                g.DrawString(ueji.Substring(i4, 1), fonttype1, Brushes.Black, xx + la + 5 + (15 * i4), 23 + yy - 12)
                                             Else
                                                 g.DrawString(ueji.Substring(i4, 1), fonttype1, Brushes.Black, xx + la + 5 + (15 * i4), 23 + yy - 8)
                                             End If
