@@ -429,7 +429,6 @@ Partial Public Class Form131
 
                                                                                                                             If bk = False Then
                                                                                                                                 g3.DrawString(sstr2.Substring(r, 1), fnt, Brushes.Black, xx + i + 5 + 15 * r, 23 + yy - 12)
-                                                                                                                                g3.DrawString(sstr2.Substring(r, 1), fnt, Brushes.Black, xx + i + 5 + 15 * r, 23 + yy - 12)
                                                                                                                             Else
                                                                                                                                 g3.DrawString(sstr2.Substring(r, 1), fnt, Brushes.Black, xx + i + 5 + 15 * r, 23 + yy - 8)
                                                                                                                             End If
