@@ -481,7 +481,6 @@ Public Class Form14
                                 Else
                                     If kai1 = False Then
                                         g.DrawString(stdata2.Substring(col, 1), fonttype1, Brushes.Black, xx + sa + 5 + 15 * col, 23 + yy - 12)
-                                        g.DrawString(stdata2.Substring(col, 1), fonttype1, Brushes.Black, xx + sa + 5 + 15 * col, 23 + yy - 12)
                                     Else
                                         g.DrawString(stdata2.Substring(col, 1), fonttype1, Brushes.Black, xx + sa + 5 + 15 * col, 23 + yy - 8)
                                     End If
