@@ -315,7 +315,6 @@ Partial Public Class Form141
                                         Else
                                             If Not kanji Then
                                                 g3.DrawString(q.Substring(j2, 1), fnt, Brushes.Black, xx + a + 5 + 15 * j2, 23 + yy - 12)
-                                                g3.DrawString(q.Substring(j2, 1), fnt, Brushes.Black, xx + a + 5 + 15 * j2, 23 + yy - 12)
                                             Else
                                                 g3.DrawString(q.Substring(j2, 1), fnt, Brushes.Black, xx + a + 5 + 15 * j2, 23 + yy - 8)
                                             End If
