@@ -311,7 +311,6 @@ Partial Public Class Form151
                         Else
                             If ku = 0 Then
                                 g3.DrawString(st2.Substring(ii, 1), fnt, Brushes.Black, xx + k + 5 + 15 * ii, 23 + yy - 12)
-                                g3.DrawString(st2.Substring(ii, 1), fnt, Brushes.Black, xx + k + 5 + 15 * ii, 23 + yy - 12)
                             Else
                                 g3.DrawString(st2.Substring(ii, 1), fnt, Brushes.Black, xx + k + 5 + 15 * ii, 23 + yy - 8)
                             End If
