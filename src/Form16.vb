@@ -492,7 +492,6 @@ Public Class Form16
                             Else
                                 If ruu = False Then
                                     g.DrawString(st3.Substring(k, 1), fonttype1, Brushes.Black, xx + xx1 + 5 + 15 * k, 23 + yy - 12)
-                                    g.DrawString(st3.Substring(k, 1), fonttype1, Brushes.Black, xx + xx1 + 5 + 15 * k, 23 + yy - 12)
                                 Else
                                     g.DrawString(st3.Substring(k, 1), fonttype1, Brushes.Black, xx + xx1 + 5 + 15 * k, 23 + yy - 8)
                                 End If
