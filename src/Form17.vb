@@ -500,7 +500,6 @@ Public Class Form17
                                         g.DrawLine(pen1b, xx + ccc + 15 + 15 * (i + 1), 25 + yy - 9, xx + ccc + 15 + 15 * (i + 1) + 25, 25 + yy - 9)
                                     ElseIf fff = False Then
                                         g.DrawString(num2.Substring(i, 1), fonttype1, Brushes.Black, xx + ccc + 5 + 15 * i, ((23 + yy) - 12))
-                                        g.DrawString(num2.Substring(i, 1), fonttype1, Brushes.Black, xx + ccc + 5 + 15 * i, ((23 + yy) - 12))
 
                                     Else
                                         g.DrawString(num2.Substring(i, 1), fonttype1, Brushes.Black, xx + ccc + 5 + 15 * i, ((23 + yy) - 8))
