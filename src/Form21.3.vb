@@ -361,7 +361,6 @@ Partial Public Class Form21
                             Else
                                 If hen1 = False Then
                                     g.DrawString(msi.Substring(n, 1), fnt, Brushes.Black, xx + i + 5 + (15 * n), 23 + yy - 12)
-                                    g.DrawString(msi.Substring(n, 1), fnt, Brushes.Black, xx + i + 5 + (15 * n), 23 + yy - 12)
                                 Else
                                     g.DrawString(msi.Substring(n, 1), fnt, Brushes.Black, xx + i + 5 + (15 * n), 23 + yy - 8)
                                 End If
