@@ -365,7 +365,6 @@ Partial Public Class Form21
 						Else
 							If shv = False Then
 								g3.DrawString(ast.Substring(d, 1), fnt, Brushes.Black, xx + a + 5 + 15 * d, 23 + yy - 12)
-								g3.DrawString(ast.Substring(d, 1), fnt, Brushes.Black, xx + a + 5 + 15 * d, 23 + yy - 12)
 							Else
 								g3.DrawString(ast.Substring(d, 1), fnt, Brushes.Black, xx + a + 5 + 15 * d, 23 + yy - 8)
 							End If
