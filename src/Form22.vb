@@ -450,7 +450,6 @@ Public Class Form22
                                 If jval = False Then
 
                                     g.DrawString(s12.Substring(ii, 1), fonttype1, Brushes.Black, xx + xs + 5 + 15 * ii, 23 + yy - 12)
-                                    g.DrawString(s12.Substring(ii, 1), fonttype1, Brushes.Black, xx + xs + 5 + 15 * ii, 23 + yy - 12)
                                 Else
 
                                     g.DrawString(s12.Substring(ii, 1), fonttype1, Brushes.Black, xx + xs + 5 + 15 * ii, 23 + yy - 8)
