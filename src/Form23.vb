@@ -563,7 +563,6 @@ Public Class Form23
 
                                                                                                                             If f = False Then
                                                                                                                                 g.DrawString(sp.Substring(stt, 1), fonttype1, Brushes.Black, xx + kks + 5 + (15 * stt), 23 + yy - 12)
-                                                                                                                                g.DrawString(sp.Substring(stt, 1), fonttype1, Brushes.Black, xx + kks + 5 + (15 * stt), 23 + yy - 12)
                                                                                                                             Else
 
                                                                                                                                 g.DrawString(sp.Substring(stt, 1), fonttype1, Brushes.Black, xx + kks + 5 + (15 * stt), 23 + yy - 8)
