@@ -456,7 +456,6 @@ Public Class Form24
                         Else
                             If pe = False Then
                                 g.DrawString(bunsuus.Substring(ch, 1), fonttype1, Brushes.Black, xx + ssu + 5 + 15 * ch, 23 + yy - 12)
-                                g.DrawString(bunsuus.Substring(ch, 1), fonttype1, Brushes.Black, xx + ssu + 5 + 15 * ch, 23 + yy - 12)
                             Else
                                 g.DrawString(bunsuus.Substring(ch, 1), fonttype1, Brushes.Black, xx + ssu + 5 + 15 * ch, 23 + yy - 8)
                             End If
