@@ -447,7 +447,6 @@ Public Class Form26
                             Else
                                 If (Not hutokuji) Then
                                     g.DrawString(s2.Substring(fracI2, 1), fonttype1, Brushes.Black, xx + iaa + 5 + 15 * fracI2, 23 + yy - 12)
-                                    g.DrawString(s2.Substring(fracI2, 1), fonttype1, Brushes.Black, xx + iaa + 5 + 15 * fracI2, 23 + yy - 12)
                                 Else
                                     g.DrawString(s2.Substring(fracI2, 1), fonttype1, Brushes.Black, xx + iaa + 5 + 15 * fracI2, 23 + yy - 8)
                                 End If
