@@ -530,7 +530,6 @@ Public Class Form27
                                                                                                                         Else
                                                                                                                             If mb = False Then
                                                                                                                                 g.DrawString(s2.Substring(c2, 1), fonttype1, Brushes.Black, xx + a + 5 + 15 * c2, 23 + +yy - 12)
-                                                                                                                                g.DrawString(s2.Substring(c2, 1), fonttype1, Brushes.Black, xx + a + 5 + 15 * c2, 23 + +yy - 12)
                                                                                                                             Else
                                                                                                                                 g.DrawString(s2.Substring(c2, 1), fonttype1, Brushes.Black, xx + a + 5 + 15 * c2, 23 + +yy - 8)
                                                                                                                             End If
