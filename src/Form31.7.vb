@@ -850,9 +850,9 @@ Partial Public Class Form31
                     ' Passing True asks Windows to keep the image on the clipboard after this
                     ' program exits.
                     Clipboard.SetDataObject(.Image, True)
+                    MessageBox.Show("クリックボードにコピーしました。")
                 End If
             End With
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
 
