@@ -228,9 +228,8 @@ Partial Public Class Form41
         If result = DialogResult.Yes Then
             With PictureBox1
                 ' Passing True keeps the image on the clipboard after the program exits.
-                If Not .Image Is Nothing Then Clipboard.SetDataObject(.Image, True)
+                If Not .Image Is Nothing Then Clipboard.SetDataObject(.Image, True) : MessageBox.Show("クリックボードにコピーしました。")
             End With
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
 
