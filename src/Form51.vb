@@ -2934,11 +2934,10 @@ Public Class Form51
                 If Not .Image Is Nothing Then
                     'Clipboardに設定する
                     Clipboard.SetDataObject(.Image, True)
+                    MessageBox.Show("クリックボードにコピーしました。")
                 End If
 
             End With
-
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
 
