@@ -963,9 +963,8 @@ Partial Public Class Form61
         If (result = DialogResult.Yes) Then
             With Me.PictureBox1
                 ' True keeps the image on the clipboard after the program exits.
-                If .Image IsNot Nothing Then Clipboard.SetDataObject(.Image, True)
+                If .Image IsNot Nothing Then Clipboard.SetDataObject(.Image, True) : MessageBox.Show("クリックボードにコピーしました。")
             End With
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
 
