@@ -2226,9 +2226,9 @@ Public Class Form71
             With PictureBox1
                 If Not .Image Is Nothing Then
                     Clipboard.SetDataObject(.Image, True)
+                    MessageBox.Show("クリックボードにコピーしました。")
                 End If
             End With
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
     '１問目
