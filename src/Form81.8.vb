@@ -31,9 +31,9 @@ Partial Public Class Form81
                 If Not (.Image Is Nothing) Then
                     ' Passing True keeps the image on the clipboard after the application exits.
                     Clipboard.SetDataObject(.Image, True)
+                    MessageBox.Show("クリックボードにコピーしました。")
                 End If
             End With
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
