@@ -422,9 +422,9 @@ Partial Public Class Form121
                 If Not .Image Is Nothing Then
                     ' True keeps the image on the clipboard after the program exits.
                     Clipboard.SetDataObject(.Image, True)
+                    MessageBox.Show("クリックボードにコピーしました。")
                 End If
             End With
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
 
