@@ -363,10 +363,10 @@ Partial Public Class Form131
                 If Not .Image Is Nothing Then
                     ' Passing True keeps the image on the clipboard after this program exits.
                     Clipboard.SetDataObject(.Image, True)
+                    'メッセージボックスを表示する
+                    MessageBox.Show("クリックボードにコピーしました。")
                 End If
             End With
-            'メッセージボックスを表示する
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
 
