@@ -705,11 +705,10 @@ Partial Public Class Form141
                 If Not .Image Is Nothing Then
                     ' クリップボードへコピー
                     Clipboard.SetDataObject(.Image, True)
+                    MessageBox.Show("クリックボードにコピーしました。")
                 End If
 
             End With
-
-            MessageBox.Show("クリックボードにコピーしました。")
         End If
     End Sub
 
