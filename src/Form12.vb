@@ -116,6 +116,7 @@ Public Class Form12
         ' assigned before the margins are set. The values become the document's defaults and are
         ' what the dialog first shows.
         psdlg.Document = pd
+        psdlg.EnableMetric = True
         '( 15 * 2.54 = 38 )  ...1inch = 2.54cm だから 1cm = 15 ~ 15.5
         ' 上、下、左、右の余白を1cmに設定
         psdlg.PageSettings.Margins.Top = 150
