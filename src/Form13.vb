@@ -100,6 +100,7 @@ Public Class Form13
         pdiag.Document = pd
         Dim pset As New PageSetupDialog()
         pset.Document = pd
+        pset.EnableMetric = True
         pset.PageSettings.Margins.Top = 150  '上余白
         pset.PageSettings.Margins.Bottom = 150 '下余白
         pset.PageSettings.Margins.Right = 150 '右余白
