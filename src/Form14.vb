@@ -121,6 +121,7 @@ Public Class Form14
         dlg.Document = pd
         Dim dlgPS As New PageSetupDialog()
         dlgPS.Document = pd
+        dlgPS.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 is 1.5 inches on each side. Document is
         ' assigned first, so PageSettings is pd's default page settings and these margins carry
         ' into ev.MarginBounds.
