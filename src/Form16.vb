@@ -122,6 +122,7 @@ Public Class Form16
         Dim pdi2 As New PageSetupDialog()
         'PrintDocumentオブジェクトと関連付ける
         pdi2.Document = pd
+        pdi2.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 is 1.5 inches on each side. They are set
         ' after Document is assigned because that assignment takes the page settings from the
         ' PrintDocument. The user can still change them in the dialog.
