@@ -123,6 +123,7 @@ Public Class Form17
         ' ======================================
         Dim dlgP As New PageSetupDialog
         dlgP.Document = pd
+        dlgP.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 is 1.5 in on every side. They are set
         ' before the dialog opens so it starts with these values.
         dlgP.PageSettings.Margins.Top = 150
