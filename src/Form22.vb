@@ -93,6 +93,7 @@ Public Class Form22
         dlgPrint.Document = docprint
         Dim dlgMySetup As New PageSetupDialog
         dlgMySetup.Document = docprint
+        dlgMySetup.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 gives 1.5 inches on each side.
         dlgMySetup.PageSettings.Margins.Top = 150
         dlgMySetup.PageSettings.Margins.Bottom = 150
