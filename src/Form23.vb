@@ -117,6 +117,7 @@ Public Class Form23
         pdi.Document = pd
         Dim psd As New PageSetupDialog()
         psd.Document = pd
+        psd.EnableMetric = True
 
         ' Margins are in hundredths of an inch, so 150 gives 1.5 inches on each side. Set before
         ' ShowDialog, they are the values the dialog opens with. Because psd.Document is pd, they
