@@ -103,6 +103,7 @@ Public Class Form24
         dlg.Document = pd
         Dim dlgPage As New PageSetupDialog()
         dlgPage.Document = pd
+        dlgPage.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 is 1.5 inches on each side. They are set
         ' before the page setup dialog shows them.
         dlgPage.PageSettings.Margins.Top = 150
