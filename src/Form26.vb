@@ -105,6 +105,7 @@ Public Class Form26
         Dim psd As New PageSetupDialog()
         ' 用紙設定で用いる PrintDocument オブジェクトを設定
         psd.Document = pd
+        psd.EnableMetric = True
         ' 用紙のマージンを設定
         psd.PageSettings.Margins.Top = 150
         psd.PageSettings.Margins.Bottom = 150
