@@ -124,6 +124,7 @@ Public Class Form27
         Dim psd As New PageSetupDialog()
         ' Both dialogs share pd, so choices from each reach the same document.
         psd.Document = pd
+        psd.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 means 1.5 inches on each side. They are set
         ' before page setup opens, so the dialog starts from these values.
         psd.PageSettings.Margins.Top = 150
