@@ -103,6 +103,7 @@ Public Class Form42
         '印刷ページ設定
         Dim pageSetUp As New PageSetupDialog
         pageSetUp.Document = pd
+        pageSetUp.EnableMetric = True
         ' Once Document is assigned, PageSettings is the document's DefaultPageSettings. Setting
         ' the margins here makes the page setup dialog open with them. The unit is hundredths of
         ' an inch, so 150 is 1.5 inches on each side.
