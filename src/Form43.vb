@@ -138,6 +138,7 @@ Public Class Form43
         Dim setup_dlg As New PageSetupDialog()
         'ページ設定印刷ドキュメント設定
         setup_dlg.Document = pd
+        setup_dlg.EnableMetric = True
         '余白設定
         setup_dlg.PageSettings.Margins.Top = 150
         ' All four margins are in hundredths of an inch, so 150 means 1.5 inches. They are set
