@@ -104,6 +104,7 @@ Public Class Form44
         pdlg.Document = pd
         Dim psetup As New PageSetupDialog
         psetup.Document = pd
+        psetup.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 is 1.5 inches on each side. They are set
         ' before the setup dialog so it opens with them.
         psetup.PageSettings.Margins.Top = 150
