@@ -111,6 +111,7 @@ Public Class Form46
         ' ページ設定ダイアログ
         Dim psdlg As New PageSetupDialog
         psdlg.Document = pd
+        psdlg.EnableMetric = True
 
         ' 余白初期値設定
         psdlg.PageSettings.Margins.Top = 150
