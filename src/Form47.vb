@@ -90,6 +90,7 @@ Public Class Form47
         pdialog.Document = pd
         Dim psdialog As New PageSetupDialog()
         psdialog.Document = pd
+        psdialog.EnableMetric = True
         ' PageSettings margins are in hundredths of an inch, so 150 is 1.5 inches on every side.
         psdialog.PageSettings.Margins.Top = 150
         psdialog.PageSettings.Margins.Bottom = 150
