@@ -117,6 +117,7 @@ Public Class Form52
 
         Dim psdialog As New PageSetupDialog()
         psdialog.Document = pd
+        psdialog.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 is 1.5 inches on each side. They are set
         ' before the page setup dialog opens, so it shows them as its starting values.
         psdialog.PageSettings.Margins.Top = 150
