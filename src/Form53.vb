@@ -99,6 +99,7 @@ Public Class Form53
 
         Dim pdpgs = New PageSetupDialog()
         pdpgs.Document = PRDocument
+        pdpgs.EnableMetric = True
 
         ' Margins are in hundredths of an inch, so 150 gives 1.5 inches on every side. They are
         ' set before the page setup dialog so the dialog opens with them.
