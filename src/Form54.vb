@@ -111,6 +111,7 @@ Public Class Form54
 
         Dim psD As New PageSetupDialog()
         psD.Document = pd
+        psD.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 is 1.5 in on each side. They are set before
         ' the page setup dialog so it opens with them.
         psD.PageSettings.Margins.Top = 150
