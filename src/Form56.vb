@@ -110,6 +110,7 @@ Public Class Form56
 
         Dim psd As New PageSetupDialog()
         psd.Document = pd
+        psd.EnableMetric = True
 
         ' Margins are in hundredths of an inch, so 150 is 1.5 inches on every side. The page setup
         ' dialog opens with these values.
