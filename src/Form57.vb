@@ -92,6 +92,7 @@ Public Class Form57
         pDialog.Document = pd
         Dim setting As New PageSetupDialog
         setting.Document = pd
+        setting.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 gives 1.5 inches on each side. They are set
         ' before the dialog opens so it shows them as defaults.
         setting.PageSettings.Margins.Top = 150
