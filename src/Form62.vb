@@ -115,6 +115,7 @@ Public Class Form62
         ' ページ設定
         Dim dlg As New PageSetupDialog ' ページ設定ダイアログ
         dlg.Document = pd ' ページ設定ダイアログをpdの設定にセット
+        dlg.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 is 1.5 in on each side. They are set on
         ' pd's page settings, and the page setup dialog shows them as starting values.
         dlg.PageSettings.Margins.Top = 150 ' 上余白
