@@ -107,6 +107,7 @@ Public Class Form63
         dlgPrint.Document = pd
         Dim dlgPageSetup As New PageSetupDialog()
         dlgPageSetup.Document = pd
+        dlgPageSetup.EnableMetric = True
         dlgPageSetup.PageSettings.Margins.Top = 150
         dlgPageSetup.PageSettings.Margins.Bottom = 150
         dlgPageSetup.PageSettings.Margins.Right = 150
