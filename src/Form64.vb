@@ -116,6 +116,7 @@ Public Class Form64
         'ページ設定のダイアログを表示する
         Dim ps As New PageSetupDialog()
         ps.Document = pd
+        ps.EnableMetric = True
 
         '印刷のマージン値指定
         ps.PageSettings.Margins.Top = 150
