@@ -112,6 +112,7 @@ Public Class Form66
         pdialog.Document = pd
         Dim ppdialog As New PageSetupDialog()
         ppdialog.Document = pd
+        ppdialog.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 means 1.5 inches on every side. They are
         ' set before the page setup dialog opens so it shows them as the starting values.
         ppdialog.PageSettings.Margins.Top = 150
