@@ -107,6 +107,7 @@ Public Class Form67
         ' 印刷マージンダイアログ作成.
         Dim psg As New PageSetupDialog()
         psg.Document = pd
+        psg.EnableMetric = True
         ' 各種指定 印刷マージン標準は1インチ
         'プリントボタンがクリックされた時の処理 
         psg.PageSettings.Margins.Top = 150        '  印刷範囲上 (1/100インチ単位)
