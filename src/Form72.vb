@@ -119,6 +119,7 @@ Public Class Form72
         ' document's DefaultPageSettings, so the margins below reach pd. Without a Document,
         ' PageSettings is Nothing.
         psd.Document = pd
+        psd.EnableMetric = True
         ' Margins are in hundredths of an inch: 150 sets 1.5 inches on each side, which page setup
         ' then shows as its starting values.
         psd.PageSettings.Margins.Top = 150
