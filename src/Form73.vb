@@ -132,6 +132,7 @@ ByVal iLength As Integer) As String
         ' opens so the dialog starts with them. Once Document is set, the dialog works on the
         ' document's default page settings, which supply e.MarginBounds when printing.
         psdlg.Document = docToPrint
+        psdlg.EnableMetric = True
         '上、下、右、左の余白を1.5インチ（3.81cm）に設定する
         psdlg.PageSettings.Margins.Top = 150
         psdlg.PageSettings.Margins.Bottom = 150
