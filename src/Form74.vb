@@ -110,6 +110,7 @@ Public Class Form74
         ' Cancelling either one prints nothing.
         Dim dlg2 As New PageSetupDialog
         dlg2.Document = pd
+        dlg2.EnableMetric = True
         ' Margins are in hundredths of an inch, so 150 is 1.5 inches on each side. The page setup
         ' dialog opens with these values.
         dlg2.PageSettings.Margins.Top = 150
