@@ -122,6 +122,7 @@ Public Class Form76
 
         'ページ設定ダイアログ
         Dim pg As New PageSetupDialog() With {.Document = pd}
+        pg.EnableMetric = True
 
         ' Margins are in hundredths of an inch, so 150 is 1.5 inches on each side. The page-setup
         ' dialog works on pd's default page settings, so these values reach pd_PrintPage. Setting
