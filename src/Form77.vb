@@ -144,6 +144,7 @@ Public Class Form77
         Dim psdlg As New PageSetupDialog()
         '印刷ドキュメントを指定する
         psdlg.Document = pd
+        psdlg.EnableMetric = True
         '余白の初期値を使わないようにする
         psdlg.PageSettings.Margins.Top = 150
         psdlg.PageSettings.Margins.Bottom = 150
