@@ -63,6 +63,7 @@ Public Class Form82
         'ページ設定ダイアログボックスを作成する
         Dim psd As New PageSetupDialog()
         psd.Document = pd
+        psd.EnableMetric = True
         psd.PageSettings.Margins.Top = 150
         psd.PageSettings.Margins.Bottom = 150
         psd.PageSettings.Margins.Right = 150
