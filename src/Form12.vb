@@ -1120,6 +1120,8 @@ Public Class Form12
 
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
     ''' <summary>
     ''' Builds the whole sheet into img: the questions at the top and the answer sheet j = 1040 px
