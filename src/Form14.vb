@@ -1001,6 +1001,8 @@ Public Class Form14
             End If
             st = st.Remove(0, 1)
         Next
+        g1.Dispose()
+        img1.Dispose()
     End Sub
 
     ''' <summary>
