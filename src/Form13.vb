@@ -133,6 +133,8 @@ Public Class Form13
         pg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         pg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img1, xx - 10, yy - 13, 30, bai)
+        pg.Dispose()
+        img1.Dispose()
     End Sub
 
 
@@ -145,6 +147,8 @@ Public Class Form13
         pg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         pg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img1, xx - 10, yy - 13, 30, bai)
+        pg.Dispose()
+        img1.Dispose()
     End Sub
     ''' <summary>
     ''' Draws one marked-up string on the quiz image through g, wrapping at su half-width units. su
@@ -1098,6 +1102,8 @@ Public Class Form13
             st = st.Remove(0, 1)
         Next
 
+        pg.Dispose()
+        img1.Dispose()
     End Sub
 
     ''' <summary>
