@@ -129,6 +129,8 @@ Public Class Form22
 
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
         Me.g3.DrawImage(img3, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko, but the stretched brace goes onto the sheet g.
@@ -141,6 +143,8 @@ Public Class Form22
 
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img3, xx - 10, yy - 13, 30, bai)
+        g3.Dispose()
+        img3.Dispose()
     End Sub
     ''' <summary>
     ''' Typesets one marked-up maths string at (xx, yy) on the sheet g. Tokens are read one
@@ -951,6 +955,8 @@ jump:
 
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     Private Sub Form22_Load(sender As Object, e As EventArgs) Handles MyBase.Load
