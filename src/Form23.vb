@@ -171,6 +171,8 @@ Public Class Form23
         g4.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img4, xx - 10, yy - 13, 30, bai)
 
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     ''' <summary>
@@ -185,6 +187,8 @@ Public Class Form23
         g3.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img3, xx - 10, yy - 13, 30, bai)
 
+        g3.Dispose()
+        img3.Dispose()
     End Sub
 
 
@@ -1161,6 +1165,8 @@ Public Class Form23
             st = st.Remove(0, 1)
 
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     ''' <summary>
