@@ -145,6 +145,8 @@ Public Class Form24
         g.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img, xx - 10, yy - 13, 30, bai)
+        g.Dispose()
+        img.Dispose()
     End Sub
     Public Sub gkakko(ByVal xx As Integer, ByVal yy As Integer, ByVal bai As Integer)
         Dim kimg As New Bitmap(30, 60)
@@ -152,6 +154,8 @@ Public Class Form24
         kg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         kg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(kimg, xx - 10, yy - 13, 30, bai)
+        kg.Dispose()
+        kimg.Dispose()
     End Sub
 
     ''' <summary>
@@ -942,6 +946,8 @@ Public Class Form24
             End If
             st = st.Remove(0, 1)
         Next
+        g4.Dispose()
+        img4.Dispose()
     End Sub
 
     Private Sub Form24_Load(sender As Object, e As EventArgs) Handles MyBase.Load
