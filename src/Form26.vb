@@ -144,6 +144,8 @@ Public Class Form26
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(img2, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        img2.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko but onto g, the sheet image that is shown and printed.
@@ -154,6 +156,8 @@ Public Class Form26
         g2.FillRectangle(Brushes.White, 0, 0, 30, 60)
         g2.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img2, xx - 10, yy - 13, 30, bai)
+        g2.Dispose()
+        img2.Dispose()
     End Sub
 
     ''' <summary>
@@ -913,6 +917,8 @@ Public Class Form26
             End If
             st = st.Remove(0, 1)
         Next
+        g2.Dispose()
+        img2.Dispose()
     End Sub
 
     ''' <summary>
