@@ -160,6 +160,8 @@ Public Class Form27
         kg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         kg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g3.DrawImage(kakuimg, xx - 10, yy - 13, 30, bai)
+        kg.Dispose()
+        kakuimg.Dispose()
     End Sub
     ''' <summary>
     ''' Same as kakko but draws on g, the full sheet.
@@ -170,6 +172,8 @@ Public Class Form27
         kg.FillRectangle(Brushes.White, 0, 0, 30, 60)
         kg.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(kakuimg, xx - 10, yy - 13, 30, bai)
+        kg.Dispose()
+        kakuimg.Dispose()
     End Sub
 
     ''' <summary>
@@ -1068,6 +1072,8 @@ Public Class Form27
 
             st = st.Remove(0, 1)
         Next
+        kg.Dispose()
+        kakuimg.Dispose()
     End Sub
 
     ''' <summary>
