@@ -36,6 +36,21 @@ Module Tegaru
         Return Kaita(b, 0, b.Width - 1, y0, y1)
     End Function
 
+    '番号の欄に Integer に入らない数を入れてボタンを押す（出たメッセージはタイマーで閉じる）。そのあとの欄の文字
+    Function Nagasugiru(f As Form, botan As String) As String
+        Ctl(f, "TextBox3").Text = "99999999999"
+        Using t As New Timer With {.Interval = 300}
+            AddHandler t.Tick, Sub()
+                                   For Each m In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                       m.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            Ctl(Of Button)(f, botan).PerformClick()
+        End Using
+        Return Ctl(f, "TextBox3").Text
+    End Function
+
     Sub Tojiru()
         For Each f In Application.OpenForms.Cast(Of Form)().ToList()
             f.Dispose()

@@ -136,6 +136,38 @@ Public Class Units11to14
         End Try
     End Sub
 
+    '平方根の方程式（Form131 Mon8）：答えの根号の中に平方数（√4 など）を残さない
+    <Fact>
+    Public Sub Form131_HeihoukonNoKotae_HeihousuuNashi()
+        Try
+            Dim c = Sentaku(13)
+            c.Show()
+            For k = 1 To 200
+                Osu(c, "Button8")
+                For i = 1 To 10
+                    Assert.DoesNotMatch("[&√](4|9|16|25|36)[&/]", CStr(CallByName(c, "mkota", CallType.Get)(i)))
+                Next
+            Next
+        Finally
+            Tojiru()
+        End Try
+    End Sub
+
+    '番号の欄に Integer に入らない数（貼り付けなど）：落ちずに「1～10」のメッセージを出し、欄を空にする
+    <Theory>
+    <InlineData(11, "Button13")>
+    <InlineData(11, "Button14")>
+    <InlineData(12, "Button13")>
+    <InlineData(13, "Button13")>
+    <InlineData(14, "Button13")>
+    Public Sub BangouGaNagasugiru(tan As Integer, botan As String)
+        Try
+            Assert.Equal("", Nagasugiru(Tangen(tan), botan))
+        Finally
+            Tojiru()
+        End Try
+    End Sub
+
     '係数（"", "+", "-" は 1, 1, -1）
     Shared Function Kei(s As String) As Integer
         If s = "" Or s = "+" Then Return 1

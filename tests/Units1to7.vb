@@ -107,6 +107,18 @@ Public Class Units1to7
         Next
     End Sub
 
+    ' 単元5 の ex(x+a)(x+b) で a = b の答えは ex(x+a)^（~ は 3 乗）
+    <Fact>
+    Public Sub Insuubunkai_OnajiInsuuWaNijou()
+        Dim f As Object = Tangen(5)
+        For t = 1 To 20
+            Ctl(Of Button)(f, "Button8").PerformClick()
+            For i = 1 To 10
+                Assert.DoesNotMatch("\)~$", f.mkota(i))
+            Next
+        Next
+    End Sub
+
     ' 単元6 の (x+ay)^+p(x+ay)+q の途中式に余分な文字がない
     <Fact>
     Public Sub Insuubunkai_OkikaeNoTochuuShiki()
@@ -115,6 +127,21 @@ Public Class Units1to7
         For i = 1 To 10
             Assert.DoesNotMatch("\)[a-z]", f.stkota(i + 10))
         Next
+    End Sub
+
+    '番号の欄に Integer に入らない数（貼り付けなど）：落ちずに「1～10」のメッセージを出し、欄を空にする
+    <Theory>
+    <InlineData(1, "Button13")>
+    <InlineData(1, "Button14")>
+    <InlineData(2, "Button13")>
+    <InlineData(2, "Button14")>
+    <InlineData(3, "Button13")>
+    <InlineData(4, "Button13")>
+    <InlineData(5, "Button13")>
+    <InlineData(6, "Button13")>
+    <InlineData(7, "Button13")>
+    Public Sub BangouGaNagasugiru(tan As Integer, botan As String)
+        Assert.Equal("", Nagasugiru(Tangen(tan), botan))
     End Sub
 
     <Theory>

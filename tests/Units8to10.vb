@@ -71,6 +71,19 @@ Public Class Units8to10
         End Try
     End Sub
 
+    '番号の欄に Integer に入らない数（貼り付けなど）：落ちずに「1～10」のメッセージを出し、欄を空にする
+    <Theory>
+    <InlineData(8, "Button13")>
+    <InlineData(9, "Button13")>
+    <InlineData(10, "Button13")>
+    Public Sub BangouGaNagasugiru(tan As Integer, botan As String)
+        Try
+            Assert.Equal("", Nagasugiru(Tangen(tan), botan))
+        Finally
+            Tojiru()
+        End Try
+    End Sub
+
     <Theory>
     <InlineData(8, "Button24", "Form85")>
     <InlineData(9, "Button24", "Form95")>
