@@ -2,6 +2,10 @@ Public Class Print
 
     Private Shared osita As New List(Of String)
 
+    ' 印刷した用紙は放さない：mono では、印刷に使った図とその Graphics をファイナライザーが片づけると
+    ' libgdiplus（cairo）が落ちることがある
+    Private Shared insatsuzumi As Form
+
     Private Shared Sub OkOsu(ctl As Control)
         For Each c As Control In ctl.Controls
             If TypeOf c Is Button AndAlso (c.Text = "OK" Or c.Text = "Yes") Then
@@ -33,6 +37,7 @@ Public Class Print
         t.Start()
         f22.Button1.PerformClick()
         t.Stop()
+        insatsuzumi = f22
         f22.Close()
         f21.Close()
         Dim i = 0
