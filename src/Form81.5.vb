@@ -944,7 +944,7 @@ Partial Public Class Form81
                 stkota(i) = "&" & a.ToString & "&"
             End If
             g1 = 1
-            For j As Integer = 1 To 10
+            For j As Integer = 1 To 20
                 If (a Mod (j * j) = 0) Then
                     g1 = j
                 End If
