@@ -412,7 +412,7 @@ Partial Public Class Form81
             h = b * i
 
             c = 1
-            For li2 = 1 To 20
+            For li2 = 1 To 100
                 If f Mod li2 = 0 And h Mod li2 = 0 Then
                     c = li2
                 End If
