@@ -239,6 +239,7 @@ Partial Public Class Form91
                     Case > 1
                         akotae = akotae & "+" & e.ToString & "&" & d.ToString & "&"
                 End Select
+                If akotae.StartsWith("+") Then akotae = akotae.Substring(1)
             End If
             monst(q) = fraction
             mkota(q) = akotae
@@ -452,11 +453,11 @@ bunbo, syoko2 As String
                         bunbo = bunbo1 & bunbun2 & bunbun1 & syoko1
                         stkota(q) = shon2 & buns22 & buns11 & shon1
                     Case 4
-                        bunbo = bunbo1 & bunbun2 & syoko1 & bunbun1
-                        stkota(q) = shon2 & buns22 & shon1 & buns11
+                        bunbo = bunbo1 & bunbun1 & syoko1 & bunbun2
+                        stkota(q) = shon2 & buns11 & shon1 & buns22
                     Case 5
-                        bunbo = bunbo1 & bunbun2 & bunbun1 & syoko1
-                        stkota(q) = shon2 & buns22 & buns11 & shon1
+                        bunbo = bunbo1 & bunbun1 & bunbun2 & syoko1
+                        stkota(q) = shon2 & buns11 & buns22 & shon1
                 End Select
             Else
                 If e < 0 Then
@@ -999,6 +1000,8 @@ syoko1, bunsu As String
             ' is -2.
             If d = f Then
                 kotae = (abikie + abikie2 * e).ToString & "&" & d.ToString & "&"
+                If abikie + abikie2 * e = 1 Then kotae = "&" & d.ToString & "&"
+                If abikie + abikie2 * e = -1 Then kotae = "-&" & d.ToString & "&"
             End If
             ' If both radicands reduce to 1, the answer is a plain integer with no root.
             If d = 1 And f = 1 Then
