@@ -204,6 +204,8 @@ Partial Public Class Form91
                     sik = "-&" + b1.ToString + "&"
                 ElseIf A3 = 0 Then
                     sik = "0"
+                ElseIf A3 = 1 Then
+                    sik = "&" + b1.ToString + "&"
                 ElseIf A3 > 1 Then
                     sik = (kh + km * kp).ToString + "&" + b1.ToString + "&"
                 End If
@@ -478,9 +480,9 @@ Partial Public Class Form91
                             kaitomu = Na.ToString
                         Else
                             '1の条件
-                            If Kd = 1 Then
+                            If Na = 1 Then
                                 kaitomu = "&" + Kk.ToString + "&"
-                            ElseIf Kd = -1 Then
+                            ElseIf Na = -1 Then
                                 kaitomu = "-&" + Kk.ToString + "&"
                             Else
                                 kaitomu = Na.ToString + "&" + Kk.ToString + "&"
