@@ -303,7 +303,7 @@ Partial Public Class Form101
         ' Type 5 clears the picture inside its own case, so it is skipped here.
         If moniti(1) <> 5 Then
             g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-            Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
 
         End If
         Select Case miti(1)
