@@ -859,7 +859,7 @@ Partial Public Class Form111
         ' for it.
         If moniti(1) <> 5 Then
             g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-            Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
         End If
 
         Select Case miti(1)
