@@ -490,7 +490,7 @@ Partial Public Class Form121
         ' Case 5 clears and writes its own title, so it is skipped here.
         If moniti(1) <> 5 Then
             g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-            Call Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Call Gyou2(0, 0, monst(0), 25)
         End If
 
 
