@@ -315,7 +315,7 @@ Partial Public Class Form91
                         j = j + 1
 
                     ElseIf jou = "1" Then '分母が1なら
-
+                        zenpos = xx + dotx
 
                         ' When the denominator is "1", only the numerator is drawn on the text
                         ' line, with no bar. j still counts both parts plus the slash.
