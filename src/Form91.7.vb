@@ -42,8 +42,9 @@ Partial Public Class Form91
             '位取り
             Case 4
 
-                ' This kind draws the title at size 15 over the one drawn at size 25 above,
-                ' without clearing first.
+                ' This kind clears the title drawn at size 25 above and draws it again at
+                ' size 15.
+                g.FillRectangle(Brushes.White, 0, 0, 600, 610)
                 Gyou2(0, 0, monst(0), 15)
                 For j = 1 To 5
                     st1 = "" : st2 = "" : s1 = "" : moji = monst(j)
