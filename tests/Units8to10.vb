@@ -84,6 +84,26 @@ Public Class Units8to10
         End Try
     End Sub
 
+    '単元 9 の答えに崩れた形が出ない：先頭の「+」（mon4）、根号の前の 1（Mon7, Mon9）、同じ根号の項が二つ（Mon8）
+    <Theory>
+    <InlineData("Button4", "^\+")>
+    <InlineData("Button7", "(^|[+-])1&")>
+    <InlineData("Button8", "&(\d+)&.*&\1&")>
+    <InlineData("Button9", "(^|[+-])1&")>
+    Public Sub Tangen9_KotaeNoKatachi(botan As String, kata As String)
+        Try
+            Dim f As Object = Tangen(9)
+            For t = 1 To 200
+                Ctl(Of Button)(f, botan).PerformClick()
+                For i = 1 To 10
+                    Assert.DoesNotMatch(kata, f.mkota(i))
+                Next
+            Next
+        Finally
+            Tojiru()
+        End Try
+    End Sub
+
     <Theory>
     <InlineData(8, "Button24", "Form85")>
     <InlineData(9, "Button24", "Form95")>
