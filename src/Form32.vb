@@ -145,6 +145,9 @@ Public Class Form32
                 pd.Print()
             End If
         End If
+        dlg2.Dispose()
+        dlg.Dispose()
+        pd.Dispose()
 
     End Sub
 
