@@ -126,6 +126,9 @@ Public Class Form33
                 pd.Print()
             End If
         End If
+        pdp.Dispose()
+        PrintDialog1.Dispose()
+        pd.Dispose()
     End Sub
 
     Private Sub pd_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
