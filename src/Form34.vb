@@ -125,6 +125,9 @@ Public Class Form34
                 pd.Print() '追加 
             End If
         End If
+        psd.Dispose()
+        pdi.Dispose()
+        pd.Dispose()
     End Sub
 
     Private Sub pd_PrintPage(ByVal sender As Object, ByVal e As  _
