@@ -876,6 +876,9 @@ Public Class Form36
                 pd.Print()
             End If
         End If
+        dss.Dispose()
+        dlg.Dispose()
+        pd.Dispose()
     End Sub
 
     ''' <summary>
