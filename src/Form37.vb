@@ -117,6 +117,9 @@ Public Class Form37
                 pd.Print()
             End If
         End If
+        setDia.Dispose()
+        printDialog1.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' The whole sheet is stretched into the margin rectangle, so its proportions follow the paper
