@@ -115,14 +115,23 @@ Public Class Form42
         ' The print dialog is shown first and the page setup second. Cancelling either one returns
         ' without printing.
         If printDialog.ShowDialog() <> DialogResult.OK Then
+            pageSetUp.Dispose()
+            printDialog.Dispose()
+            pd.Dispose()
             Return
         End If
 
         If pageSetUp.ShowDialog() <> DialogResult.OK Then
+            pageSetUp.Dispose()
+            printDialog.Dispose()
+            pd.Dispose()
             Return
         End If
         ' 印刷する
         pd.Print()
+        pageSetUp.Dispose()
+        printDialog.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' The question and answer sheets are both in one 1310×1950 bitmap, with the answers starting
