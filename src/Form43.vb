@@ -155,6 +155,9 @@ Public Class Form43
                 pd.Print()
             End If
         End If
+        setup_dlg.Dispose()
+        dlg.Dispose()
+        pd.Dispose()
     End Sub
 
     '印刷するときに呼び出される
