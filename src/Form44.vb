@@ -116,6 +116,9 @@ Public Class Form44
                 pd.Print()
             End If
         End If
+        psetup.Dispose()
+        pdlg.Dispose()
+        pd.Dispose()
 
     End Sub
     ''' <summary>
