@@ -124,6 +124,9 @@ Public Class Form46
                 pd.Print()
             End If
         End If
+        psdlg.Dispose()
+        pdlg.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' Prints the sheet on one page.
