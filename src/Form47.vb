@@ -101,6 +101,9 @@ Public Class Form47
                 pd.Print()
             End If
         End If
+        psdialog.Dispose()
+        pdialog.Dispose()
+        pd.Dispose()
     End Sub
 
     Private Sub pd_PrintPage(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs)
