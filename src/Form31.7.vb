@@ -920,11 +920,11 @@ Partial Public Class Form31
             moniti(soko1) = miti(soko1)
         Next
 
-        ' Layout 5 clears and titles the image itself. Every other layout is cleared and titled
-        ' here first.
+        ' Layout 5 clears and titles the image itself. Every other layout is cleared here first,
+        ' and titled too, except layout 4, which draws its own smaller title.
         If moniti(1) <> 5 Then
             g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-            Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
         End If
 
         Select Case miti(1)
