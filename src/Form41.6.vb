@@ -291,7 +291,7 @@ Partial Public Class Form41
         Next
         If moniti(1) <> 5 Then
             g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-            Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
         End If
         ' The layout depends on the exercise type that was stored in miti(1) by the routine that
         ' generated the exercises.
