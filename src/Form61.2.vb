@@ -385,6 +385,8 @@ Partial Public Class Form61
                             g.DrawString(s2.Substring(j, 1), fntcc, Brushes.Black, xx + gs + 5 + sa + ss + 15 * j, 23 + yy - 12 - 5 + 2)
                         ElseIf s2.Substring(j, 1) = "^" Then
                             g.DrawString("2", fntt, Brushes.Black, xx + gs + 5 + sa + ss + 15 * j, 23 + yy - 12 + 2)
+                        ElseIf s2.Substring(j, 1) = "~" Then
+                            g.DrawString("3", fntt, Brushes.Black, xx + gs + 5 + sa + ss + 15 * j, 23 + yy - 12 + 2)
                         ElseIf s2.Substring(j, 1) = "ß" Then
                             ''分母平方根
                             g.DrawString("√", fnt, Brushes.Black, xx + gs + 5 + sa + ss + 15 * j, 23 + yy - 8)
