@@ -50,11 +50,11 @@ Partial Public Class Form61
         For i = 1 To 20
             moniti(i) = miti(i)
         Next
-        ' moniti(1) was just copied from miti(1), so this skips the clear and the header only for
-        ' type 5. Case 5 does both itself.
+        ' moniti(1) was just copied from miti(1), so this skips the clear and the header for
+        ' type 5, and the header alone for type 4. Case 5 does both itself; case 4 draws its own header.
         If moniti(1) = 5 Then GoTo a5
         g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-        Gyou2(0, 0, monst(0), 25)
+        If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
 a5:
         Select Case miti(1)
             Case 0 To 2
