@@ -130,6 +130,9 @@ Public Class Form62
                 pd.Print()
             End If
         End If
+        dlg.Dispose()
+        printDlg.Dispose()
+        pd.Dispose()
     End Sub
 
     ''' <summary>
