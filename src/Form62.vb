@@ -167,8 +167,6 @@ Public Class Form62
 
         gtable.Dispose()
         img_t.Dispose()
-        gtable.Dispose()
-        img_t.Dispose()
     End Sub
 
 
@@ -183,8 +181,6 @@ Public Class Form62
         gtable.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gtable.DrawString("{", fntc, Brushes.Black, 0, 0)
         g.DrawImage(img_t, xx - 10, yy - 13, 30, bai)
-        gtable.Dispose()
-        img_t.Dispose()
         gtable.Dispose()
         img_t.Dispose()
     End Sub
@@ -744,8 +740,6 @@ step101:
         Next f
         gtable.Dispose()
         img_t.Dispose()
-        gtable.Dispose()
-        img_t.Dispose()
     End Sub
     ''' <summary>
     ''' Uses the same marker scheme as gyou2, without the Þ/Ý toggles and the "ß"/"á" denominator
@@ -1171,8 +1165,6 @@ step101:
 
             st = st.Remove(0, 1)
         Next f
-        gtable.Dispose()
-        img_t.Dispose()
         gtable.Dispose()
         img_t.Dispose()
     End Sub
