@@ -132,6 +132,9 @@ Public Class Form64
                 pd.Print()
             End If
         End If
+        ps.Dispose()
+        ppd.Dispose()
+        pd.Dispose()
     End Sub
 
     Private Sub pd_PrintPage(ByVal sender As Object,
