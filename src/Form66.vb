@@ -125,6 +125,9 @@ Public Class Form66
                 pd.Print()
             End If
         End If
+        ppdialog.Dispose()
+        pdialog.Dispose()
+        pd.Dispose()
 
     End Sub
 
