@@ -1144,7 +1144,7 @@ Public Class Form67
         kakaz = 1040
         tugi = 0
         If moniti(1) = 4 Then
-            gyou2(0, 90, mondai(0), 20)
+            gyou2(0, 90 + kakaz, mondai(0), 20)
             For i = 1 To 4
                 no1 = ""
                 no2 = ""
