@@ -118,6 +118,9 @@ Public Class Form63
                 pd.Print()
             End If
         End If
+        dlgPageSetup.Dispose()
+        dlgPrint.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' Prints the whole bitmap, both sheets, as one page stretched to fill the margin rectangle.
