@@ -122,6 +122,9 @@ Public Class Form67
                 pd.Print()
             End If
         End If
+        psg.Dispose()
+        pdg.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' Stretches the whole 1310x1940 image into the margin box without keeping its ratio. On letter
