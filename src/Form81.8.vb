@@ -91,10 +91,10 @@ Partial Public Class Form81
             moniti(i) = miti(i)
         Next
         ' Layout 5 clears the image and draws the title itself, so the shared clear is skipped for
-        ' it.
+        ' it. Layout 4 draws its own smaller title, so only the shared title is skipped for it.
         If moniti(1) <> 5 Then
             g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-            Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
         End If
         Select Case miti(1)
             Case 0 To 2
