@@ -76,6 +76,9 @@ Public Class Form82
 
             End If
         End If
+        psd.Dispose()
+        pdi.Dispose()
+        pd.Dispose()
     End Sub
     Protected Sub pd_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim mb As Rectangle = e.MarginBounds
