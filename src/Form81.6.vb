@@ -880,7 +880,7 @@ Partial Public Class Form81
             mkota(li) = l
             ' The step keeps the a and b terms grouped over √c and the f term, with its sign, over
             ' √d.
-            stkota(li) = "(" & m & n & ")" & "&" & c.ToString("") & "&" & o & "&" & d.ToString("") & "&"
+            stkota(li) = "(" & m & n & ")" & "&" & c.ToString("") & "&" & j
             stkota(li + 10) = mkota(li)
             stkota(li + 20) = ""
 
