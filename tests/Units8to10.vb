@@ -104,6 +104,34 @@ Public Class Units8to10
         End Try
     End Sub
 
+    '平方根の途中式（Form81 mon4, Mon6）：根号の中の分数は約分し（3/3 にしない）、次の行では平方数を外に出す（6√4 にしない）
+    <Theory>
+    <InlineData("Button4")>
+    <InlineData("Button6")>
+    Public Sub Form81_Tochuushiki_YakubunTo_Heihousuu(botan As String)
+        Try
+            Dim f = Tangen(8)
+            For k = 1 To 40
+                CType(Ctl(f, botan), Button).PerformClick()
+                Dim st = CType(f.GetType().GetField("stkota").GetValue(f), String())
+                For i = 1 To 10
+                    For Each m As Match In Regex.Matches(st(i), "¶#(\d+)/(\d+)#")
+                        For d = 2 To 100
+                            Assert.False(m.Groups(1).Value Mod d = 0 And m.Groups(2).Value Mod d = 0, st(i))
+                        Next
+                    Next
+                    For Each m As Match In Regex.Matches(st(i + 10), "[√&](\d+)")
+                        For d = 2 To 20
+                            Assert.False(m.Groups(1).Value Mod (d * d) = 0, st(i + 10))
+                        Next
+                    Next
+                Next
+            Next
+        Finally
+            Tojiru()
+        End Try
+    End Sub
+
     <Theory>
     <InlineData(8, "Button24", "Form85")>
     <InlineData(9, "Button24", "Form95")>
