@@ -264,6 +264,8 @@ Partial Public Class Form61
             monst(i) = m1
             mkota(i) = c1
             stkota(i) = "(" & x1 & a1 & ")^" & p1 & "(" & x1 & a1 & ")" & q1
+            ' With b + d = 0 the step has no middle term either.
+            If p1 = "" Then stkota(i) = "(" & x1 & a1 & ")^" & q1
             stkota(i + 10) = c1
             stkota(i + 20) = ""
         Next
