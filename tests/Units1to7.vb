@@ -129,6 +129,18 @@ Public Class Units1to7
         Next
     End Sub
 
+    ' 単元6 の (x+ay)^+p(x+ay)+q で p = 0 のときの途中式は (x+ay)^+q
+    <Fact>
+    Public Sub Insuubunkai_OkikaeNoTochuuShikiNiPGaNai()
+        Dim f As Object = Tangen(6)
+        For t = 1 To 20
+            Ctl(Of Button)(f, "Button9").PerformClick()
+            For i = 1 To 10
+                Assert.DoesNotMatch("\)\^\(", f.stkota(i))
+            Next
+        Next
+    End Sub
+
     '番号の欄に Integer に入らない数（貼り付けなど）：落ちずに「1～10」のメッセージを出し、欄を空にする
     <Theory>
     <InlineData(1, "Button13")>
