@@ -132,6 +132,9 @@ Public Class Form52
             End If
 
         End If
+        psdialog.Dispose()
+        pdialog.Dispose()
+        pd.Dispose()
 
     End Sub
     '　印刷ページの描画処理(ページにピクチャボックスの画像を出力)
