@@ -116,6 +116,9 @@ Public Class Form53
                 PRDocument.Print()
             End If
         End If
+        pdpgs.Dispose()
+        pdl.Dispose()
+        PRDocument.Dispose()
 
     End Sub
     Private Sub pd_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
