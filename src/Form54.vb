@@ -125,6 +125,9 @@ Public Class Form54
                 pd.Print()
             End If
         End If
+        psD.Dispose()
+        pr.Dispose()
+        pd.Dispose()
     End Sub
 
 
