@@ -125,6 +125,9 @@ Public Class Form56
                 pd.Print()
             End If
         End If
+        psd.Dispose()
+        pdi.Dispose()
+        pd.Dispose()
 
     End Sub
 
