@@ -105,6 +105,9 @@ Public Class Form57
                 pd.Print()
             End If
         End If
+        setting.Dispose()
+        pDialog.Dispose()
+        pd.Dispose()
 
     End Sub
     Private Sub pd_PrintPage(ByVal sender As System.Object, ByVal e As PrintPageEventArgs)
