@@ -133,6 +133,9 @@ Public Class Form12
                 pd.Print()
             End If
         End If
+        psdlg.Dispose()
+        dlg.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' The whole sheet is stretched into the margin rectangle, with width and height scaled
