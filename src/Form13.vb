@@ -110,6 +110,9 @@ Public Class Form13
                 pd.Print()
             End If
         End If
+        pset.Dispose()
+        pdiag.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' Stretches the whole page image into the margin rectangle. The 1310:1940 aspect ratio is kept
