@@ -135,6 +135,9 @@ Public Class Form14
                 pd.Print()
             End If
         End If
+        dlgPS.Dispose()
+        dlg.Dispose()
+        pd.Dispose()
     End Sub
 
     ''' <summary>
