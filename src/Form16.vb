@@ -140,6 +140,9 @@ Public Class Form16
                 pd.Print()
             End If
         End If
+        pdi2.Dispose()
+        pdi.Dispose()
+        pd.Dispose()
 
     End Sub
 
