@@ -139,6 +139,9 @@ Public Class Form17
                 pd.Print()
             End If
         End If
+        dlgP.Dispose()
+        dlg.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' Always prints a single page. PictureBox1.Image must already be set, which Form17_Load does;
