@@ -3014,7 +3014,7 @@ Public Class Form51
         ' Layout 5 clears the image and draws its own heading inside its case.
         If moniti(1) <> 5 Then
             g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-            Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
         End If
 
         Select Case miti(1)
