@@ -94,13 +94,13 @@ Partial Public Class Form11
             moniti(j) = miti(j)
         Next
 
-        ' Layout 5 clears and draws its own title below, so it is skipped here. Layout 4 still
-        ' gets the size 25 title first and then draws the title again at size 15.
+        ' Layout 5 clears and draws its own title below, so it is skipped here. Layout 4 gets
+        ' only the clear, as it draws its own title at size 15.
         If moniti(1) <> 5 Then
             '画面クリア
             g.FillRectangle(Brushes.White, 0, 0, 600, 610)
 
-            Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
 
         End If
 
