@@ -288,6 +288,14 @@ Partial Public Class Form11
                             End If
                             If jj = 6 Then If bun1.Substring(kk, 1) = "+" Or bun1.Substring(kk, 1) = "-" Then m = i + 5 - 14
                         Next
+                        If jj = 6 Then
+                            l = i + 5
+                            If l > m And m > 0 Then
+                                g3.DrawLine(pen1b, k, yy - 11, m, yy - 11)
+                            Else
+                                g3.DrawLine(pen1b, k, yy - 11, l, yy - 11)
+                            End If
+                        End If
                         For kk As Integer = 0 To bun2.Length - 1               '分母
                             If bun2.Substring(kk, 1) >= "a" And bun2.Substring(kk, 1) <= "z" Then
                                 g3.DrawString(bun2.Substring(kk, 1), fntcc, Brushes.Black, xx + a + 5 + (15 * kk), 23 + yy - 12 - 5 + 2)  'アルファベット
