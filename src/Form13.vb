@@ -974,6 +974,14 @@ Public Class Form13
                                 End If
                             End If
                         Next
+                        If pp = 6 Then
+                            owari = kk + 5
+                            If owari > ji And ji > 0 Then
+                                g3.DrawLine(pen1b, sita, yy - 11, ji, yy - 11)
+                            Else
+                                g3.DrawLine(pen1b, sita, yy - 11, owari, yy - 11)
+                            End If
+                        End If
                         For i4 = 0 To ueji.Length - 1
 
                             If ueji.Substring(i4, 1) >= "a" And ueji.Substring(i4, 1) <= "z" Then
