@@ -889,6 +889,14 @@ Public Class Form14
                                 End If
                             End If
                         Next
+                        If hinab = 6 Then
+                            daib = wa1 + 5
+                            If daib > dais And dais > 0 Then
+                                g3.DrawLine(pen1b, wa2 + mai, yy - 11, dais + mai, yy - 11)
+                            Else
+                                g3.DrawLine(pen1b, wa2 + mai, yy - 11, daib + mai, yy - 11)
+                            End If
+                        End If
                         For col = 0 To stdata2.Length - 1
                             If stdata2.Substring(col, 1) >= "a" And stdata2.Substring(col, 1) <= "z" Then
                                 g3.DrawString(stdata2.Substring(col, 1), fonttype3, Brushes.Black, xx + sa + 5 + 15 * col, 23 + yy - 12 - 5 + 2)
