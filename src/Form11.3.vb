@@ -450,11 +450,15 @@ Partial Public Class Form11
             ' The constant times the monomial leaves only xs3; for example, cz=2 and dw=4 give
             ' +8x.
             Select Case cz * dw
-                Case Is < 0
+                Case Is < -1
                     mkota(i) = mkota(i) & (cz * dw).ToString() & xs3
+                Case -1
+                    mkota(i) = mkota(i) & "-" & xs3
                 Case 0
                     mkota(i) = mkota(i)
-                Case Is > 0
+                Case 1
+                    mkota(i) = mkota(i) & "+" & xs3
+                Case Is > 1
                     mkota(i) = mkota(i) & "+" & (cz * dw).ToString() & xs3
             End Select
             ' Example with cz=2, ax=3, by=-1, dw=4: the question is 2x(3x-y+4), the working step
@@ -599,11 +603,15 @@ Partial Public Class Form11
                     mkota(i) = mkota(i) & "+" & (cz * by).ToString() & xs3 & ys4
             End Select
             Select Case cz * dw
-                Case Is < 0
+                Case Is < -1
                     mkota(i) = mkota(i) & (cz * dw).ToString() & xs3
+                Case -1
+                    mkota(i) = mkota(i) & "-" & xs3
                 Case 0
                     mkota(i) = mkota(i)
-                Case Is > 0
+                Case 1
+                    mkota(i) = mkota(i) & "+" & xs3
+                Case Is > 1
                     mkota(i) = mkota(i) & "+" & (cz * dw).ToString() & xs3
             End Select
             ' The signs in bs2 and zns join the three products. For cz=2, ax=3, by=-1, dw=4 this
