@@ -119,6 +119,20 @@ Public Class Units1to7
         Next
     End Sub
 
+    ' 単元1 の a(bx+cy+d) と (bx+cy+d)×a で、d×a の係数が ±1 の答えは 1 を書かない（+x、-x）
+    <Fact>
+    Public Sub Bunpai_KeisuuIchiWaKakanai()
+        Dim f As Object = Tangen(1)
+        For Each k In {3, 4}
+            For t = 1 To 200
+                Ctl(Of Button)(f, "Button" & k).PerformClick()
+                For i = 1 To 10
+                    Assert.DoesNotMatch("[-+]1[a-z]$", f.mkota(i))
+                Next
+            Next
+        Next
+    End Sub
+
     ' 単元6 の (x+ay)^+p(x+ay)+q の途中式に余分な文字がない
     <Fact>
     Public Sub Insuubunkai_OkikaeNoTochuuShiki()
