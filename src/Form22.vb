@@ -643,15 +643,15 @@ jump:
                         null = null + " "
                     Next
                     st = st.Remove(0, lx) + null
-                    g.DrawString(su75, fnti, Brushes.Black, xx + xs + 3, yy)
+                    g3.DrawString(su75, fnti, Brushes.Black, xx + xs + 3, yy)
                     xs = xs + su75.Length * 32
                     gg = gg + su75.Length
                 ElseIf Strings.Left(st, 1) = "Ò" Then
-                    g.DrawString("2", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
+                    g3.DrawString("2", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
                     xs = xs + 12
                     gg = gg + 1
                 ElseIf Strings.Left(st, 1) = "Ó" Then
-                    g.DrawString("3", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
+                    g3.DrawString("3", fonttype2, Brushes.Black, xx + xs + 3, yy - 12)
                     xs = xs + 12
                     gg = gg + 1
                 ElseIf Strings.Left(st, 1) = "~" Then
