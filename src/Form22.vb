@@ -822,9 +822,10 @@ jump:
                         nx = 0
                         For ii As Integer = 0 To s11.Length - 1
                             If s11.Substring(ii, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, fx, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, fx + ee, yy - 12)
                                 kx = fx + 15 + 5
                                 fx = fx + 15 + 2
+                                g3.DrawLine(pen1b, fx + ee, yy - 11, fx + ee + 15 * (s11.Length - ii) - 7, yy - 11)
                                 jx = 6
                                 ux = 2
                             ElseIf s11.Substring(ii, 1) = "Æ" Then
