@@ -791,7 +791,7 @@ Public Class Form23
         kks = 0
         bunsu = 0
         For siii = 1 To st.Length
-            If Strings.Left(st, 1) >= "a" And Strings.Left(st, siii) <= "z" Then
+            If Strings.Left(st, 1) >= "a" And Strings.Left(st, 1) <= "z" Then
                 g3.DrawString(Strings.Left(st, 1), fonttype3, Brushes.Black, xx + kks, yy - 6 + 2)
                 If Strings.Left(st, 1) = "m" Or Strings.Left(st, 1) = "w" Then
                     kks = kks + 22
