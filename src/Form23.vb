@@ -771,9 +771,9 @@ Public Class Form23
     End Sub
 
     ''' <summary>
-    ''' Takes the same markup as gyou2, but without Þ/Ý and without the ß/á denominator roots. Most
-    ''' output goes to g3, the 300x600 field bitmap img3, not to the sheet; $, Ò and Ó still draw on
-    ''' the sheet through g. The bracket tile is cleared in full here, so each bracket paints a
+    ''' Takes the same markup as gyou2, but without Þ/Ý and without the ß/á denominator roots. Its
+    ''' output, $, Ò and Ó included, goes to g3, the 300x600 field bitmap img3, not to the sheet.
+    ''' The bracket tile is cleared in full here, so each bracket paints a
     ''' 50x200 white block. Wrapping and string consumption follow the same rules as gyou2.
     ''' </summary>
     Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
@@ -811,17 +811,17 @@ Public Class Form23
                         top2 = top2 + " "
                     Next
                     st = st.Remove(0, ss) + top2
-                    g.DrawString(bun, fnti, Brushes.Black, xx + kks + 3, yy)
+                    g3.DrawString(bun, fnti, Brushes.Black, xx + kks + 3, yy)
                     kks = kks + bun.Length * 32
                     bunsu = bunsu + bun.Length
                 Else
                     If Strings.Left(st, 1) = "Ò" Then
-                        g.DrawString("2", fonttype2, Brushes.Black, xx + kks + 3, yy - 12)
+                        g3.DrawString("2", fonttype2, Brushes.Black, xx + kks + 3, yy - 12)
                         kks = kks + 12
                         bunsu = bunsu + 1
                     Else
                         If Strings.Left(st, 1) = "Ó" Then
-                            g.DrawString("3", fonttype2, Brushes.Black, xx + kks + 3, yy - 12)
+                            g3.DrawString("3", fonttype2, Brushes.Black, xx + kks + 3, yy - 12)
                             kks = kks + 12
                             bunsu = bunsu + 1
                         Else
