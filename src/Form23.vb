@@ -1000,6 +1000,7 @@ Public Class Form23
                                                                                                         g3.DrawString("√", fonttype1, Brushes.Black, tokens + ta, yy - 12)
                                                                                                         tokenp = tokens + 15 + 5
                                                                                                         tokens = tokens + 15 + 2
+                                                                                                        g3.DrawLine(pen1b, tokens + ta, yy - 11, tokens + ta + 15 * (bun.Length - stt) - 7, yy - 11)
                                                                                                         token = 6
                                                                                                         x2 = 2
                                                                                                     Else
