@@ -591,7 +591,7 @@ Public Class Form26
         img2.Dispose()
     End Sub
     ''' <summary>
-    ''' Same markup and wrap rules as gyou2, without Þ/Ý or √ in denominators; most branches draw
+    ''' Same markup and wrap rules as gyou2, without Þ/Ý or √ in denominators; its branches draw
     ''' onto g3 (img3) instead of g.
     ''' </summary>
     Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
@@ -630,15 +630,15 @@ Public Class Form26
                     s2_mem = s2_mem + " "
                 Next
                 st = st.Remove(0, su_find) + s2_mem
-                g.DrawString(s1_mem, fnti, Brushes.Black, xx + iaa + 3, yy)
+                g3.DrawString(s1_mem, fnti, Brushes.Black, xx + iaa + 3, yy)
                 iaa = iaa + s1_mem.Length * 32
                 ibn = ibn + s1_mem.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
+                g3.DrawString("2", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
                 iaa = iaa + 12
                 ibn = ibn + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
+                g3.DrawString("3", fonttype2, Brushes.Black, xx + iaa + 3, yy - 12)
                 iaa = iaa + 12
                 ibn = ibn + 1
             ElseIf Strings.Left(st, 1) = "~" Then
