@@ -788,9 +788,10 @@ Public Class Form26
                         Dim fracSpace As Integer = 0
                         For fracI = 0 To s1.Length - 1
                             If s1.Substring(fracI, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, fracXX1, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, fracXX1 + fracX0, yy - 12)
                                 fracSqrt = fracXX1 + 15 + 5
                                 fracXX1 = fracXX1 + 15 + 2
+                                g3.DrawLine(pen1b, fracXX1 + fracX0, yy - 11, fracXX1 + fracX0 + 15 * (s1.Length - fracI) - 7, yy - 11)
                                 fracRoot = 6
                                 fracSpace = 2
                             ElseIf s1.Substring(fracI, 1) = "Æ" Then
