@@ -718,9 +718,9 @@ Public Class Form27
         kakuimg.Dispose()
     End Sub
     ''' <summary>
-    ''' Same marker rules and wrap rule as gyou2, but most glyphs go to g3, the 300×600 bitmap. The
-    ''' "$" text and the raised 2 and 3 are drawn on g. Its bracket scratch bitmap is cleared in
-    ''' full (50×100). Its denominators have no root markers, and mb is not used here.
+    ''' Same marker rules and wrap rule as gyou2, but its glyphs go to g3, the 300×600 bitmap. Its
+    ''' bracket scratch bitmap is cleared in full (50×100). Its denominators have no root markers,
+    ''' and mb is not used here.
     ''' </summary>
     Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
         Dim a, b, c, d, e, f As Integer
@@ -751,17 +751,17 @@ Public Class Form27
                         s2 = s2 & " "
                     Next
                     st = st.Remove(0, e) & s2
-                    g.DrawString(s1, fnti, Brushes.Black, xx + a + 3, yy)
+                    g3.DrawString(s1, fnti, Brushes.Black, xx + a + 3, yy)
                     a = a + s1.Length * 32
                     b = b + s1.Length
                 Else
                     If Strings.Left(st, 1) = "Ò" Then
-                        g.DrawString("2", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
+                        g3.DrawString("2", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
                         a = a + 12
                         b = b + 1
                     Else
                         If Strings.Left(st, 1) = "Ó" Then
-                            g.DrawString("3", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
+                            g3.DrawString("3", fonttype2, Brushes.Black, xx + a + 3, yy - 12)
                             a = a + 12
                             b = b + 1
                         Else
