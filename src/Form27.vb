@@ -926,9 +926,10 @@ Public Class Form27
                                                                                                 jo = 0 : z1 = 0 : rux = 0 : up = 0 : z2 = 0
                                                                                                 For c1 = 0 To s1.Length - 1
                                                                                                     If s1.Substring(c1, 1) = "√" Then
-                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, ruu, yy - 12)
+                                                                                                        g3.DrawString("√", fonttype1, Brushes.Black, ruu + ppp, yy - 12)
                                                                                                         z1 = ruu + 15 + 5
                                                                                                         ruu = ruu + 15 + 2
+                                                                                                        g3.DrawLine(pen1b, ruu + ppp, yy - 11, ruu + ppp + 15 * (s1.Length - c1) - 7, yy - 11)
                                                                                                         jo = 6
                                                                                                         up = 2
 
