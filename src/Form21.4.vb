@@ -90,18 +90,18 @@ Partial Public Class Form21
 				Next 
 				st = st.Remove(0, iLen) + dst
 				
-				g.DrawString(pst, fnti, Brushes.Black, xx + a + 3, yy)
+				g3.DrawString(pst, fnti, Brushes.Black, xx + a + 3, yy)
 				
 				a = a + pst.Length * 32
 				b = b + pst.Length
 				
 			ElseIf Strings.Left(st, 1) = "Ò" Then  ' right 2
-				g.DrawString("2", fntt, Brushes.Black, xx + a + 3, yy - 12)
+				g3.DrawString("2", fntt, Brushes.Black, xx + a + 3, yy - 12)
 				a = a + 12
 				b = b + 1
 				
 			ElseIf Strings.Left(st, 1) = "Ó" Then ' right 3
-				g.DrawString("3", fntt, Brushes.Black, xx + a + 3, yy - 12)
+				g3.DrawString("3", fntt, Brushes.Black, xx + a + 3, yy - 12)
 				
 				a = a + 12
 				b = b + 1
