@@ -72,19 +72,18 @@ Partial Public Class Form11
                     s2 += " "
                 Next
                 st = st.Remove(0, addr) + s2
-                ' "$" text is drawn on g, not g3, in fnti, and advances 32 px per character; "@"
-                ' advances 16 px.
-                g.DrawString(s1, fnti, Brushes.Black, xx + a + 3, yy)
+                ' "$" text is drawn in fnti and advances 32 px per character; "@" advances 16 px.
+                g3.DrawString(s1, fnti, Brushes.Black, xx + a + 3, yy)
                 a += s1.Length * 32
                 j += s1.Length
 
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fntt, Brushes.Black, xx + a + 3, yy - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + a + 3, yy - 12)
                 a += 12
                 j = j + 1
 
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fntt, Brushes.Black, xx + a + 3, yy - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + a + 3, yy - 12)
                 a += 12
                 j = j + 1
 
