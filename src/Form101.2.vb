@@ -55,17 +55,17 @@ Partial Public Class Form101
                 Next k
                 st = st.Remove(0, y) & siki2 'シキ部分削除
 
-                ' This span is drawn on g, not g3, in fnti, and advances 32 px per character.
-                g.DrawString(siki1, fnti, Brushes.Black, xx + x + 3, yy)
+                ' This span is drawn in fnti and advances 32 px per character.
+                g3.DrawString(siki1, fnti, Brushes.Black, xx + x + 3, yy)
                 x = x + siki1.Length * 32
                 non1 = non1 + siki1.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then  'ナンジョウ？
-                g.DrawString("2", fntt, Brushes.Black, xx + x + 3, yy - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + x + 3, yy - 12)
                 x = x + 12
                 non1 = non1 + 1
 
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fntt, Brushes.Black, xx + x + 3, yy - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + x + 3, yy - 12)
                 x = x + 12
                 non1 = non1 + 1
 
