@@ -51,18 +51,18 @@ Partial Public Class Form111
                 Next
                 st = st.Remove(0, Se) + U1
 
-                g.DrawString(Te, fnti, Brushes.Black, xx + A + 3, yy)
+                g3.DrawString(Te, fnti, Brushes.Black, xx + A + 3, yy)
                 A = A + Te.Length * 32
                 B = B + Te.Length
 
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
 
-                g.DrawString("2", fntt, Brushes.Black, xx + A + 3, yy - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + A + 3, yy - 12)
                 A = A + 12
                 B = B + 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
 
-                g.DrawString("3", fntt, Brushes.Black, xx + A + 3, yy - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + A + 3, yy - 12)
                 A = A + 12
                 B = B + 1
 
