@@ -235,7 +235,7 @@ Partial Public Class Form111
                     For M = 0 To jyou.Length - 1
 
                         If jyou.Substring(M, 1) = "√" Then
-                            g3.DrawString("√", fnt, Brushes.Black, S, yy - 12)
+                            g3.DrawString("√", fnt, Brushes.Black, S + R, yy - 12)
                             K = S + 15 + 5
                             S = S + 15 + 2
                             L = 6
@@ -273,9 +273,9 @@ Partial Public Class Form111
                     If L = 6 Then
                         J = S + 5
                         If J > U And U > 0 Then
-                            g3.DrawLine(pen1b, K, yy - 11, U, yy - 11)
+                            g3.DrawLine(pen1b, K + R, yy - 11, U + R, yy - 11)
                         Else
-                            g3.DrawLine(pen1b, K, yy - 11, J, yy - 11)
+                            g3.DrawLine(pen1b, K + R, yy - 11, J + R, yy - 11)
                         End If
                     End If
                     For M = 0 To jyou2.Length - 1
