@@ -45,15 +45,15 @@ Partial Public Class Form121
                     cs = cs & " "
                 Next
                 st = st.Remove(0, x) & cs
-                g.DrawString(moji1, fnti, Brushes.Black, xx + aa + 3, yy)
+                g3.DrawString(moji1, fnti, Brushes.Black, xx + aa + 3, yy)
                 aa = aa + moji1.Length * 32
                 bb = bb + moji1.Length
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fntt, Brushes.Black, xx + aa + 3, yy - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + aa + 3, yy - 12)
                 aa = aa + 12
                 bb = bb + 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fntt, Brushes.Black, xx + aa + 3, yy - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + aa + 3, yy - 12)
                 aa = aa + 12
                 bb = bb + 1
             ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then
