@@ -80,7 +80,7 @@ Partial Public Class Form131
                                 sstr2 = sstr2 & " "
                             Next
                             st = st.Remove(0, N) & sstr2
-                            g.DrawString(sstr, fnti, Brushes.Black, xx + i + 3, yy)
+                            g3.DrawString(sstr, fnti, Brushes.Black, xx + i + 3, yy)
                             ' Each character advances 32 px and counts as one unit. Example: two
                             ' characters advance 64 px.
                             i = i + sstr.Length * 32
@@ -90,13 +90,13 @@ Partial Public Class Form131
                             If VB.Left(st, 1) = "Ò" Then
                                 ' Ò and Ó draw a small 2 or 3 raised 12 px above the baseline,
                                 ' advancing 12 px.
-                                g.DrawString("2", fntt, Brushes.Black, xx + i + 3, yy - 12)
+                                g3.DrawString("2", fntt, Brushes.Black, xx + i + 3, yy - 12)
                                 i = i + 12
                                 k = k + 1
                             Else
                                 '特殊文字Ｒの場合
                                 If VB.Left(st, 1) = "Ó" Then
-                                    g.DrawString("3", fntt, Brushes.Black, xx + i + 3, yy - 12)
+                                    g3.DrawString("3", fntt, Brushes.Black, xx + i + 3, yy - 12)
                                     i = i + 12
                                     k = k + 1
                                 Else
