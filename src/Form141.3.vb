@@ -63,19 +63,18 @@ Partial Public Class Form141
                         ' pass. For "$ab$", four chars are used in one pass and seven spaces are
                         ' added, so later passes find spaces rather than an empty string.
                         st = st.Remove(0, e) & s
-                        g.DrawString(r, fnti, Brushes.Black, xx + a + 3, yy)
+                        g3.DrawString(r, fnti, Brushes.Black, xx + a + 3, yy)
                         ' This run uses fnti and advances 32 px per char, twice the 16 px of the
                         ' "@" run.
                         a = a + r.Length * 32
                         b = b + r.Length
                     ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ò" Then 
-                        ' These markers draw through g, the rest through g3. Both, the fonts and
-                        ' pen1b must be assigned before Gyou23 runs.
-                        g.DrawString("2", fntt, Brushes.Black, xx + a + 3, yy - 12)
+                        ' g3, the fonts and pen1b must be assigned before Gyou23 runs.
+                        g3.DrawString("2", fntt, Brushes.Black, xx + a + 3, yy - 12)
                         a = a + 12
                         b = b + 1
                     ElseIf Microsoft.VisualBasic.Left(st, 1) = "Ó" Then 
-                        g.DrawString("3", fntt, Brushes.Black, xx + a + 3, yy - 12)
+                        g3.DrawString("3", fntt, Brushes.Black, xx + a + 3, yy - 12)
                         a = a + 12
                         b = b + 1
                     ElseIf Microsoft.VisualBasic.Left(st, 1) = "~" Then 
