@@ -59,7 +59,7 @@ Partial Public Class Form151
                 End If
                 j += 1
             ElseIf Strings.Left(st, 1) = "$" Then
-                '		Gyou23(xx,yy,"$0.8$",1)	$数学B分数$ -> g.DrawString("",fnti,..
+                '		Gyou23(xx,yy,"$0.8$",1)	$数学B分数$ -> g3.DrawString("",fnti,..
 
                 st = st.Remove(0, 1) + "   "
                 kk = st.IndexOf("$")
@@ -73,15 +73,15 @@ Partial Public Class Form151
                 ' pass. For example, "$ab$" draws "ab" and pads 4 spaces.
                 st = st.Remove(0, kk) + st2
 
-                g.DrawString(st1, fnti, Brushes.Black, xx + k + 3, yy)
+                g3.DrawString(st1, fnti, Brushes.Black, xx + k + 3, yy)
                 k += st1.Length * 32
                 j += st1.Length
             ElseIf Strings.Left(st, 1) = "Ò" Then
-                g.DrawString("2", fntt, Brushes.Black, xx + k + 3, yy - 12)
+                g3.DrawString("2", fntt, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 j = j + 1
             ElseIf Strings.Left(st, 1) = "Ó" Then
-                g.DrawString("3", fntt, Brushes.Black, xx + k + 3, yy - 12)
+                g3.DrawString("3", fntt, Brushes.Black, xx + k + 3, yy - 12)
                 k = k + 12
                 j = j + 1
             ElseIf Strings.Left(st, 1) = "~" Then
