@@ -257,8 +257,8 @@ Partial Public Class Form151
                     ju2 = 0
                     For ii = 0 To st1.Length - 1
                         If st1.Substring(ii, 1) = "√" Then
-                            g3.DrawString("√", fnt, Brushes.Black, kn, yy - 12)
-                            ju = kn + 15 + 5
+                            g3.DrawString("√", fnt, Brushes.Black, kn + kk, yy - 12)
+                            ju = kn + kk + 15 + 5
                             kn = kn + 15 + 2
                             hha = 6
                             jj = 2
