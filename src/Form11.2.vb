@@ -266,7 +266,7 @@ Partial Public Class Form11
                         m = 0
                         For kk As Integer = 0 To bun1.Length - 1               '分子
                             If bun1.Substring(kk, 1) = "√" Then
-                                g3.DrawString("√", fnt, Brushes.Black, i, yy - 12)
+                                g3.DrawString("√", fnt, Brushes.Black, i + f, yy - 12)
                                 k = i + 15 + 5
                                 i = i + 15 + 2
                                 jj = 6
@@ -290,9 +290,9 @@ Partial Public Class Form11
                         If jj = 6 Then
                             l = i + 5
                             If l > m And m > 0 Then
-                                g3.DrawLine(pen1b, k, yy - 11, m, yy - 11)
+                                g3.DrawLine(pen1b, k + f, yy - 11, m + f, yy - 11)
                             Else
-                                g3.DrawLine(pen1b, k, yy - 11, l, yy - 11)
+                                g3.DrawLine(pen1b, k + f, yy - 11, l + f, yy - 11)
                             End If
                         End If
                         For kk As Integer = 0 To bun2.Length - 1               '分母
