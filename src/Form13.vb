@@ -942,7 +942,7 @@ Public Class Form13
                         ji = 0
                         For i3 = 0 To jo.Length - 1
                             If jo.Substring(i3, 1) = "√" Then
-                                g3.DrawString("√", fonttype1, Brushes.Black, kk, yy - 12)
+                                g3.DrawString("√", fonttype1, Brushes.Black, kk + ht, yy - 12)
                                 sita = kk + 15 + 5
                                 kk = kk + 15 + 2
 
@@ -977,9 +977,9 @@ Public Class Form13
                         If pp = 6 Then
                             owari = kk + 5
                             If owari > ji And ji > 0 Then
-                                g3.DrawLine(pen1b, sita, yy - 11, ji, yy - 11)
+                                g3.DrawLine(pen1b, sita + ht, yy - 11, ji + ht, yy - 11)
                             Else
-                                g3.DrawLine(pen1b, sita, yy - 11, owari, yy - 11)
+                                g3.DrawLine(pen1b, sita + ht, yy - 11, owari + ht, yy - 11)
                             End If
                         End If
                         For i4 = 0 To ueji.Length - 1
