@@ -359,7 +359,7 @@ Public Class Form71
                 bgc.FillRectangle(Brushes.White, 0, 0, 50, 100)
                 bgc.DrawString("√", fnt, Brushes.Black, -7, 0)
                 g.DrawImage(bmp, xx + xn + 5, yy - 12, 50, 180)
-                g.FillRectangle(Brushes.White, xx + xn + 17, yy - 12, xx + xn + 25, yy)
+                g.FillRectangle(Brushes.White, xx + xn + 17, yy - 12, 15, 20)
                 xn = xn + 13
                 ttank = ttank + 1
                 uevec = True
@@ -1342,7 +1342,7 @@ Public Class Form71
     End Sub
 
     ''' <summary>
-    ''' Builds √(a²/b²) = a/b. Both values are divided by their largest common divisor up to 20. A
+    ''' Builds √(a²/b²) = a/b. Both values are divided by their largest common divisor. A
     ''' pair is drawn again while the reduced denominator is 1, so the answer always shows as a
     ''' fraction. Example 6 and 8 give "¶#9/16#", answer 3/4.
     ''' </summary>
@@ -1368,7 +1368,7 @@ Public Class Form71
                 ha2 = som2
                 kouyaku = 1
                 '小さくないととまらない
-                For tank2 As Integer = 1 To 20
+                For tank2 As Integer = 1 To 30
                     If ha Mod tank2 = 0 And ha2 Mod tank2 = 0 Then
                         kouyaku = tank2
                     End If
@@ -1474,7 +1474,7 @@ Public Class Form71
                 ha2 = som2
                 kouyaku = 1
                 '小さくないととまらない
-                For tank2 As Integer = 1 To 20
+                For tank2 As Integer = 1 To 30
                     If ha Mod tank2 = 0 And ha2 Mod tank2 = 0 Then
                         kouyaku = tank2
                     End If
