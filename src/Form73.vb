@@ -669,7 +669,7 @@ ByVal iLength As Integer) As String
                                                                                                             ' character plus 5.
                                                                                                             s10 = q.ToString.Length * 13 + 5
                                                                                                             '分子用****分母用************
-                                                                                                            If q.IndexOf("√") > 0 Then
+                                                                                                            If q.IndexOf("√") >= 0 Then
                                                                                                                 g.DrawLine(pen1b, s6, 25 + yy - 9, xx + sl + s10 + 13, 25 + yy - 9)
                                                                                                             End If
                                                                                                             ' Fraction bar at yy + 13, just under the baseline,
