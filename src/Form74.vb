@@ -1332,7 +1332,7 @@ Public Class Form74
         sakeb = 0
 
         If moniti(1) = 4 Then
-            gyou2(0, 90, mondai(0), 20)
+            gyou2(0, 90 + sake, mondai(0), 20)
 
             For j = 1 To 4
                 iki = ""
