@@ -521,7 +521,7 @@ ByVal e As Printing.PrintPageEventArgs)
                             ' 17. Example: denominator 12 gives mx = 31, a 44 px bar and a 48 px
                             ' advance.
                             mx = bb.ToString.Length * 13 + 5
-                            If bb.IndexOf("√") > 0 Then
+                            If bb.IndexOf("√") >= 0 Then
                                 g.DrawLine(pen1b, rootx, 25 + yy - 9, xx + x1 + mx + 13, 25 + yy - 9)
                             End If
                             g.DrawLine(pen1b, xx + x1 + 5, 25 + yy - 12, xx + x1 + mx + 13 + 5, 25 + yy - 12)
@@ -1199,7 +1199,7 @@ ByVal e As Printing.PrintPageEventArgs)
         px = 1040
         py = 0
         If moniti(1) = 4 Then '分数の解答
-            gyou2(100 - 100, 90, mondai(0), 30 - 10)
+            gyou2(100 - 100, 90 + px, mondai(0), 30 - 10)
             For x = 1 To 4
                 st1 = ""
                 st2 = ""
