@@ -1903,6 +1903,7 @@ Public Class Form71
                         ' The radicand term som2·som4·a²·c² / hau² equals the square-free part ha.
                         ' In the example, 18 × 4 × 9 / 324 = 2.
                         stkota(tank + 10) = (som1 * som3).ToString & "&" & (hau / som1 / som3).ToString & "^×" & (som2 * som4 * som1 * som1 * som3 * som3 / hau / hau) & "&"
+                        If som1 * som3 = 1 Then stkota(tank + 10) = stkota(tank + 10).Remove(0, 1)
                         stkota(tank + 20) = kotab
 
                         ' With k = 1 the second line is already (ac)√ha. The third line is cleared
