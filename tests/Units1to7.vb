@@ -155,6 +155,32 @@ Public Class Units1to7
         Next
     End Sub
 
+    ' 単元7 の √(a^/b^) と (√(a/b))^ の答えは約分しきる（21～30 の同じ数どうしで n/n が残らない）
+    <Theory>
+    <InlineData("Button3")>
+    <InlineData("Button5")>
+    Public Sub Heihoukon_BunsuuWoYakubunSuru(botan As String)
+        Dim f As Object = Tangen(7)
+        For t = 1 To 100
+            Ctl(Of Button)(f, botan).PerformClick()
+            For i = 1 To 10
+                Assert.DoesNotMatch("^#(\d+)/\1#$", f.mkota(i))
+            Next
+        Next
+    End Sub
+
+    ' 単元7 の a√b×c√d で a = c = 1 のとき、途中式の根号の前に 1 を書かない
+    <Fact>
+    Public Sub Heihoukon_TochuuShikiNi1woKakanai()
+        Dim f As Object = Tangen(7)
+        For t = 1 To 40
+            Ctl(Of Button)(f, "Button9").PerformClick()
+            For i = 1 To 10
+                Assert.DoesNotMatch("^1&", f.stkota(i + 10))
+            Next
+        Next
+    End Sub
+
     '番号の欄に Integer に入らない数（貼り付けなど）：落ちずに「1～10」のメッセージを出し、欄を空にする
     <Theory>
     <InlineData(1, "Button13")>
