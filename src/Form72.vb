@@ -671,10 +671,10 @@ Public Class Form72
 
 
 
-                                                                                                            ' Unlike the numerator's, the denominator overline is
-                                                                                                            ' drawn only when '√' is not its first character; it
-                                                                                                            ' runs from hx1 to the bar's right end less 5.
-                                                                                                            If hamiabzx.IndexOf("√") > 0 Then
+                                                                                                            ' As in the numerator, the denominator overline is
+                                                                                                            ' drawn whenever it holds '√'. It runs from hx1 to
+                                                                                                            ' the bar's right end less 5.
+                                                                                                            If hamiabzx.IndexOf("√") >= 0 Then
                                                                                                                 g.DrawLine(pen1b, hx1, 25 + yy - 9, xx + gx + h + 13, 25 + yy - 9)
                                                                                                             End If
                                                                                                             g.DrawLine(pen1b, xx + gx + 5, 25 + yy - 12, xx + gx + h + 13 + 5, 25 + yy - 12)
