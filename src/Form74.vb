@@ -536,7 +536,7 @@ Public Class Form74
                         ' The bar length comes from the denominator here, 13 px per character plus
                         ' 5, because the denominator is the longer part in this branch.
                         hu = iki2.ToString.Length * 13 + 5
-                        If (iki2.IndexOf("√") > 0) Then
+                        If (iki2.IndexOf("√") >= 0) Then
                             g.DrawLine(pen1b, ruto, 25 + yy - 9, xx + gyousa + hu + 13, 25 + yy - 9)
                         End If
 
