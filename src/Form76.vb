@@ -649,7 +649,7 @@ Public Class Form76
                                                                                                             ' 31. The bar then runs from xx+han+5 to xx+han+49,
                                                                                                             ' and han advances by 31 + 17 = 48.
                                                                                                             ii = stu.ToString.Length * 13 + 5
-                                                                                                            If stu.IndexOf("√") > 0 Then g.DrawLine(pen1b, itetsu, 25 + yy - 9, xx + han + ii + 13, 25 + yy - 9)
+                                                                                                            If stu.IndexOf("√") >= 0 Then g.DrawLine(pen1b, itetsu, 25 + yy - 9, xx + han + ii + 13, 25 + yy - 9)
                                                                                                             ' The fraction bar sits at yy + 13. The numerator
                                                                                                             ' row is drawn at yy - 12 and the denominator row at
                                                                                                             ' yy + 11, so the bar falls between them.
