@@ -549,6 +549,8 @@ Public Class Form71
                                         g.DrawString(siki2b.Substring(tank2, 1), fntcc, Brushes.Black, xx + xn + 5 + kousi + ue + 15 * tank2, 23 + yy - 12 - 5 + 2)
                                     ElseIf siki2b.Substring(tank2, 1) = "^" Then
                                         g.DrawString("2", fntt, Brushes.Black, xx + xn + 5 + kousi + ue + 15 * tank2, 23 + yy - 12 + 2)
+                                    ElseIf siki2b.Substring(tank2, 1) = "~" Then
+                                        g.DrawString("3", fntt, Brushes.Black, xx + xn + 5 + kousi + ue + 15 * tank2, 23 + yy - 12 + 2)
                                     ElseIf siki2b.Substring(tank2, 1) = "ß" Then '根つき
                                         g.DrawString("√", fnt, Brushes.Black, xx + xn + 5 + kousi + ue + 15 * tank2, 23 + yy - 8)
                                         henka = True
