@@ -781,6 +781,8 @@ Public Class Form72
                                                                                                                         If hamiabzx.Substring(kk1, 1) = "^" Then
 
                                                                                                                             g.DrawString("2", fonttype2, Brushes.Black, xx + gx + 5 + fx + hflag + 15 * kk1, 23 + yy - 12 + 2)
+                                                                                                                        ElseIf hamiabzx.Substring(kk1, 1) = "~" Then
+                                                                                                                            g.DrawString("3", fonttype2, Brushes.Black, xx + gx + 5 + fx + hflag + 15 * kk1, 23 + yy - 12 + 2)
                                                                                                                         Else
                                                                                                                             If hamiabzx.Substring(kk1, 1) = "ß" Then
 
