@@ -772,6 +772,8 @@ ByVal iLength As Integer) As String
                                                                                                                         If q.Substring(mm2, 1) = "^" Then
                                                                                                                             '上乗
                                                                                                                             g.DrawString("2", fonttype2, Brushes.Black, xx + sl + 5 + s1 + s66 + 15 * mm2, 23 + yy - 12 + 2)
+                                                                                                                        ElseIf q.Substring(mm2, 1) = "~" Then
+                                                                                                                            g.DrawString("3", fonttype2, Brushes.Black, xx + sl + 5 + s1 + s66 + 15 * mm2, 23 + yy - 12 + 2)
                                                                                                                         Else
                                                                                                                             If q.Substring(mm2, 1) = "ß" Then
                                                                                                                                 '分母を根号付きのとき
