@@ -609,6 +609,8 @@ Public Class Form74
 
                             ElseIf iki2.Substring(sarashita, 1) = "^" Then
                                 g.DrawString("2", fonttype2, Brushes.Black, xx + gyousa + 5 + fs + sp + 15 * sarashita, 23 + yy - 12 + 2)
+                            ElseIf iki2.Substring(sarashita, 1) = "~" Then
+                                g.DrawString("3", fonttype2, Brushes.Black, xx + gyousa + 5 + fs + sp + 15 * sarashita, 23 + yy - 12 + 2)
                             ElseIf iki2.Substring(sarashita, 1) = "ß" Then
                                 g.DrawString("√", fonttype1, Brushes.Black, xx + gyousa + 5 + fs + sp + 15 * sarashita, 23 + yy - 8)
                                 ru = True
