@@ -744,6 +744,8 @@ Public Class Form76
                                                                                                                     Else
                                                                                                                         If stu.Substring(ik, 1) = "^" Then
                                                                                                                             g.DrawString("2", fonttype2, Brushes.Black, xx + han + 5 + ii + ii4 + 15 * ik, 23 + yy - 12 + 2)
+                                                                                                                        ElseIf stu.Substring(ik, 1) = "~" Then
+                                                                                                                            g.DrawString("3", fonttype2, Brushes.Black, xx + han + 5 + ii + ii4 + 15 * ik, 23 + yy - 12 + 2)
                                                                                                                         Else
 
                                                                                                                             If stu.Substring(ik, 1) = "ß" Then '横書きの下根号
