@@ -585,6 +585,8 @@ ByVal e As Printing.PrintPageEventArgs)
                                     g.DrawString(bb.Substring(s, 1), fonttype3, Brushes.Black, xx + x1 + 5 + ax + syf + 15 * s, 23 + yy - 12 - 5 + 2)
                                 ElseIf bb.Substring(s, 1) = "^" Then '指数
                                     g.DrawString("2", fonttype2, Brushes.Black, xx + x1 + 5 + ax + syf + 15 * s, 23 + yy - 12 + 2)
+                                ElseIf bb.Substring(s, 1) = "~" Then
+                                    g.DrawString("3", fonttype2, Brushes.Black, xx + x1 + 5 + ax + syf + 15 * s, 23 + yy - 12 + 2)
                                 ElseIf bb.Substring(s, 1) = "ß" Then
                                     g.DrawString("√", fonttype1, Brushes.Black, xx + x1 + 5 + ax + syf + 15 * s, 23 + yy - 8)
                                     beki = True
