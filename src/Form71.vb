@@ -2299,12 +2299,12 @@ Public Class Form71
             moniti(tank) = miti(tank)
         Next
         ' Layout 5 clears the image and draws the heading itself, so the shared clear is skipped
-        ' for it.
+        ' for it. Layout 4 draws its own smaller heading, so the shared one is skipped for it.
         If moniti(1) = 5 Then
 
         Else
             g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-            Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
         End If
 
 
