@@ -798,10 +798,10 @@ Partial Public Class Form21
             moniti(i) = miti(i)
         Next i
         ' Layout 5 clears the sheet and draws its own heading, so it is skipped here to avoid
-        ' doing that twice.
+        ' doing that twice. Layout 4 draws its own smaller heading, so the heading is skipped for it.
         If Not moniti(1) = 5 Then
             g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-            Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
         End If
         ' miti(1) picks the layout. 0 to 2 and 22 put the answer after "=", 3 puts it in a column
         ' at x = 400, and 4 and 5 use the split layouts below. The generators in this file all set
