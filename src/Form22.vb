@@ -107,6 +107,9 @@ Public Class Form22
                 docprint.Print()
             End If
         End If
+        dlgMySetup.Dispose()
+        dlgPrint.Dispose()
+        docprint.Dispose()
     End Sub
     Private Sub pd_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
         Dim Rect As System.Drawing.Rectangle
