@@ -132,6 +132,9 @@ Public Class Form23
                 pd.Print()
             End If
         End If
+        psd.Dispose()
+        pdi.Dispose()
+        pd.Dispose()
 
 
     End Sub
