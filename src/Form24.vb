@@ -118,6 +118,9 @@ Public Class Form24
                 pd.Print()
             End If
         End If
+        dlgPage.Dispose()
+        dlg.Dispose()
+        pd.Dispose()
     End Sub
 
 
