@@ -120,6 +120,9 @@ Public Class Form26
                 pd.Print()
             End If
         End If
+        psd.Dispose()
+        dialog.Dispose()
+        pd.Dispose()
 
     End Sub
 
