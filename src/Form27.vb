@@ -138,6 +138,9 @@ Public Class Form27
                 pd.Print()
             End If
         End If
+        psd.Dispose()
+        ppd.Dispose()
+        pd.Dispose()
     End Sub
     'PrintPageイベントハンドラ
     'ページを印刷するときに呼ばれる
