@@ -134,6 +134,9 @@ Public Class Form72
 
             End If
         End If
+        psd.Dispose()
+        pdi.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' Draws the whole sheet into the margin rectangle as a single page. DrawImage with a rectangle
