@@ -147,6 +147,9 @@ ByVal iLength As Integer) As String
                 docToPrint.Print()
             End If
         End If
+        psdlg.Dispose()
+        pdlg.Dispose()
+        docToPrint.Dispose()
     End Sub
     '印刷が実行されるとき
     Private Sub pd_PrintPage(ByVal sender As Object, _
