@@ -127,6 +127,9 @@ Public Class Form74
                 pd.Print()
             End If
         End If
+        dlg2.Dispose()
+        dlg1.Dispose()
+        pd.Dispose()
 
     End Sub
 
