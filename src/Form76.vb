@@ -138,6 +138,9 @@ Public Class Form76
                 pd.Print()
             End If
         End If
+        pg.Dispose()
+        dg.Dispose()
+        pd.Dispose()
     End Sub
 
     ''' <summary>
