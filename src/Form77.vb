@@ -160,6 +160,9 @@ Public Class Form77
                 pd.Print()
             End If
         End If
+        psdlg.Dispose()
+        pdlg.Dispose()
+        pd.Dispose()
     End Sub
     ''' <summary>
     ''' Stretches the whole sheet into the margin rectangle without keeping its aspect ratio. Relies
