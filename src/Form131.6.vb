@@ -434,14 +434,14 @@ Partial Public Class Form131
             moniti(i) = miti(i)
         Next
         ' Layout 5 clears the image and draws its own title, so the shared clear and title are
-        ' skipped.
+        ' skipped. Layout 4 draws its own smaller title, so only the shared title is skipped.
         If moniti(1) = 5 Then
             GoTo sika
         End If
 
 
         g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-        Gyou2(0, 0, monst(0), 25)
+        If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
 sika:
         Select Case miti(1)
             Case 0 To 2
