@@ -774,10 +774,11 @@ Partial Public Class Form141
 
 
         ' Case 5 clears the sheet and draws the heading itself, so that layout skips this step.
+        ' Case 4 draws its own smaller heading, so it skips only the heading.
         If moniti(1) = 5 Then
         Else
             Me.g.FillRectangle(Brushes.White, 0, 0, 600, 610)
-            Gyou2(0, 0, monst(0), 25)
+            If moniti(1) <> 4 Then Gyou2(0, 0, monst(0), 25)
         End If
 
         Select Case miti(1)
