@@ -986,7 +986,7 @@ Partial Public Class Form151
                 xt2 = ta1 * so1
                 bun = 1
 
-                For i = 1 To 30
+                For i = 1 To 50
                     If xt2 Mod i * i = 0 Then bun = i Else Continue For
                 Next
                 xt2 = xt2 / bun / bun
