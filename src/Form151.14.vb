@@ -1090,7 +1090,7 @@ Partial Public Class Form151
         f = c * j * l
         g = g * k
 
-        For y = 1 To 100
+        For y = 1 To 140
             If f Mod y = 0 And g Mod y = 0 Then
                 d = y
             End If
