@@ -84,7 +84,7 @@ Partial Public Class Form151
         motokazu2 = motokazu2 * ban2 * ban3
         ' muti isn't reset, but i = 1 divides everything, so it is always overwritten. With 8, 2,
         ' 3 and coefficients 3, 2, 1, the values are 6 over 6, giving 1 over 1.
-        For i As Integer = 1 To 100
+        For i As Integer = 1 To 700
             If motokazu1 Mod i = 0 And motokazu2 Mod i = 0 Then
                 muti = i
             End If
