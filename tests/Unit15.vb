@@ -216,6 +216,8 @@ Public Class Unit15
     <InlineData(69, "stkota0", "\)\^\(")>
     <InlineData(72, "stkota1", "\)[a-z]")>
     <InlineData(103, "mkota0", "#(\d+)/\1#")>
+    <InlineData(108, "mkota0", "&(4|9|16|25|36|49|64|81)&")>
+    <InlineData(118, "mkota0", "#\d*[02468](√\d+)?/\d*[02468]#")>
     <InlineData(128, "mkota0", "^\+")>
     <InlineData(177, "stkota1", "=&")>
     <InlineData(182, "mkota0", "&0&")>
