@@ -51,6 +51,16 @@ Module Tegaru
         Return Ctl(f, "TextBox3").Text
     End Function
 
+    'セットのボタンを kaisuu 回押し、そのたびに 10 問の配列 hairetsu（mkota、stkota。番号は i + zure）に形 kata が出ないことを確かめる
+    Sub KatachiGaDenai(f As Form, botan As String, kaisuu As Integer, hairetsu As String, zure As Integer, kata As String)
+        For t = 1 To kaisuu
+            Ctl(Of Button)(f, botan).PerformClick()
+            For i = 1 To 10
+                Assert.DoesNotMatch(kata, CStr(CallByName(f, hairetsu, CallType.Get)(i + zure)))
+            Next
+        Next
+    End Sub
+
     Sub Tojiru()
         For Each f In Application.OpenForms.Cast(Of Form)().ToList()
             f.Dispose()

@@ -142,12 +142,7 @@ Public Class Units11to14
         Try
             Dim c = Sentaku(13)
             c.Show()
-            For k = 1 To 200
-                Osu(c, "Button8")
-                For i = 1 To 10
-                    Assert.DoesNotMatch("[&√](4|9|16|25|36)[&/]", CStr(CallByName(c, "mkota", CallType.Get)(i)))
-                Next
-            Next
+            KatachiGaDenai(c, "Button8", 200, "mkota", 0, "[&√](4|9|16|25|36)[&/]")
         Finally
             Tojiru()
         End Try

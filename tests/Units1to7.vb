@@ -122,14 +122,9 @@ Public Class Units1to7
     ' 単元1 の a(bx+cy+d) と (bx+cy+d)×a で、d×a の係数が ±1 の答えは 1 を書かない（+x、-x）
     <Fact>
     Public Sub Bunpai_KeisuuIchiWaKakanai()
-        Dim f As Object = Tangen(1)
+        Dim f = Tangen(1)
         For Each k In {3, 4}
-            For t = 1 To 200
-                Ctl(Of Button)(f, "Button" & k).PerformClick()
-                For i = 1 To 10
-                    Assert.DoesNotMatch("[-+]1[a-z]$", f.mkota(i))
-                Next
-            Next
+            KatachiGaDenai(f, "Button" & k, 200, "mkota", 0, "[-+]1[a-z]$")
         Next
     End Sub
 
@@ -146,13 +141,7 @@ Public Class Units1to7
     ' 単元6 の (x+ay)^+p(x+ay)+q で p = 0 のときの途中式は (x+ay)^+q
     <Fact>
     Public Sub Insuubunkai_OkikaeNoTochuuShikiNiPGaNai()
-        Dim f As Object = Tangen(6)
-        For t = 1 To 20
-            Ctl(Of Button)(f, "Button9").PerformClick()
-            For i = 1 To 10
-                Assert.DoesNotMatch("\)\^\(", f.stkota(i))
-            Next
-        Next
+        KatachiGaDenai(Tangen(6), "Button9", 20, "stkota", 0, "\)\^\(")
     End Sub
 
     ' 単元7 の √(a^/b^) と (√(a/b))^ の答えは約分しきる（21～30 の同じ数どうしで n/n が残らない）
@@ -160,25 +149,13 @@ Public Class Units1to7
     <InlineData("Button3")>
     <InlineData("Button5")>
     Public Sub Heihoukon_BunsuuWoYakubunSuru(botan As String)
-        Dim f As Object = Tangen(7)
-        For t = 1 To 100
-            Ctl(Of Button)(f, botan).PerformClick()
-            For i = 1 To 10
-                Assert.DoesNotMatch("^#(\d+)/\1#$", f.mkota(i))
-            Next
-        Next
+        KatachiGaDenai(Tangen(7), botan, 100, "mkota", 0, "^#(\d+)/\1#$")
     End Sub
 
     ' 単元7 の a√b×c√d で a = c = 1 のとき、途中式の根号の前に 1 を書かない
     <Fact>
     Public Sub Heihoukon_TochuuShikiNi1woKakanai()
-        Dim f As Object = Tangen(7)
-        For t = 1 To 40
-            Ctl(Of Button)(f, "Button9").PerformClick()
-            For i = 1 To 10
-                Assert.DoesNotMatch("^1&", f.stkota(i + 10))
-            Next
-        Next
+        KatachiGaDenai(Tangen(7), "Button9", 40, "stkota", 10, "^1&")
     End Sub
 
     '番号の欄に Integer に入らない数（貼り付けなど）：落ちずに「1～10」のメッセージを出し、欄を空にする

@@ -92,13 +92,7 @@ Public Class Units8to10
     <InlineData("Button9", "(^|[+-])1&")>
     Public Sub Tangen9_KotaeNoKatachi(botan As String, kata As String)
         Try
-            Dim f As Object = Tangen(9)
-            For t = 1 To 200
-                Ctl(Of Button)(f, botan).PerformClick()
-                For i = 1 To 10
-                    Assert.DoesNotMatch(kata, f.mkota(i))
-                Next
-            Next
+            KatachiGaDenai(Tangen(9), botan, 200, "mkota", 0, kata)
         Finally
             Tojiru()
         End Try
