@@ -665,14 +665,13 @@ Partial Public Class Form81
         g.FillRectangle(Brushes.White, 0, 0, 600, 610)
         monst(0) = "次の計算をしなさい。"
         Dim a, b, c, d, e, f As Integer
-        Dim h, i, j, k, l, m, n, o As String
+        Dim h, i, j, k, l, m, n As String
         For li = 1 To 10
             h = ""
             i = ""
             j = ""
             m = ""
             n = ""
-            o = ""
             k = ""
             l = ""
             Do
@@ -785,11 +784,6 @@ Partial Public Class Form81
                 Case Is > 1
                     j = "+" & f.ToString("") & "&" & d.ToString("") & "&"
             End Select
-            If f > 0 Then
-                o = "+" & f.ToString("")
-            Else
-                o = f.ToString("")
-            End If
 
             ' The f term is placed second or third at random. The answer does not depend on the
             ' order.
