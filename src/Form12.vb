@@ -999,12 +999,12 @@ Public Class Form12
                                                                                                     End If
                                                                                                 Next
                                                                                                 If k = 6 Then
-                                                                                                k2 = i2 + 5
-                                                                                                If k2 > k3 And k3 > 0 Then
-                                                                                                g3.DrawLine(pen1b, k1 + d, (yy - 11), k3 + d, (yy - 11))
-                                                                                                Else
-                                                                                                g3.DrawLine(pen1b, k1 + d, (yy - 11), k2 + d, (yy - 11))
-                                                                                                End If
+                                                                                                    k2 = i2 + 5
+                                                                                                    If k2 > k3 And k3 > 0 Then
+                                                                                                        g3.DrawLine(pen1b, k1 + d, (yy - 11), k3 + d, (yy - 11))
+                                                                                                    Else
+                                                                                                        g3.DrawLine(pen1b, k1 + d, (yy - 11), k2 + d, (yy - 11))
+                                                                                                    End If
                                                                                                 End If
 
                                                                                                 For i3 = 0 To s2.Length - 1
