@@ -776,8 +776,8 @@ Public Class Form23
     ''' <summary>
     ''' Takes the same markup as gyou2, but without Þ/Ý and without the ß/á denominator roots. Its
     ''' output, $, Ò and Ó included, goes to g3, the 300x600 field bitmap img3, not to the sheet.
-    ''' The bracket tile is cleared in full here, so each bracket paints a
-    ''' 50x200 white block. Wrapping and string consumption follow the same rules as gyou2.
+    ''' The bracket tile is cleared in full here, so each bracket paints a 50x200 white block.
+    ''' Wrapping and string consumption follow the same rules as gyou2.
     ''' </summary>
     Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
         Dim kk, st1, x2, y1, token, tokens, tokenp As Integer

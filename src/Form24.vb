@@ -600,9 +600,9 @@ Public Class Form24
     End Sub
 
     ''' <summary>
-    ''' Same markup and wrapping as gyou2, but drawn into img3 through g3. The "$", "Ò" and
-    ''' "Ó" branches draw there too. Below the bar, fractions here handle only
-    ''' letters and plain characters.
+    ''' Same markup and wrapping as gyou2, but drawn into img3 through g3. The "$", "Ò" and "Ó"
+    ''' branches draw there too. Below the bar, fractions here handle only letters and plain
+    ''' characters.
     ''' </summary>
     Public Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
         Dim img4 As New Bitmap(50, 100)

@@ -748,9 +748,8 @@ Public Class Form42
     End Sub
 
     ''' <summary>
-    ''' Same markup and wrapping as gyou2, but all drawing goes to g3, the 300×600 img3.
-    ''' There is no Þ/Ý handling
-    ''' here, and denominators have no ß/á branch.
+    ''' Same markup and wrapping as gyou2, but all drawing goes to g3, the 300×600 img3. There is
+    ''' no Þ/Ý handling here, and denominators have no ß/á branch.
     ''' </summary>
     Public Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer) '2行目を印刷
 

@@ -599,8 +599,7 @@ Public Class Form46
     End Sub
     ''' <summary>
     ''' Same markup as gyou2, but drawn onto g3 (img3, 300 × 600), so coordinates must fit that
-    ''' bitmap. Fraction
-    ''' denominators here skip the root and flg1 handling.
+    ''' bitmap. Fraction denominators here skip the root and flg1 handling.
     ''' </summary>
     Public Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer)
         Dim asi, lens, yyy2, cnt, cnt2, xxx, xxx2, xxx3, xxx4, xxx6, lens2, indexx, index As Integer
