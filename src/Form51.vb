@@ -659,7 +659,7 @@ Public Class Form51
     End Sub
 
     ''' <summary>
-    ''' Uses the same mark-up and wrapping as Gyou2, but draws mainly on g3. There is no early exit
+    ''' Uses the same mark-up and wrapping as Gyou2, but draws on g3. There is no early exit
     ''' for an empty string; an empty st simply runs no passes.
     ''' </summary>
     Sub Gyou23(xx As Integer, yy As Integer, st As String, su As Integer)

@@ -743,7 +743,7 @@ step101:
     End Sub
     ''' <summary>
     ''' Uses the same marker scheme as gyou2, without the Þ/Ý toggles and the "ß"/"á" denominator
-    ''' roots. Most output goes to g3, the 300x600 img3, and radicand letters and digits use fntcc
+    ''' roots. Output goes to g3, the 300x600 img3, and radicand letters and digits use fntcc
     ''' and fnt instead of the selected font types.
     ''' </summary>
     Public Sub gyou23(xx As Integer, yy As Integer, st As String, su As Integer) ' 関数

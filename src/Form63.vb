@@ -636,7 +636,7 @@ re:
         img4.Dispose()
     End Sub
     ''' <summary>
-    ''' Uses the same markup and wrap rules as gyou2, but most branches draw onto g3 (img3,
+    ''' Uses the same markup and wrap rules as gyou2, but draws onto g3 (img3,
     ''' 300×600). It has no Þ/Ý switch, and denominators here draw only letters and plain
     ''' characters.
     ''' </summary>

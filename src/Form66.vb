@@ -779,7 +779,7 @@ Public Class Form66
         img4.Dispose()
     End Sub
     ''' <summary>
-    ''' Uses the same mark-up as gyou2 but with no Þ/Ý switching and no ß/á denominator roots. Most
+    ''' Uses the same mark-up as gyou2 but with no Þ/Ý switching and no ß/á denominator roots. The
     ''' glyphs go to g3, which draws into the 300x600 img3, so anything beyond those bounds is
     ''' clipped.
     ''' </summary>

@@ -920,7 +920,7 @@ ByVal iLength As Integer) As String
         ' ¢  文字の上に横線を書く
         ' 半角文字は、大文字にする
         Dim i, ii As Integer
-        ' Counterpart of gyou2 that draws mostly through g3. It has the same fixed-count walk,
+        ' Counterpart of gyou2 that draws through g3. It has the same fixed-count walk,
         ' span handling and wrap test, but no Þ/Ý switch, no ¶ radical and no radical markers in
         ' denominators. The & radical uses the fixed fnt, fntcc and fntt faces instead of the
         ' fonttype set.

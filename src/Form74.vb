@@ -711,7 +711,7 @@ Public Class Form74
     End Sub
 
     ''' <summary>
-    ''' Same markup rules as gyou2, but most output goes to g3. The fraction branches here do not
+    ''' Same markup rules as gyou2, but output goes to g3. The fraction branches here do not
     ''' handle ß, á or the ru lowering, and there is no ¶ token.
     ''' </summary>
     Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)

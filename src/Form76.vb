@@ -892,7 +892,7 @@ Public Class Form76
         bmp.Dispose()
     End Sub
     ''' <summary>
-    ''' Same markup and wrapping as gyou2, mostly drawn through g3 onto img3. It has no handling for
+    ''' Same markup and wrapping as gyou2, drawn through g3 onto img3. It has no handling for
     ''' "Þ", "Ý", "¶", "ß" or "á". Those characters fall through to the plain-character branch.
     ''' </summary>
     Sub gyou23(ByVal xx As Integer, ByVal yy As Integer, ByVal st As String, ByVal su As Integer)
