@@ -1,6 +1,6 @@
 ''' <summary>
-''' Month picker with twelve tiles, placed row by row, four across in three rows. Tile N calls
-''' Form51's MonN, so moving a tile changes which month it opens.
+''' Question set picker with twelve tiles, placed row by row, four across in three rows. Tile N calls
+''' Form51's MonN, so moving a tile changes which set it opens.
 ''' </summary>
 Public Class Form55
 
@@ -16,7 +16,7 @@ Public Class Form55
     End Sub
 
     ''' <summary>
-    ''' Same close, reopen and load steps as tile 1; only the month differs.
+    ''' Same close, reopen and load steps as tile 1; only the set differs.
     ''' </summary>
     Private Sub PictureBox2_Click(sender As Object, e As EventArgs) Handles PictureBox2.Click
         Form51.Close()
