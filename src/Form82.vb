@@ -23,7 +23,7 @@ Public Class Form82
     Protected fonttype3 As Font
     Protected fonttype4 As Font
 
-    '問題を作った選択フォーム。単元９、１０のシートはここだけを書きかえる
+    '問題を作った選択フォーム。単元９～１４のシートはここだけを書きかえる
     Protected Overridable Function oya() As Object
         Return Form81
     End Function
