@@ -28,7 +28,7 @@ Public Class Form82
         Return Form81
     End Function
     '選択フォームのボタン、テキストボックス（Friend なので名前で探す）
-    Protected Function oyabotan(namae As String) As Object
+    Protected Function oyakontororu(namae As String) As Object
         Return CType(oya(), Form).Controls.Find(namae, True)(0)
     End Function
 
@@ -743,7 +743,7 @@ Public Class Form82
     Protected Overridable Sub Form82_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim a As Integer
 
-        If oyabotan("RadioButton1").Checked Then
+        If oyakontororu("RadioButton1").Checked Then
             fonttype1 = fntb
             fonttype2 = fnttb
             fonttype3 = fntccb
@@ -764,12 +764,12 @@ Public Class Form82
 
         '↓↓↓↓↓↓↓↓↓↓↓↓↓タイトル↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓↓
 
-        If oyabotan("RadioButton40").Checked Then
-            g.DrawString("小テスト" & oyabotan("TextBox1").Text, fonttype4, Brushes.Black, 190, 10)
+        If oyakontororu("RadioButton40").Checked Then
+            g.DrawString("小テスト" & oyakontororu("TextBox1").Text, fonttype4, Brushes.Black, 190, 10)
         Else
-            g.DrawString(oyabotan("TextBox2").Text, fonttype4, Brushes.Black, 100, 10)
+            g.DrawString(oyakontororu("TextBox2").Text, fonttype4, Brushes.Black, 100, 10)
         End If
-        If oyabotan("RadioButton3").Checked Then
+        If oyakontororu("RadioButton3").Checked Then
             g.DrawString("年 　組   番　氏名", fonttype1, Brushes.Black, 800, 50)
             g.DrawRectangle(pen1b, 740, 30, 550, 60)
         End If
@@ -777,12 +777,12 @@ Public Class Form82
         '解答は 1040 下
         a = 1040
 
-        If oyabotan("RadioButton40").Checked Then
-            g.DrawString("小テスト" & oyabotan("TextBox1").Text & "解答", fonttype4, Brushes.Black, 190, 10 + a)
+        If oyakontororu("RadioButton40").Checked Then
+            g.DrawString("小テスト" & oyakontororu("TextBox1").Text & "解答", fonttype4, Brushes.Black, 190, 10 + a)
         Else
-            g.DrawString(oyabotan("TextBox2").Text & "解答", fonttype4, Brushes.Black, 100, 10 + a)
+            g.DrawString(oyakontororu("TextBox2").Text & "解答", fonttype4, Brushes.Black, 100, 10 + a)
         End If
-        If oyabotan("RadioButton3").Checked Then
+        If oyakontororu("RadioButton3").Checked Then
             g.DrawString("年 　組   番　氏名", fonttype1, Brushes.Black, 800, 50 + a)
             g.DrawRectangle(pen1b, 740, 30 + a, 550, 60)
         End If

@@ -3,7 +3,7 @@ Public Class Form86
     Inherits Form83
 
     Protected Overrides Function bangou(i As Integer) As Integer
-        Return oyabotan("TextBox" & (i + 2).ToString).Text
+        Return oyakontororu("TextBox" & (i + 2).ToString).Text
     End Function
 
 End Class

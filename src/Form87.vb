@@ -3,7 +3,7 @@ Public Class Form87
     Inherits Form84
 
     Protected Overrides Function bangou(j As Integer) As Integer
-        Return oyabotan("TextBox" & (j + 2).ToString).Text
+        Return oyakontororu("TextBox" & (j + 2).ToString).Text
     End Function
 
 End Class
