@@ -6,11 +6,10 @@ Partial Public Class Form111
     ''' question arrays unchanged. An empty box is skipped.
     ''' </summary>
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
-        Dim n As Integer
         If TextBox3.Text <> "" Then
             ' Text that is not a whole number is rejected. Only values 1 to 10 get
             ' past this.
-            If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
+            If OutOfRange(TextBox3.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox3.Text = ""
                 TextBox3.Focus()
@@ -18,7 +17,7 @@ Partial Public Class Form111
             End If
         End If
         If TextBox4.Text <> "" Then
-            If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
+            If OutOfRange(TextBox4.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox4.Text = ""
                 TextBox4.Focus()
@@ -26,7 +25,7 @@ Partial Public Class Form111
             End If
         End If
         If TextBox5.Text <> "" Then
-            If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
+            If OutOfRange(TextBox5.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox5.Text = ""
                 TextBox5.Focus()
@@ -34,7 +33,7 @@ Partial Public Class Form111
             End If
         End If
         If TextBox6.Text <> "" Then
-            If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
+            If OutOfRange(TextBox6.Text) Then
                 MessageBox.Show("1～10の数字を入力して下さい。")
                 TextBox6.Text = ""
                 TextBox6.Focus()
