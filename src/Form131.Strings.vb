@@ -42,7 +42,7 @@ Partial Public Class Form131
         Dim gb3 As Graphics = Graphics.FromImage(bmp3)
         gb3.FillRectangle(Brushes.White, 0, 0, 30, 60)
         gb3.DrawString("{", fntc, Brushes.Black, 0, 0)
-        ' Same as Kakko, but draws onto g instead of g3.
+        ' Stretches the 30x60 brace to height bai on g, 10 left of and 13 above (xx, yy).
         g.DrawImage(bmp3, xx - 10, yy - 13, 30, bai)
         gb3.Dispose()
         bmp3.Dispose()
