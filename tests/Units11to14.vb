@@ -5,10 +5,6 @@ Public Class Units11to14
         Return CType(GetType(_3年小テスト.My.MyProject.MyForms).GetProperty("Form" & n & k).GetValue(_3年小テスト.My.MyProject.Forms), Form)
     End Function
 
-    Shared Sub Osu(f As Form, name As String)
-        CType(Ctl(f, name), Button).PerformClick()
-    End Sub
-
     '黒い点の数（3 px おき）
     Shared Function Kuro(img As Image, y0 As Integer, y1 As Integer) As Integer
         Dim b = CType(img, Bitmap), n = 0
@@ -46,19 +42,19 @@ Public Class Units11to14
     Public Sub Form1kara_SubeteNoSettoTo答表示(n As Integer)
         Try
             _3年小テスト.My.MyProject.Forms.Form1.Show()
-            Osu(_3年小テスト.My.MyProject.Forms.Form1, "Button" & n)
+            Ctl(Of Button)(_3年小テスト.My.MyProject.Forms.Form1, "Button" & n).PerformClick()
             Dim c = Sentaku(n)
             Assert.True(c.Visible)
             Dim pb = CType(Ctl(c, "PictureBox1"), PictureBox)
             For Each b In setto
                 CType(Ctl(c, "RadioButton6"), RadioButton).Checked = True
-                Osu(c, b)
+                Ctl(Of Button)(c, b).PerformClick()
                 Assert.True(Kuro(pb.Image, 60, 600) > 50, b)
                 Assert.True(Ctl(c, "Button12").Visible, b)
                 Using gr = Graphics.FromImage(pb.Image)
                     gr.Clear(Color.White)
                 End Using
-                Osu(c, "Button12")
+                Ctl(Of Button)(c, "Button12").PerformClick()
                 Assert.True(Kuro(pb.Image, 60, 600) > 50, b & " 答表示")
             Next
         Finally
@@ -77,12 +73,12 @@ Public Class Units11to14
         Try
             Dim c = Sentaku(n)
             c.Show()
-            Osu(c, b)
+            Ctl(Of Button)(c, b).PerformClick()
             For t = 3 To 8
                 Ctl(c, "TextBox" & t).Text = (t + 1).ToString()
             Next
             For Each s In {"Button10:2", "Button20:3", "Button21:4", "Button13:6", "Button14:7"}
-                Osu(c, s.Split(":"c)(0))
+                Ctl(Of Button)(c, s.Split(":"c)(0)).PerformClick()
                 Dim f = Sentaku(n, s.Split(":"c)(1))
                 Dim img = CType(Ctl(f, "PictureBox1"), PictureBox).Image
                 Assert.True(Kuro(img, 120, 1000) > 100, s)
@@ -103,7 +99,7 @@ Public Class Units11to14
         Try
             Dim c = Sentaku(n)
             c.Show()
-            Osu(c, "Button24")
+            Ctl(Of Button)(c, "Button24").PerformClick()
             Dim t = Application.OpenForms("Form" & n & "5")
             Kurikku(Ctl(t, "PictureBox10"))
             c = Sentaku(n)
@@ -124,7 +120,7 @@ Public Class Units11to14
             Dim c = Sentaku(13)
             c.Show()
             For k = 1 To 40
-                Osu(c, b)
+                Ctl(Of Button)(c, b).PerformClick()
                 For i = 1 To 10
                     Dim s As String = CallByName(c, "mkota", CallType.Get)(i)
                     Assert.DoesNotContain("&0&", s)
