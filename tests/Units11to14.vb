@@ -45,9 +45,9 @@ Public Class Units11to14
             Ctl(Of Button)(_3年小テスト.My.MyProject.Forms.Form1, "Button" & n).PerformClick()
             Dim c = Sentaku(n)
             Assert.True(c.Visible)
-            Dim pb = CType(Ctl(c, "PictureBox1"), PictureBox)
+            Dim pb = Ctl(Of PictureBox)(c, "PictureBox1")
             For Each b In setto
-                CType(Ctl(c, "RadioButton6"), RadioButton).Checked = True
+                Ctl(Of RadioButton)(c, "RadioButton6").Checked = True
                 Ctl(Of Button)(c, b).PerformClick()
                 Assert.True(Kuro(pb.Image, 60, 600) > 50, b)
                 Assert.True(Ctl(c, "Button12").Visible, b)
@@ -80,7 +80,7 @@ Public Class Units11to14
             For Each s In {"Button10:2", "Button20:3", "Button21:4", "Button13:6", "Button14:7"}
                 Ctl(Of Button)(c, s.Split(":"c)(0)).PerformClick()
                 Dim f = Sentaku(n, s.Split(":"c)(1))
-                Dim img = CType(Ctl(f, "PictureBox1"), PictureBox).Image
+                Dim img = Ctl(Of PictureBox)(f, "PictureBox1").Image
                 Assert.True(Kuro(img, 120, 1000) > 100, s)
                 Assert.True(Kuro(img, 1160, 1940) > Kuro(img, 120, 1000), s)
                 f.Close()
@@ -105,7 +105,7 @@ Public Class Units11to14
             c = Sentaku(n)
             Assert.True(c.Visible)
             Assert.False(String.IsNullOrEmpty(CallByName(c, "monst", CallType.Get)(10)))
-            Assert.True(Kuro(CType(Ctl(c, "PictureBox1"), PictureBox).Image, 60, 600) > 50)
+            Assert.True(Kuro(Ctl(Of PictureBox)(c, "PictureBox1").Image, 60, 600) > 50)
         Finally
             Tojiru()
         End Try

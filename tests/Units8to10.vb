@@ -7,16 +7,16 @@ Public Class Units8to10
     Public Sub Setto_to_Kotaehyouji(tan As Integer)
         Try
             Dim f = Tangen(tan)
-            Dim pb = CType(Ctl(f, "PictureBox1"), PictureBox)
+            Dim pb = Ctl(Of PictureBox)(f, "PictureBox1")
             For Each n In {1, 2, 3, 4, 5, 6, 7, 8, 9, 11, 15, 16}
                 '答なし（答表示の後は答ありに戻る）
-                CType(Ctl(f, "RadioButton6"), RadioButton).Checked = True
-                CType(Ctl(f, "Button" & n), Button).PerformClick()
-                Dim mae = CType(CType(pb.Image, Bitmap).Clone(), Bitmap)
+                Ctl(Of RadioButton)(f, "RadioButton6").Checked = True
+                Ctl(Of Button)(f, "Button" & n).PerformClick()
+                Dim mae = CType(pb.Image.Clone(), Bitmap)
                 Assert.True(Kaita(mae, 50, 600), "set " & n)
-                Dim b12 = Ctl(f, "Button12")
+                Dim b12 = Ctl(Of Button)(f, "Button12")
                 Assert.True(b12.Visible, "set " & n)
-                CType(b12, Button).PerformClick()
+                b12.PerformClick()
                 Assert.False(b12.Visible)
                 Dim ato = CType(pb.Image, Bitmap)
                 Dim kawatta = False
@@ -53,14 +53,14 @@ Public Class Units8to10
     Public Sub Sheet(tan As Integer, setto As Integer, nbotan As String, sheetmei As String)
         Try
             Dim f = Tangen(tan)
-            CType(Ctl(f, "Button" & setto), Button).PerformClick()
-            CType(Ctl(f, "RadioButton3"), RadioButton).Checked = True
+            Ctl(Of Button)(f, "Button" & setto).PerformClick()
+            Ctl(Of RadioButton)(f, "RadioButton3").Checked = True
             For n = 3 To 8
                 Ctl(f, "TextBox" & n).Text = (11 - n).ToString
             Next
-            CType(Ctl(f, nbotan), Button).PerformClick()
+            Ctl(Of Button)(f, nbotan).PerformClick()
             Dim s = Application.OpenForms.Cast(Of Form)().First(Function(x) x.GetType().Name = sheetmei)
-            Dim b = CType(CType(Ctl(s, "PictureBox1"), PictureBox).Image, Bitmap)
+            Dim b = CType(Ctl(Of PictureBox)(s, "PictureBox1").Image, Bitmap)
             Dim mondai = CType(s.GetType().GetField("mondai").GetValue(s), String())
             Assert.Equal(CType(f.GetType().GetField("monst").GetValue(f), String())(1), mondai(1))
             '問題の半分、解答の半分（名前の枠の下）
@@ -106,7 +106,7 @@ Public Class Units8to10
         Try
             Dim f = Tangen(8)
             For k = 1 To 40
-                CType(Ctl(f, botan), Button).PerformClick()
+                Ctl(Of Button)(f, botan).PerformClick()
                 Dim st = CType(f.GetType().GetField("stkota").GetValue(f), String())
                 For i = 1 To 10
                     For Each m As Match In Regex.Matches(st(i), "¶#(\d+)/(\d+)#")
@@ -132,12 +132,12 @@ Public Class Units8to10
     <InlineData(10, "Button24", "Form105")>
     Public Sub Tile(tan As Integer, nbotan As String, tile As String)
         Try
-            CType(Ctl(Tangen(tan), nbotan), Button).PerformClick()
+            Ctl(Of Button)(Tangen(tan), nbotan).PerformClick()
             Dim t = Application.OpenForms.Cast(Of Form)().First(Function(x) x.GetType().Name = tile)
             'タイル 3 をクリック（PictureBox には PerformClick がない）
             Kurikku(Ctl(t, "PictureBox3"))
             Dim f = Application.OpenForms.Cast(Of Form)().First(Function(x) x.GetType().Name = "Form" & tan & "1" AndAlso x.Visible)
-            Assert.True(Kaita(CType(CType(Ctl(f, "PictureBox1"), PictureBox).Image, Bitmap), 50, 600))
+            Assert.True(Kaita(CType(Ctl(Of PictureBox)(f, "PictureBox1").Image, Bitmap), 50, 600))
         Finally
             Tojiru()
         End Try
