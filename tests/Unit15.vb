@@ -7,7 +7,7 @@ Public Class Unit15
 
     Private Function sheet(namae As String) As Bitmap
         Dim s = Application.OpenForms.Cast(Of Form)().First(Function(f) f.GetType().Name = namae)
-        Return CType(CType(s.Controls.Find("PictureBox1", True)(0), PictureBox).Image, Bitmap)
+        Return CType(Ctl(Of PictureBox)(s, "PictureBox1").Image, Bitmap)
     End Function
 
     '作業フォルダーを data\3Kmon、data\3KRmon のある一時フォルダーに
@@ -47,7 +47,7 @@ Public Class Unit15
             Dim f = hiraku()
             Dim n = bangou.Split(","c)
             For i = 1 To 6
-                f.Controls.Find("TextBox" & i, True)(0).Text = n(i - 1)
+                Ctl(f, "TextBox" & i).Text = n(i - 1)
             Next
             f.Button2.PerformClick()
             Dim b = sheet("Form153")
@@ -78,7 +78,7 @@ Public Class Unit15
             Dim f = hiraku()
             Dim risuto = {"3,5^8,101", "72", "150^152", "7,196", "18,60", "194"}
             For i = 0 To 5
-                f.Controls.Find("TextBox" & (i + 9), True)(0).Text = risuto(i)
+                Ctl(f, "TextBox" & (i + 9)).Text = risuto(i)
             Next
             f.Button7.PerformClick()
             Assert.Contains(CInt(f.Label16.Text), {3, 5, 6, 7, 8, 101})
@@ -117,8 +117,8 @@ Public Class Unit15
             Dim ti = {"1", "72", "101", "196", "18", "60"}
             Dim tr = {"3,5^8", "101", "7,9", "150^152", "1", "196"}
             For i = 1 To 6
-                f.Controls.Find("TextBox" & i, True)(0).Text = ti(i - 1)
-                f.Controls.Find("TextBox" & (i + 8), True)(0).Text = tr(i - 1)
+                Ctl(f, "TextBox" & i).Text = ti(i - 1)
+                Ctl(f, "TextBox" & (i + 8)).Text = tr(i - 1)
             Next
             f.ComboBox1.Text = "k1" : f.Button3.PerformClick()
             f.ComboBox3.Text = "r1" : f.Button5.PerformClick()
@@ -128,8 +128,8 @@ Public Class Unit15
             f.ComboBox2.Text = "k1" : f.Button4.PerformClick()
             f.ComboBox4.Text = "r1" : f.Button6.PerformClick()
             For i = 1 To 6
-                Assert.Equal(ti(i - 1), f.Controls.Find("TextBox" & i, True)(0).Text)
-                Assert.Equal(tr(i - 1), f.Controls.Find("TextBox" & (i + 8), True)(0).Text)
+                Assert.Equal(ti(i - 1), Ctl(f, "TextBox" & i).Text)
+                Assert.Equal(tr(i - 1), Ctl(f, "TextBox" & (i + 8)).Text)
             Next
         Finally
             Tojiru()
@@ -152,8 +152,8 @@ Public Class Unit15
             f.ComboBox4.Text = "r" : f.Button6.PerformClick()
             Dim k = kekka.Split("|"c)
             For i = 1 To 6
-                Assert.Equal(k(i - 1), f.Controls.Find("TextBox" & i, True)(0).Text)
-                Assert.Equal(k(i - 1), f.Controls.Find("TextBox" & (i + 8), True)(0).Text)
+                Assert.Equal(k(i - 1), Ctl(f, "TextBox" & i).Text)
+                Assert.Equal(k(i - 1), Ctl(f, "TextBox" & (i + 8)).Text)
             Next
         Finally
             Tojiru()
@@ -168,7 +168,7 @@ Public Class Unit15
             Dim f = hiraku()
             Dim n = {"18", "194", "195", "194", "1", "194"}
             For i = 1 To 6
-                f.Controls.Find("TextBox" & i, True)(0).Text = n(i - 1)
+                Ctl(f, "TextBox" & i).Text = n(i - 1)
             Next
             f.Button2.PerformClick()
             For Each i In {2, 4, 6}
