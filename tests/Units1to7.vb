@@ -110,13 +110,7 @@ Public Class Units1to7
     ' 単元5 の ex(x+a)(x+b) で a = b の答えは ex(x+a)^（~ は 3 乗）
     <Fact>
     Public Sub Insuubunkai_OnajiInsuuWaNijou()
-        Dim f As Object = Tangen(5)
-        For t = 1 To 20
-            Ctl(Of Button)(f, "Button8").PerformClick()
-            For i = 1 To 10
-                Assert.DoesNotMatch("\)~$", f.mkota(i))
-            Next
-        Next
+        KatachiGaDenai(Tangen(5), "Button8", 20, "mkota", 0, "\)~$")
     End Sub
 
     ' 単元1 の a(bx+cy+d) と (bx+cy+d)×a で、d×a の係数が ±1 の答えは 1 を書かない（+x、-x）
