@@ -102,7 +102,7 @@ Public Class Units1to7
         Dim f As Object = Tangen(3)
         Ctl(Of Button)(f, "Button11").PerformClick()
         For i = 1 To 10
-            Dim fugou = Text.RegularExpressions.Regex.Match(f.monst(i), "([+-])\d+\)\^$").Groups(1).Value
+            Dim fugou = Regex.Match(f.monst(i), "([+-])\d+\)\^$").Groups(1).Value
             Assert.Contains(")^" & fugou & "2×", f.stkota(i))
         Next
     End Sub
