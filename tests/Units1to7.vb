@@ -13,7 +13,7 @@ Public Class Units1to7
         End Get
     End Property
 
-    Private Shared Function Hiraku(name As String) As Form
+    Private Shared Function Hiraita(name As String) As Form
         Return Application.OpenForms(name)
     End Function
 
@@ -68,7 +68,7 @@ Public Class Units1to7
             Ctl(Of TextBox)(f, "TextBox" & t).Text = If(s = "13:6", (t - 2).ToString(), If(s = "14:7" And t < 7, (t + 4).ToString(), ""))
         Next
         Ctl(Of Button)(f, "Button" & s.Split(":"c)(0)).PerformClick()
-        Dim img = Ctl(Of PictureBox)(Hiraku("Form" & n & s.Split(":"c)(1)), "PictureBox1").Image
+        Dim img = Ctl(Of PictureBox)(Hiraita("Form" & n & s.Split(":"c)(1)), "PictureBox1").Image
         Assert.True(Sumi(img, 1300, 0, 1040) > 0, "問題")
         Assert.True(Sumi(img, 1300, 1040, img.Height) > 0, "解答")
     End Sub
@@ -87,10 +87,10 @@ Public Class Units1to7
         Dim kata As String = f.monst(0) & f.miti(1)
         Ctl(Of Button)(f, "Button1").PerformClick()
         Ctl(Of Button)(f, "Button24").PerformClick()
-        Dim pb = Ctl(Of PictureBox)(Hiraku("Form" & n & "5"), "PictureBox" & tile)
+        Dim pb = Ctl(Of PictureBox)(Hiraita("Form" & n & "5"), "PictureBox" & tile)
         Assert.NotNull(pb.Image)
         Kurikku(pb)
-        Dim f2 As Object = Hiraku("Form" & n & "1")
+        Dim f2 As Object = Hiraita("Form" & n & "1")
         Assert.NotSame(f, f2)
         Assert.Equal(kata, f2.monst(0) & f2.miti(1))
         Assert.True(Sumi(Ctl(Of PictureBox)(f2, "PictureBox1").Image, 600, 555, 610) > 0)
