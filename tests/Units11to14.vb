@@ -1,6 +1,6 @@
 Public Class Units11to14
 
-    '選択フォーム（既定のインスタンス）とそのコントロール
+    '単元 n の Form n k の既定のインスタンス（k を略すと選択フォーム）
     Shared Function Sentaku(n As Integer, Optional k As Integer = 1) As Form
         Return CType(GetType(_3年小テスト.My.MyProject.MyForms).GetProperty("Form" & n & k).GetValue(_3年小テスト.My.MyProject.Forms), Form)
     End Function
