@@ -181,7 +181,7 @@ Public Class Unit15
         End Try
     End Sub
 
-    '1～72、101～196 のどの番号も、何度作っても例外なし、止まらない（Mojis60、Siki37）
+    '1～72、101～196 のどの番号も、何度作っても例外なし、止まらない
     <Fact>
     Public Sub SikiAtai_Zenbu()
         Dim f = New Form151()
