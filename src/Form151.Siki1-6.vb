@@ -140,6 +140,11 @@ Partial Public Class Form151
                                 Else
                                     list = (prime(i) * prime(i) * prime(i)).ToString & "^"
                                 End If
+                            Case Else
+                                ' From exponent 7 on, the square of prime^(exponent\2), times the
+                                ' prime once more when the exponent is odd: 2^7 gives "8^×2".
+                                list = CLng(prime(i) ^ (exponent(i) \ 2)).ToString & "^"
+                                If exponent(i) Mod 2 = 1 Then list = list & "×" & prime(i)
                         End Select
 
                     End If
@@ -177,6 +182,9 @@ Partial Public Class Form151
                                 Else
                                     list = list & "×" & (prime(i) * prime(i) * prime(i)).ToString & "^"
                                 End If
+                            Case Else
+                                list = list & "×" & CLng(prime(i) ^ (exponent(i) \ 2)).ToString & "^"
+                                If exponent(i) Mod 2 = 1 Then list = list & "×" & prime(i)
                         End Select
 
                     End If

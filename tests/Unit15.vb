@@ -210,6 +210,19 @@ Public Class Unit15
         f.Dispose()
     End Sub
 
+    '素因数分解：７乗以上の素因数も落とさない（最初の因数でも、あとの因数でも）
+    <Theory>
+    <InlineData(128, "8^×2")>
+    <InlineData(4374, "2×27^×3")>
+    Public Sub Soinsubunkai(num As Integer, kekka As String)
+        Dim f = New Form151()
+        Try
+            Assert.Equal(kekka, f.Soinsubunkai(num))
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
     '何度作っても、答え（mkota0）や途中式に崩れた形が出ない
     <Theory>
     <InlineData(56, "mkota0", "~")>
