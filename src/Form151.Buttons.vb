@@ -150,19 +150,19 @@ Partial Public Class Form151
     End Sub
 
     ''' <summary>
-    ''' Opens the sheet for six fixed problem numbers. Each of TextBox1 to TextBox6 must hold a
-    ''' number: the key filter allows digits only, and converting an empty box to Integer throws.
+    ''' Opens the sheet for six fixed problem numbers. The key filter allows digits only; an empty
+    ''' box counts as 0, which like any number out of range leaves its place on the sheet empty.
     ''' </summary>
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         ' Indexes 1 to 6 are used; index 0 stays unused, as in the other per-problem arrays.
         Dim monsvn(6) As Integer
         Dim i As Integer
-        monsvn(1) = TextBox1.Text
-        monsvn(2) = TextBox2.Text
-        monsvn(3) = TextBox3.Text
-        monsvn(4) = TextBox4.Text
-        monsvn(5) = TextBox5.Text
-        monsvn(6) = TextBox6.Text
+        Integer.TryParse(TextBox1.Text, monsvn(1))
+        Integer.TryParse(TextBox2.Text, monsvn(2))
+        Integer.TryParse(TextBox3.Text, monsvn(3))
+        Integer.TryParse(TextBox4.Text, monsvn(4))
+        Integer.TryParse(TextBox5.Text, monsvn(5))
+        Integer.TryParse(TextBox6.Text, monsvn(6))
         hireinum = 0
         Eqnum = 0
         For i = 1 To 6

@@ -37,11 +37,12 @@ Public Class Unit15
         End Try
     End Sub
 
-    '６問（Button2）：どのモードでも問題の半分に書き、解答の半分は問題の半分と違う。範囲外の番号（モード０）は空
+    '６問（Button2）：どのモードでも問題の半分に書き、解答の半分は問題の半分と違う。範囲外の番号（モード０）と空の欄は空
     <Theory>
     <InlineData("1,2,5,6,9,10")>
     <InlineData("30,107,18,149,195,194")>
     <InlineData("60,80,196,0,73,39")>
+    <InlineData("1,,5,6,9,")>
     Public Sub Rokumon(bangou As String)
         Try
             Dim f = hiraku()
@@ -54,7 +55,8 @@ Public Class Unit15
             For i = 1 To 6
                 Dim x = 650 * ((i + 1) Mod 2)
                 Dim y = 250 * ((i - 1) \ 2) + 150
-                Dim aru = (n(i - 1) >= 1 And n(i - 1) <= 72) Or (n(i - 1) >= 101 And n(i - 1) <= 196)
+                Dim v = Val(n(i - 1))
+                Dim aru = (v >= 1 And v <= 72) Or (v >= 101 And v <= 196)
                 Assert.True(aru = Kaita(b, x, x + 640, y - 25, y + 200), "問題 " & n(i - 1))
                 Assert.True(aru = Kaita(b, x, x + 640, y + 1040 - 25, y + 1240), "解答 " & n(i - 1))
                 Dim tigau = False
