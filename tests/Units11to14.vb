@@ -144,6 +144,16 @@ Public Class Units11to14
         End Try
     End Sub
 
+    '素因数分解（Form131, Form141）：6 乗より上の素因数も落とさない（2 の 7 乗 = 8^×2、2×3 の 7 乗 = 2×27^×3）
+    <Theory>
+    <InlineData(13)>
+    <InlineData(14)>
+    Public Sub Soinsubunkai_NanajouIjou(n As Integer)
+        Dim c As Object = Sentaku(n)
+        Assert.Equal("8^×2", c.Soinsubunkai(128))
+        Assert.Equal("2×27^×3", c.Soinsubunkai(4374))
+    End Sub
+
     '番号の欄に Integer に入らない数（貼り付けなど）：落ちずに「1～10」のメッセージを出し、欄を空にする
     <Theory>
     <InlineData(11, "Button13")>
