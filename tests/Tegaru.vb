@@ -36,9 +36,9 @@ Module Tegaru
         Return Kaita(b, 0, b.Width - 1, y0, y1)
     End Function
 
-    '番号の欄に Integer に入らない数を入れてボタンを押す（出たメッセージはタイマーで閉じる）。そのあとの欄の文字
-    Function Nagasugiru(f As Form, botan As String) As String
-        Ctl(f, "TextBox3").Text = "99999999999"
+    '番号の欄に kazu（ふだんは Integer に入らない数）を入れてボタンを押す（出たメッセージはタイマーで閉じる）。そのあとの欄の文字
+    Function Nagasugiru(f As Form, botan As String, Optional kazu As String = "99999999999") As String
+        Ctl(f, "TextBox3").Text = kazu
         Using t As New Timer With {.Interval = 300}
             AddHandler t.Tick, Sub()
                                    For Each m In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()

@@ -167,6 +167,27 @@ Public Class Units1to7
         Assert.Equal("", Nagasugiru(Tangen(tan), botan))
     End Sub
 
+    '番号の欄が空：「1～10」のメッセージを出して止まり、空の番号を読めないシートを開かない
+    <Theory>
+    <InlineData(1, "Button13", "Form16")>
+    <InlineData(1, "Button14", "Form17")>
+    <InlineData(2, "Button13", "Form26")>
+    <InlineData(2, "Button14", "Form27")>
+    <InlineData(3, "Button13", "Form36")>
+    <InlineData(3, "Button14", "Form37")>
+    <InlineData(4, "Button13", "Form46")>
+    <InlineData(4, "Button14", "Form47")>
+    <InlineData(5, "Button13", "Form56")>
+    <InlineData(5, "Button14", "Form57")>
+    <InlineData(6, "Button13", "Form66")>
+    <InlineData(6, "Button14", "Form67")>
+    <InlineData(7, "Button13", "Form76")>
+    <InlineData(7, "Button14", "Form77")>
+    Public Sub BangouGaKara(tan As Integer, botan As String, sheetmei As String)
+        Nagasugiru(Tangen(tan), botan, "")
+        Assert.Null(Application.OpenForms(sheetmei))
+    End Sub
+
     <Theory>
     <InlineData("&15&-&11&", 104)>
     <InlineData("√ßá", 51)>
