@@ -240,24 +240,24 @@ Partial Public Class Form11
     End Sub
 
     Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
-        ' AndAlso skips parsing an empty box, so a blank box passes. The first box out of range is
+        ' An empty box reads as 0 and is out of range too. The first box out of range is
         ' cleared and focused, and the handler stops before anything is copied or opened.
-        If TextBox3.Text <> "" AndAlso (ToBoxNumber(TextBox3.Text) < 1 Or ToBoxNumber(TextBox3.Text) > 10) Then
+        If (ToBoxNumber(TextBox3.Text) < 1 Or ToBoxNumber(TextBox3.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox3.Text = "" : TextBox3.Focus() : Exit Sub
             End If
-        If TextBox4.Text <> "" AndAlso (ToBoxNumber(TextBox4.Text) < 1 Or ToBoxNumber(TextBox4.Text) > 10) Then
+        If (ToBoxNumber(TextBox4.Text) < 1 Or ToBoxNumber(TextBox4.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox4.Text = "" : TextBox4.Focus() : Exit Sub
             End If
-        If TextBox5.Text <> "" AndAlso (ToBoxNumber(TextBox5.Text) < 1 Or ToBoxNumber(TextBox5.Text) > 10) Then
+        If (ToBoxNumber(TextBox5.Text) < 1 Or ToBoxNumber(TextBox5.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox5.Text = "" : TextBox5.Focus() : Exit Sub
             End If
-        If TextBox6.Text <> "" AndAlso (ToBoxNumber(TextBox6.Text) < 1 Or ToBoxNumber(TextBox6.Text) > 10) Then
+        If (ToBoxNumber(TextBox6.Text) < 1 Or ToBoxNumber(TextBox6.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox6.Text = "" : TextBox6.Focus() : Exit Sub
             End If
-        If TextBox7.Text <> "" AndAlso (ToBoxNumber(TextBox7.Text) < 1 Or ToBoxNumber(TextBox7.Text) > 10) Then
+        If (ToBoxNumber(TextBox7.Text) < 1 Or ToBoxNumber(TextBox7.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox7.Text = "" : TextBox7.Focus() : Exit Sub
             End If
-        If TextBox8.Text <> "" AndAlso (ToBoxNumber(TextBox8.Text) < 1 Or ToBoxNumber(TextBox8.Text) > 10) Then
+        If (ToBoxNumber(TextBox8.Text) < 1 Or ToBoxNumber(TextBox8.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox8.Text = "" : TextBox8.Focus() : Exit Sub
             End If
 
@@ -285,16 +285,16 @@ Partial Public Class Form11
     Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         ' Only TextBox3 to TextBox6 are checked before Form17 opens. TextBox7 and TextBox8 are not
         ' checked here.
-        If TextBox3.Text <> "" AndAlso (ToBoxNumber(TextBox3.Text) < 1 Or ToBoxNumber(TextBox3.Text) > 10) Then
+        If (ToBoxNumber(TextBox3.Text) < 1 Or ToBoxNumber(TextBox3.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox3.Text = "" : TextBox3.Focus() : Exit Sub
             End If
-        If TextBox4.Text <> "" AndAlso (ToBoxNumber(TextBox4.Text) < 1 Or ToBoxNumber(TextBox4.Text) > 10) Then
+        If (ToBoxNumber(TextBox4.Text) < 1 Or ToBoxNumber(TextBox4.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox4.Text = "" : TextBox4.Focus() : Exit Sub
             End If
-        If TextBox5.Text <> "" AndAlso (ToBoxNumber(TextBox5.Text) < 1 Or ToBoxNumber(TextBox5.Text) > 10) Then
+        If (ToBoxNumber(TextBox5.Text) < 1 Or ToBoxNumber(TextBox5.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox5.Text = "" : TextBox5.Focus() : Exit Sub
             End If
-        If TextBox6.Text <> "" AndAlso (ToBoxNumber(TextBox6.Text) < 1 Or ToBoxNumber(TextBox6.Text) > 10) Then
+        If (ToBoxNumber(TextBox6.Text) < 1 Or ToBoxNumber(TextBox6.Text) > 10) Then
                 MessageBox.Show("1～10の数字を入力して下さい。") : TextBox6.Text = "" : TextBox6.Focus() : Exit Sub
             End If
         For n = 0 To 10
