@@ -909,56 +909,44 @@ Partial Public Class Form21
     End Sub
 
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
-        ' Empty boxes are accepted. The first box outside 1 to 10 is cleared and focused, and then
+        ' An empty box fails too. The first box outside 1 to 10 is cleared and focused, and then
         ' nothing is copied or opened.
         Dim num As Integer
-        If TextBox3.Text <> "" Then
-            If Not Integer.TryParse(TextBox3.Text, num) OrElse num < 1 OrElse num > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox3.Text, num) OrElse num < 1 OrElse num > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
-        If TextBox4.Text <> "" Then
-            If Not Integer.TryParse(TextBox4.Text, num) OrElse num < 1 OrElse num > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox4.Text, num) OrElse num < 1 OrElse num > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
-        If TextBox5.Text <> "" Then
-            If Not Integer.TryParse(TextBox5.Text, num) OrElse num < 1 OrElse num > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox5.Text, num) OrElse num < 1 OrElse num > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
-        If TextBox6.Text <> "" Then
-            If Not Integer.TryParse(TextBox6.Text, num) OrElse num < 1 OrElse num > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox6.Text, num) OrElse num < 1 OrElse num > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
-        If TextBox7.Text <> "" Then
-            If Not Integer.TryParse(TextBox7.Text, num) OrElse num < 1 OrElse num > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox7.Text = ""
-                TextBox7.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox7.Text, num) OrElse num < 1 OrElse num > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox7.Text = ""
+            TextBox7.Focus()
+            Exit Sub
         End If
-        If TextBox8.Text <> "" Then
-            If Not Integer.TryParse(TextBox8.Text, num) OrElse num < 1 OrElse num > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox8.Text = ""
-                TextBox8.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox8.Text, num) OrElse num < 1 OrElse num > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox8.Text = ""
+            TextBox8.Focus()
+            Exit Sub
         End If
 
 
