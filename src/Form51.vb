@@ -3141,67 +3141,55 @@ Public Class Form51
     End Sub
 
     ''' <summary>
-    ''' Each of TextBox3–8 may be empty or hold 1–10. The first box out of range is cleared and
-    ''' focused, and nothing is sent.
+    ''' Each of TextBox3–8 must hold 1–10. The first box that is empty or out of range is cleared
+    ''' and focused, and nothing is sent.
     ''' </summary>
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
         Dim i As Integer
         Dim n As Integer
 
-        If TextBox3.Text <> "" Then
-            If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
 
 
-        If TextBox4.Text <> "" Then
-            If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
 
-        If TextBox5.Text <> "" Then
-            If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
 
 
-        If TextBox6.Text <> "" Then
-            If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
 
-        If TextBox7.Text <> "" Then
-            If Not Integer.TryParse(TextBox7.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox7.Text = ""
-                TextBox7.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox7.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox7.Text = ""
+            TextBox7.Focus()
+            Exit Sub
         End If
 
-        If TextBox8.Text <> "" Then
-            If Not Integer.TryParse(TextBox8.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox8.Text = ""
-                TextBox8.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox8.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox8.Text = ""
+            TextBox8.Focus()
+            Exit Sub
         End If
 
         ' This is the same hand-off as Button10; Form56 receives the whole set, not only the
@@ -3238,42 +3226,34 @@ Public Class Form51
         Dim i As Integer
         Dim n As Integer
 
-        If TextBox3.Text <> "" Then
-            If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
 
 
-        If TextBox4.Text <> "" Then
-            If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
 
-        If TextBox5.Text <> "" Then
-            If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
 
 
-        If TextBox6.Text <> "" Then
-            If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
 
         For i = 0 To 10
