@@ -156,43 +156,31 @@ a5:
 
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
         Dim i, n As Integer
-        If TextBox3.Text <> "" Then
-            ' Empty boxes are skipped. The first box outside 1 to 10 is cleared and focused, and
-            ' the boxes after it are not checked. A number too long for Integer is rejected too.
-            If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = "" : TextBox3.Focus() : Exit Sub
-            End If
+        ' The first box that is empty or outside 1 to 10 is cleared and focused, and the boxes
+        ' after it are not checked. A number too long for Integer is rejected too.
+        If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = "" : TextBox3.Focus() : Exit Sub
         End If
-        If TextBox4.Text <> "" Then
-            If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = "" : TextBox4.Focus() : Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = "" : TextBox4.Focus() : Exit Sub
         End If
-        If TextBox5.Text <> "" Then
-            If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = "" : TextBox5.Focus() : Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = "" : TextBox5.Focus() : Exit Sub
         End If
-        If TextBox6.Text <> "" Then
-            If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = "" : TextBox6.Focus() : Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = "" : TextBox6.Focus() : Exit Sub
         End If
-        If TextBox7.Text <> "" Then
-            If Not Integer.TryParse(TextBox7.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox7.Text = "" : TextBox7.Focus() : Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox7.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox7.Text = "" : TextBox7.Focus() : Exit Sub
         End If
-        If TextBox8.Text <> "" Then
-            If Not Integer.TryParse(TextBox8.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox8.Text = "" : TextBox8.Focus() : Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox8.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox8.Text = "" : TextBox8.Focus() : Exit Sub
         End If
         ' These copies must finish before the next form opens, because the Public arrays are how
         ' the current questions reach it.
@@ -227,29 +215,21 @@ a5:
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
         Dim i, n As Integer
         ' This path checks only TextBox3 to TextBox6 before opening Form67.
-        If TextBox3.Text <> "" Then
-            If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = "" : TextBox3.Focus() : Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = "" : TextBox3.Focus() : Exit Sub
         End If
-        If TextBox4.Text <> "" Then
-            If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = "" : TextBox4.Focus() : Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = "" : TextBox4.Focus() : Exit Sub
         End If
-        If TextBox5.Text <> "" Then
-            If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = "" : TextBox5.Focus() : Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = "" : TextBox5.Focus() : Exit Sub
         End If
-        If TextBox6.Text <> "" Then
-            If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = "" : TextBox6.Focus() : Exit Sub
-            End If
+        If Not Integer.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = "" : TextBox6.Focus() : Exit Sub
         End If
         For i = 0 To 10
             mondai(i) = monst(i)
