@@ -415,64 +415,52 @@ Partial Public Class Form101
     End Sub
 
     ''' <summary>
-    ''' Empty boxes are skipped. Each filled box must be 1 to 10. The first one out of range is
+    ''' Each box must be 1 to 10. The first one empty or out of range is
     ''' cleared and focused, and nothing is passed on.
     ''' </summary>
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
 
 
-        If TextBox3.Text <> "" Then
-            If Not InRange(TextBox3.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        If Not InRange(TextBox3.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
 
-        If TextBox4.Text <> "" Then
-            If Not InRange(TextBox4.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If Not InRange(TextBox4.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
 
-        If TextBox5.Text <> "" Then
-            If Not InRange(TextBox5.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If Not InRange(TextBox5.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
 
-        If TextBox6.Text <> "" Then
-            If Not InRange(TextBox6.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If Not InRange(TextBox6.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
 
-        If TextBox7.Text <> "" Then
-            If Not InRange(TextBox7.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox7.Text = ""
-                TextBox7.Focus()
-                Exit Sub
-            End If
+        If Not InRange(TextBox7.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox7.Text = ""
+            TextBox7.Focus()
+            Exit Sub
         End If
 
-        If TextBox8.Text <> "" Then
-            If Not InRange(TextBox8.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox8.Text = ""
-                TextBox8.Focus()
-                Exit Sub
-            End If
+        If Not InRange(TextBox8.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox8.Text = ""
+            TextBox8.Focus()
+            Exit Sub
         End If
 
         For i As Integer = 0 To 10
@@ -503,40 +491,32 @@ Partial Public Class Form101
     ''' </summary>
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
 
-        If TextBox3.Text <> "" Then
-            If Not InRange(TextBox3.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        If Not InRange(TextBox3.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
 
-        If TextBox4.Text <> "" Then
-            If Not InRange(TextBox4.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If Not InRange(TextBox4.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
 
-        If TextBox5.Text <> "" Then
-            If Not InRange(TextBox5.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If Not InRange(TextBox5.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
 
-        If TextBox6.Text <> "" Then
-            If Not InRange(TextBox6.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If Not InRange(TextBox6.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
 
         For i As Integer = 0 To 10

@@ -207,55 +207,43 @@ Partial Public Class Form81
     End Sub
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
         Dim i, a, n As Integer
-        ' An empty box is skipped. A number outside 1 to 10 clears its box, focuses it and stops
+        ' An empty box or a number outside 1 to 10 clears its box, focuses it and stops
         ' before any data is copied or Form86 opens.
-        If TextBox3.Text <> "" Then
-            If Not Int32.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        If Not Int32.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
-        If TextBox4.Text <> "" Then
-            If Not Int32.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If Not Int32.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
-        If TextBox5.Text <> "" Then
-            If Not Int32.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If Not Int32.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
-        If TextBox6.Text <> "" Then
-            If Not Int32.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If Not Int32.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
-        If TextBox7.Text <> "" Then
-            If Not Int32.TryParse(TextBox7.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox7.Text = ""
-                TextBox7.Focus()
-                Exit Sub
-            End If
+        If Not Int32.TryParse(TextBox7.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox7.Text = ""
+            TextBox7.Focus()
+            Exit Sub
         End If
-        If TextBox8.Text <> "" Then
-            If Not Int32.TryParse(TextBox8.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox8.Text = ""
-                TextBox8.Focus()
-                Exit Sub
-            End If
+        If Not Int32.TryParse(TextBox8.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox8.Text = ""
+            TextBox8.Focus()
+            Exit Sub
         End If
         For i = 0 To 10
             mondai(i) = monst(i)
@@ -282,37 +270,29 @@ Partial Public Class Form81
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
         Dim i, a, n As Integer
         ' Only TextBox3 to TextBox6 are checked before Form87 opens.
-        If TextBox3.Text <> "" Then
-            If Not Int32.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        If Not Int32.TryParse(TextBox3.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
-        If TextBox4.Text <> "" Then
-            If Not Int32.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If Not Int32.TryParse(TextBox4.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
-        If TextBox5.Text <> "" Then
-            If Not Int32.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If Not Int32.TryParse(TextBox5.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
-        If TextBox6.Text <> "" Then
-            If Not Int32.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If Not Int32.TryParse(TextBox6.Text, n) OrElse n < 1 OrElse n > 10 Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
         For i = 0 To 10
             mondai(i) = monst(i)

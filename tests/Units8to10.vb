@@ -84,6 +84,23 @@ Public Class Units8to10
         End Try
     End Sub
 
+    '番号の欄が空：「1～10」のメッセージを出して止まり、空の番号を読めないシートを開かない
+    <Theory>
+    <InlineData(8, "Button13", "Form86")>
+    <InlineData(8, "Button14", "Form87")>
+    <InlineData(9, "Button13", "Form96")>
+    <InlineData(9, "Button14", "Form97")>
+    <InlineData(10, "Button13", "Form106")>
+    <InlineData(10, "Button14", "Form107")>
+    Public Sub BangouGaKara(tan As Integer, botan As String, sheetmei As String)
+        Try
+            Nagasugiru(Tangen(tan), botan, "")
+            Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(x) x.GetType().Name = sheetmei)
+        Finally
+            Tojiru()
+        End Try
+    End Sub
+
     '単元 9 の答えに崩れた形が出ない：先頭の「+」（mon4）、根号の前の 1（Mon7, Mon9）、同じ根号の項が二つ（Mon8）
     <Theory>
     <InlineData("Button4", "^\+")>
