@@ -3,42 +3,34 @@ Partial Public Class Form111
 
     ''' <summary>
     ''' All four boxes are checked before anything is copied, so a rejected entry leaves the
-    ''' question arrays unchanged. An empty box is skipped.
+    ''' question arrays unchanged. An empty box is rejected too.
     ''' </summary>
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
-        If TextBox3.Text <> "" Then
-            ' Text that is not a whole number is rejected. Only values 1 to 10 get
-            ' past this.
-            If OutOfRange(TextBox3.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        ' Text that is not a whole number is rejected. Only values 1 to 10 get
+        ' past this.
+        If OutOfRange(TextBox3.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
-        If TextBox4.Text <> "" Then
-            If OutOfRange(TextBox4.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox4.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
-        If TextBox5.Text <> "" Then
-            If OutOfRange(TextBox5.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox5.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
-        If TextBox6.Text <> "" Then
-            If OutOfRange(TextBox6.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox6.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
         ' Indexes 0 To 10 copy 11 items, so each array needs at least 11 slots.
         For i As Integer = 0 To 10

@@ -975,57 +975,45 @@ Partial Public Class Form111
     End Sub
 
     ''' <summary>
-    ''' Any of TextBox3 to TextBox8 may be left empty. A filled box must hold 1 to 10; otherwise the
+    ''' Each of TextBox3 to TextBox8 must hold 1 to 10; an empty box fails too. Otherwise the
     ''' hand-off to Form116 stops, and that box is cleared and focused.
     ''' </summary>
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
-        If TextBox3.Text <> "" Then
-            If OutOfRange(TextBox3.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox3.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
-        If TextBox4.Text <> "" Then
-            If OutOfRange(TextBox4.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox4.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
-        If TextBox5.Text <> "" Then
-            If OutOfRange(TextBox5.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox5.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
-        If TextBox6.Text <> "" Then
-            If OutOfRange(TextBox6.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox6.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
-        If TextBox7.Text <> "" Then
-            If OutOfRange(TextBox7.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox7.Text = ""
-                TextBox7.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox7.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox7.Text = ""
+            TextBox7.Focus()
+            Exit Sub
         End If
-        If TextBox8.Text <> "" Then
-            If OutOfRange(TextBox8.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox8.Text = ""
-                TextBox8.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox8.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox8.Text = ""
+            TextBox8.Focus()
+            Exit Sub
         End If
         Dim i As Integer
         For i = 0 To 10

@@ -605,61 +605,48 @@ Partial Public Class Form121
         RadioButton5.Checked = True
     End Sub
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
-        ' Empty boxes pass. The first filled box outside 1..10 is cleared and focused, and no form
+        ' The first box that is empty or outside 1..10 is cleared and focused, and no form
         ' is opened.
-        If TextBox3.Text <> "" Then
-            If OutOfRange(TextBox3.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
-
+        If OutOfRange(TextBox3.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
-        If TextBox4.Text <> "" Then
-            If OutOfRange(TextBox4.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
 
+        If OutOfRange(TextBox4.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
-        If TextBox5.Text <> "" Then
-            If OutOfRange(TextBox5.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
 
+        If OutOfRange(TextBox5.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
-        If TextBox6.Text <> "" Then
-            If OutOfRange(TextBox6.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
 
+        If OutOfRange(TextBox6.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
-        If TextBox7.Text <> "" Then
-            If OutOfRange(TextBox7.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox7.Text = ""
-                TextBox7.Focus()
-                Exit Sub
-            End If
 
+        If OutOfRange(TextBox7.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox7.Text = ""
+            TextBox7.Focus()
+            Exit Sub
         End If
-        If TextBox8.Text <> "" Then
-            If OutOfRange(TextBox8.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox8.Text = ""
-                TextBox8.Focus()
-                Exit Sub
-            End If
 
+        If OutOfRange(TextBox8.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox8.Text = ""
+            TextBox8.Focus()
+            Exit Sub
         End If
 
         For i As Integer = 0 To 10 Step 1
@@ -688,42 +675,34 @@ Partial Public Class Form121
 
 
         ' Only TextBox3 to TextBox6 are checked before Form127 opens.
-        If TextBox3.Text <> "" Then
-            If OutOfRange(TextBox3.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
-
+        If OutOfRange(TextBox3.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
-        If TextBox4.Text <> "" Then
-            If OutOfRange(TextBox4.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
 
+        If OutOfRange(TextBox4.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
-        If TextBox5.Text <> "" Then
-            If OutOfRange(TextBox5.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
 
+        If OutOfRange(TextBox5.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
-        If TextBox6.Text <> "" Then
-            If OutOfRange(TextBox6.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
 
+        If OutOfRange(TextBox6.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
+
         For i As Integer = 0 To 10 Step 1
             mondai(i) = monst(i)
             monkotas(i) = mkota(i)

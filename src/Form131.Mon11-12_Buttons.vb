@@ -546,58 +546,46 @@ sika:
     End Sub
 
     ''' <summary>
-    ''' Each of TextBox3 to TextBox8 may be empty or hold 1 to 10. The first bad box is cleared and
+    ''' Each of TextBox3 to TextBox8 must hold 1 to 10. The first bad box (empty too) is cleared and
     ''' focused, and nothing is handed off.
     ''' </summary>
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
         '対象
-        If TextBox3.Text = "" = False Then
-            If OutOfRange(TextBox3.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Return
-            End If
+        If OutOfRange(TextBox3.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Return
         End If
-        If TextBox4.Text = "" = False Then
-            If OutOfRange(TextBox4.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Return
-            End If
+        If OutOfRange(TextBox4.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Return
         End If
-        If TextBox5.Text = "" = False Then
-            If OutOfRange(TextBox5.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Return
-            End If
+        If OutOfRange(TextBox5.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Return
         End If
-        If TextBox6.Text = "" = False Then
-            If OutOfRange(TextBox6.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Return
-            End If
+        If OutOfRange(TextBox6.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Return
         End If
-        If TextBox7.Text = "" = False Then
-            If OutOfRange(TextBox7.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox7.Text = ""
-                TextBox7.Focus()
-                Return
-            End If
+        If OutOfRange(TextBox7.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox7.Text = ""
+            TextBox7.Focus()
+            Return
         End If
-        If TextBox8.Text = "" = False Then
-            If OutOfRange(TextBox8.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox8.Text = ""
-                TextBox8.Focus()
-                Return
-            End If
+        If OutOfRange(TextBox8.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox8.Text = ""
+            TextBox8.Focus()
+            Return
         End If
 
         Dim i As Integer
@@ -627,37 +615,29 @@ TextBox4.KeyPress, TextBox5.KeyPress, TextBox6.KeyPress, TextBox7.KeyPress, Text
     ''' </summary>
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
         '対象
-        If TextBox3.Text = "" = False Then
-            If OutOfRange(TextBox3.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Return
-            End If
+        If OutOfRange(TextBox3.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Return
         End If
-        If TextBox4.Text = "" = False Then
-            If OutOfRange(TextBox4.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Return
-            End If
+        If OutOfRange(TextBox4.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Return
         End If
-        If TextBox5.Text = "" = False Then
-            If OutOfRange(TextBox5.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Return
-            End If
+        If OutOfRange(TextBox5.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Return
         End If
-        If TextBox6.Text = "" = False Then
-            If OutOfRange(TextBox6.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Return
-            End If
+        If OutOfRange(TextBox6.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Return
         End If
 
         Dim i As Integer

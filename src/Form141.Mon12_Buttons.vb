@@ -913,60 +913,48 @@ Partial Public Class Form141
     Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
 
 
-        ' Empty boxes are skipped. The first box out of the range 1–10 is cleared and focused, and
+        ' The first box that is empty or out of the range 1–10 is cleared and focused, and
         ' no window is opened.
-        If TextBox3.Text <> "" Then
-            If OutOfRange(TextBox3.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox3.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
 
-        If TextBox4.Text <> "" Then
-            If OutOfRange(TextBox4.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox4.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
 
-        If TextBox5.Text <> "" Then
-            If OutOfRange(TextBox5.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox5.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
 
-        If TextBox6.Text <> "" Then
-            If OutOfRange(TextBox6.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox6.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
 
-        If TextBox7.Text <> "" Then
-            If OutOfRange(TextBox7.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox7.Text = ""
-                TextBox7.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox7.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox7.Text = ""
+            TextBox7.Focus()
+            Exit Sub
         End If
 
-        If TextBox8.Text <> "" Then
-            If OutOfRange(TextBox8.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox8.Text = ""
-                TextBox8.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox8.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox8.Text = ""
+            TextBox8.Focus()
+            Exit Sub
         End If
 
         For a = 0 To 10 '問題
@@ -1005,40 +993,32 @@ Partial Public Class Form141
 
 
         ' Only TextBox3 to TextBox6 are range-checked before Form147 opens.
-        If TextBox3.Text <> "" Then
-            If OutOfRange(TextBox3.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox3.Text = ""
-                TextBox3.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox3.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox3.Text = ""
+            TextBox3.Focus()
+            Exit Sub
         End If
 
-        If TextBox4.Text <> "" Then
-            If OutOfRange(TextBox4.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox4.Text = ""
-                TextBox4.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox4.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox4.Text = ""
+            TextBox4.Focus()
+            Exit Sub
         End If
 
-        If TextBox5.Text <> "" Then
-            If OutOfRange(TextBox5.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox5.Text = ""
-                TextBox5.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox5.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox5.Text = ""
+            TextBox5.Focus()
+            Exit Sub
         End If
 
-        If TextBox6.Text <> "" Then
-            If OutOfRange(TextBox6.Text) Then
-                MessageBox.Show("1～10の数字を入力して下さい。")
-                TextBox6.Text = ""
-                TextBox6.Focus()
-                Exit Sub
-            End If
+        If OutOfRange(TextBox6.Text) Then
+            MessageBox.Show("1～10の数字を入力して下さい。")
+            TextBox6.Text = ""
+            TextBox6.Focus()
+            Exit Sub
         End If
 
 

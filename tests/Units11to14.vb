@@ -169,6 +169,25 @@ Public Class Units11to14
         End Try
     End Sub
 
+    '番号の欄が空：「1～10」のメッセージを出して止まり、空の番号を読めないシートを開かない（シートの Name はどれも Form82 なので型で見る）
+    <Theory>
+    <InlineData(11, "Button13", "Form116")>
+    <InlineData(11, "Button14", "Form117")>
+    <InlineData(12, "Button13", "Form126")>
+    <InlineData(12, "Button14", "Form127")>
+    <InlineData(13, "Button13", "Form136")>
+    <InlineData(13, "Button14", "Form137")>
+    <InlineData(14, "Button13", "Form146")>
+    <InlineData(14, "Button14", "Form147")>
+    Public Sub BangouGaKara(tan As Integer, botan As String, sheetmei As String)
+        Try
+            Nagasugiru(Tangen(tan), botan, "")
+            Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(x) x.GetType().Name = sheetmei)
+        Finally
+            Tojiru()
+        End Try
+    End Sub
+
     '係数（"", "+", "-" は 1, 1, -1）
     Shared Function Kei(s As String) As Integer
         If s = "" Or s = "+" Then Return 1
