@@ -185,7 +185,7 @@ Public Class Units1to7
     <InlineData(7, "Button14", "Form77")>
     Public Sub BangouGaKara(tan As Integer, botan As String, sheetmei As String)
         Nagasugiru(Tangen(tan), botan, "")
-        Assert.Null(Application.OpenForms(sheetmei))
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(x) x.GetType().Name = sheetmei)
     End Sub
 
     <Theory>
