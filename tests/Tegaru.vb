@@ -51,6 +51,12 @@ Module Tegaru
         Return Ctl(f, "TextBox3").Text
     End Function
 
+    '番号の欄を空にしてボタンを押す。そのあとシート（型の名前 sheetmei）が開いているか
+    Function KaraDeHiraku(f As Form, botan As String, sheetmei As String) As Boolean
+        Nagasugiru(f, botan, "")
+        Return Application.OpenForms.Cast(Of Form)().Any(Function(x) x.GetType().Name = sheetmei)
+    End Function
+
     'セットのボタンを kaisuu 回押し、そのたびに 10 問の配列 hairetsu（mkota、stkota。番号は i + zure）に形 kata が出ないことを確かめる
     Sub KatachiGaDenai(f As Form, botan As String, kaisuu As Integer, hairetsu As String, zure As Integer, kata As String)
         For t = 1 To kaisuu

@@ -169,7 +169,7 @@ Public Class Units11to14
         End Try
     End Sub
 
-    '番号の欄が空：「1～10」のメッセージを出して止まり、空の番号を読めないシートを開かない（シートの Name はどれも Form82 なので型で見る）
+    '番号の欄が空：「1～10」のメッセージを出して止まり、空の番号を読めないシートを開かない（シートの Name はどれも Form82 なので、KaraDeHiraku は型で見る）
     <Theory>
     <InlineData(11, "Button13", "Form116")>
     <InlineData(11, "Button14", "Form117")>
@@ -181,8 +181,7 @@ Public Class Units11to14
     <InlineData(14, "Button14", "Form147")>
     Public Sub BangouGaKara(tan As Integer, botan As String, sheetmei As String)
         Try
-            Nagasugiru(Tangen(tan), botan, "")
-            Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(x) x.GetType().Name = sheetmei)
+            Assert.False(KaraDeHiraku(Tangen(tan), botan, sheetmei))
         Finally
             Tojiru()
         End Try

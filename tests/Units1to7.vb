@@ -184,8 +184,7 @@ Public Class Units1to7
     <InlineData(7, "Button13", "Form76")>
     <InlineData(7, "Button14", "Form77")>
     Public Sub BangouGaKara(tan As Integer, botan As String, sheetmei As String)
-        Nagasugiru(Tangen(tan), botan, "")
-        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(x) x.GetType().Name = sheetmei)
+        Assert.False(KaraDeHiraku(Tangen(tan), botan, sheetmei))
     End Sub
 
     <Theory>

@@ -94,8 +94,7 @@ Public Class Units8to10
     <InlineData(10, "Button14", "Form107")>
     Public Sub BangouGaKara(tan As Integer, botan As String, sheetmei As String)
         Try
-            Nagasugiru(Tangen(tan), botan, "")
-            Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(x) x.GetType().Name = sheetmei)
+            Assert.False(KaraDeHiraku(Tangen(tan), botan, sheetmei))
         Finally
             Tojiru()
         End Try
